@@ -56,6 +56,9 @@ Namespace SolidEdgeFramework_VALRETIA
 
     Public Interface ISEApplicationEvents_Event
         Event AfterEnvironmentActivate(ByVal theEnvironment As Object)
+        Event AfterDocumentOpen(ByVal theDocument As Object)
+        Event BeforeCommandRun(ByVal theCommandID As Integer)
+        Event AfterCommandRun(ByVal theCommandID As Integer)
     End Interface
 
     Public Class ApplicationEvents
