@@ -255,6 +255,7 @@ Module ToolBase
     ''' </summary>
     Friend Sub ReleaseCOM(ByVal this As Object)
         If Not this Is Nothing Then
+            If Not Marshal.IsComObject(this) Then Return
             Marshal.ReleaseComObject(this)
             this = Nothing
         End If
