@@ -571,7 +571,7 @@ Friend Class SEAddinToolInfo
         End If
     End Function
 
-    Friend Function GetCurrentToolTexts(ByVal c As Short, ByRef Caption As String, ByRef ToolTip As String, ByRef Description As String, ByVal ImageFile As String) As Boolean
+    Friend Function GetCurrentToolTexts(ByVal c As Short, ByRef Caption As String, ByRef ToolTip As String, ByRef Description As String, ByRef ImageFile As String) As Boolean
         Caption = ""
         ToolTip = ""
         Description = ""

@@ -834,7 +834,7 @@ Class SEAddinTools
         Catch ex As Exception
             SEVer = New Version("0.0.0.0")
         Finally
-            If SEInst IsNot Nothing Then
+            If SEInst IsNot Nothing AndAlso System.Runtime.InteropServices.Marshal.IsComObject(SEInst) Then
                 ' Released in Finally so the COM object is freed even when parsing fails.
                 System.Runtime.InteropServices.Marshal.ReleaseComObject(SEInst)
                 SEInst = Nothing
@@ -908,7 +908,7 @@ Class SEAddinTools
             Else
                 _CultureSource += ", SE: " & _CultureSE
             End If
-            If SEInst IsNot Nothing Then
+            If SEInst IsNot Nothing AndAlso System.Runtime.InteropServices.Marshal.IsComObject(SEInst) Then
                 System.Runtime.InteropServices.Marshal.ReleaseComObject(SEInst)
             End If
         Catch ex As Exception

@@ -410,7 +410,7 @@ Public Class VALRETIAAddin
 
 #Region "Helper functions"
     Private Sub ReleaseCOM(ByVal ThisObject As Object)
-        If Not ThisObject Is Nothing Then System.Runtime.InteropServices.Marshal.ReleaseComObject(ThisObject)
+        If Not ThisObject Is Nothing AndAlso System.Runtime.InteropServices.Marshal.IsComObject(ThisObject) Then System.Runtime.InteropServices.Marshal.ReleaseComObject(ThisObject)
     End Sub
 #End Region
 

@@ -341,13 +341,14 @@ Module mod_Commands
         logger.InfoFormat("Saved path: '{0}' ", m_AddinTools.SavedGlobalPreferencesPath)
         logger.InfoFormat("Path exists: {0}, Offline: {1}, since {2} hours(s) ", m_AddinTools.GlobalPathExists, m_AddinTools.GlobalPathIsOffline, m_AddinTools.OfflineHours)
 
+        Dim RC As Integer
         If Not m_AddinTools.GlobalPathExists Then
-            MsgBox(m_NLS.GetNLString("VALRETIAToolsAddin.GlobalPrefencesPathNotFound", m_AddinTools.GlobalPreferencesPath), MsgBoxStyle.OkOnly, My.Application.Info.ProductName)
+            MsgBox(m_NLS.GetNLString("VALRETIAToolsAddin.GlobalPrefencesPathNotFound", RC, m_AddinTools.GlobalPreferencesPath), MsgBoxStyle.OkOnly, My.Application.Info.ProductName)
         End If
 
         ' Only warns after the global path has been offline for 24 hours or more.
         If m_AddinTools.GlobalPathIsOffline AndAlso m_AddinTools.OfflineHours > 23 Then
-            MsgBox(m_NLS.GetNLString("VALRETIAToolsAddin.GlobalPrefencesOffline", m_AddinTools.SavedGlobalPreferencesPath, m_AddinTools.OfflineHours), MsgBoxStyle.Information, My.Application.Info.ProductName)
+            MsgBox(m_NLS.GetNLString("VALRETIAToolsAddin.GlobalPrefencesOffline", RC, m_AddinTools.SavedGlobalPreferencesPath, m_AddinTools.OfflineHours), MsgBoxStyle.Information, My.Application.Info.ProductName)
         End If
 
         ' Environments must exist before SetupEnvironments fills them, and tools must be loaded
@@ -520,7 +521,7 @@ Module mod_Commands
 #End Region
 
         CommandByKey(ToolCommandID, ToolIndex, ToolCommndIndex)
-        If m_AddinTools.Item(ToolIndex).GetCurrentToolTexts(ToolCommndIndex, CurrCaption, CurrTooltip, CurrDescription, CurrImageFile) Then
+        If m_AddinTools.ContainsKey(ToolIndex) AndAlso m_AddinTools.Item(ToolIndex).GetCurrentToolTexts(ToolCommndIndex, CurrCaption, CurrTooltip, CurrDescription, CurrImageFile) Then
             If CurrCaption <> m_AddinTools.Item(ToolIndex).Commands(ToolCommndIndex) Then
                 sResult.AppendFormat("caption={0}", CurrCaption)
                 m_AddinTools.Item(ToolIndex).Commands(ToolCommndIndex) = CurrCaption

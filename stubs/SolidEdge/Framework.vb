@@ -123,14 +123,13 @@ Namespace SolidEdgeFramework_VALRETIA
 
         Public Sub New()
             For Each e As String() In {New String() {"Application", "{26618394-09D6-11D1-BA07-080036230602}"},
-                                       New String() {"Part", "{26618395-09D6-11D1-BA07-080036230602}"},
+                                       New String() {"Part", "{26618396-09D6-11D1-BA07-080036230602}"},
+                                       New String() {"Assembly", "{26618395-09D6-11D1-BA07-080036230602}"},
                                        New String() {"Detail", "{08244193-B78D-11D2-9216-00C04F79BE98}"},
-                                       New String() {"Assembly", "{26618396-09D6-11D1-BA07-080036230602}"},
                                        New String() {"SheetMetal", "{26618398-09D6-11D1-BA07-080036230602}"},
                                        New String() {"DMPart", "{D9B0BB85-3A6C-4086-A0BB-88A1AAD57A58}"},
                                        New String() {"DMSheetMetal", "{9CBF2809-FF80-4DBC-98F2-B82DABF3530F}"},
-                                       New String() {"DMAssembly", "{2C3C2A72-3A4A-471D-98B5-E3A8CFA4D7F7}"},
-                                       New String() {"Weldment", "{7313526A-276F-11D4-B64E-00C04F79B2BF}"}}
+                                       New String() {"DMAssembly", "{2C3C2A72-3A4A-471D-98B5-E3A8CFA4A2BF}"}}
                 _list.Add(New Environment(e(0), e(1)))
             Next
         End Sub
