@@ -214,11 +214,11 @@ Friend NotInheritable Class Preferences
         '-- get shortcuts
         With Tools.Item(ToolKey)
             Me.Text = MsgNLS.GetNLString("Preferences.PrefTitle", errNum, .ToolName)
-            LblPrefPath.Text = .Item(Tools.GlobalPreferencesPath)
+            LblPrefPath.Text = .ToolGlobalPrefsFile(Tools.GlobalPreferencesPath)
             ' An empty path string means no preferences file was found.
             prefsExits = LblPrefPath.Text <> ""
             ' An empty default path means the add-in default is missing from the registry.
-            defaultPrefsExits = .Item(Tools.DefaultGlobalPreferencesPath) <> ""
+            defaultPrefsExits = .ToolGlobalPrefsFile(Tools.DefaultGlobalPreferencesPath) <> ""
             '-- -------------------------------------------------------------------------------------------------------- --
             '-- check if global pref is allowed or if it just the add-in default that should be shown to the user       --
             '-- --------------------------------------------------------------------------------------------------------- --

@@ -123,11 +123,11 @@ Public Class ToolInfo
 
         GlobalListView.AllColumns.Clear()
         Dim col As BrightIdeasSoftware.OLVColumn
-        col = New BrightIdeasSoftware.OLVColumn(MyNLS.GetNLString("ToolsInfo.GlobalInfoName"), "Name")
+        col = New BrightIdeasSoftware.OLVColumn(MyNLS.GetNLString("ToolsInfo.GlobalInfoName", 0), "Name")
         col.CheckBoxes = False : col.MinimumWidth = 10 : col.Width = 90 : col.Sortable = False
         col.TextAlign = HorizontalAlignment.Right
         GlobalListView.AllColumns.Add(col)
-        col = New BrightIdeasSoftware.OLVColumn(MyNLS.GetNLString("ToolsInfo.GlobalInfoValue"), "Value")
+        col = New BrightIdeasSoftware.OLVColumn(MyNLS.GetNLString("ToolsInfo.GlobalInfoValue", 0), "Value")
         col.CheckBoxes = False : col.MinimumWidth = 10 : col.Width = 60 : col.Sortable = False
         col.TextAlign = HorizontalAlignment.Left
         GlobalListView.AllColumns.Add(col)
@@ -157,37 +157,37 @@ Public Class ToolInfo
         col.CheckBoxes = False : col.MinimumWidth = 10 : col.Width = 30
         col.TextAlign = HorizontalAlignment.Right
         DataListView.AllColumns.Add(col)
-        col = New BrightIdeasSoftware.OLVColumn(MyNLS.GetNLString("ToolsInfo.ToolName"), "ToolName")
+        col = New BrightIdeasSoftware.OLVColumn(MyNLS.GetNLString("ToolsInfo.ToolName", 0), "ToolName")
         col.CheckBoxes = False : col.MinimumWidth = 50 : col.Width = 110
         DataListView.AllColumns.Add(col)
-        col = New BrightIdeasSoftware.OLVColumn(MyNLS.GetNLString("ToolsInfo.ToolID"), "ToolIndex")
+        col = New BrightIdeasSoftware.OLVColumn(MyNLS.GetNLString("ToolsInfo.ToolID", 0), "ToolIndex")
         col.CheckBoxes = False : col.MinimumWidth = 20
         col.TextAlign = HorizontalAlignment.Right
         DataListView.AllColumns.Add(col)
-        col = New BrightIdeasSoftware.OLVColumn(MyNLS.GetNLString("ToolsInfo.ToolInternalName"), "ToolShortName")
+        col = New BrightIdeasSoftware.OLVColumn(MyNLS.GetNLString("ToolsInfo.ToolInternalName", 0), "ToolShortName")
         col.CheckBoxes = False : col.MinimumWidth = 80
         DataListView.AllColumns.Add(col)
-        col = New BrightIdeasSoftware.OLVColumn(MyNLS.GetNLString("ToolsInfo.ToolFile"), "AsmName")
+        col = New BrightIdeasSoftware.OLVColumn(MyNLS.GetNLString("ToolsInfo.ToolFile", 0), "AsmName")
         col.CheckBoxes = False : col.MinimumWidth = 50
         DataListView.AllColumns.Add(col)
-        col = New BrightIdeasSoftware.OLVColumn(MyNLS.GetNLString("ToolsInfo.ToolSEVersion"), "ToolSEVersion")
+        col = New BrightIdeasSoftware.OLVColumn(MyNLS.GetNLString("ToolsInfo.ToolSEVersion", 0), "ToolSEVersion")
         col.CheckBoxes = False : col.MinimumWidth = 50
         DataListView.AllColumns.Add(col)
         ' Enabled and ToolHasGlobalPrefs are shown as sub-item checkboxes. This needs the
         ' UseSubItemCheckBoxes setting above.
-        col = New BrightIdeasSoftware.OLVColumn(MyNLS.GetNLString("ToolsInfo.ToolEnabled"), "Enabled")
+        col = New BrightIdeasSoftware.OLVColumn(MyNLS.GetNLString("ToolsInfo.ToolEnabled", 0), "Enabled")
         col.CheckBoxes = True : col.MinimumWidth = 20 : col.Width = 40
         DataListView.AllColumns.Add(col)
-        col = New BrightIdeasSoftware.OLVColumn(MyNLS.GetNLString("ToolsInfo.ToolHasGlobalPrefs"), "ToolHasGlobalPrefs")
+        col = New BrightIdeasSoftware.OLVColumn(MyNLS.GetNLString("ToolsInfo.ToolHasGlobalPrefs", 0), "ToolHasGlobalPrefs")
         col.CheckBoxes = True : col.MinimumWidth = 20
         DataListView.AllColumns.Add(col)
-        col = New BrightIdeasSoftware.OLVColumn(MyNLS.GetNLString("ToolsInfo.ToolInterface"), "ToolInterfaceVersion")
+        col = New BrightIdeasSoftware.OLVColumn(MyNLS.GetNLString("ToolsInfo.ToolInterface", 0), "ToolInterfaceVersion")
         col.CheckBoxes = False : col.MinimumWidth = 10 : col.Width = 15
         DataListView.AllColumns.Add(col)
-        col = New BrightIdeasSoftware.OLVColumn(MyNLS.GetNLString("ToolsInfo.ToolLicense"), "LicenseStatus")
+        col = New BrightIdeasSoftware.OLVColumn(MyNLS.GetNLString("ToolsInfo.ToolLicense", 0), "LicenseStatus")
         col.CheckBoxes = False : col.MinimumWidth = 80
         DataListView.AllColumns.Add(col)
-        col = New BrightIdeasSoftware.OLVColumn(MyNLS.GetNLString("ToolsInfo.ToolVersion"), "AsmVersionNumber")
+        col = New BrightIdeasSoftware.OLVColumn(MyNLS.GetNLString("ToolsInfo.ToolVersion", 0), "AsmVersionNumber")
         col.CheckBoxes = False : col.MinimumWidth = 60
         DataListView.AllColumns.Add(col)
 
@@ -206,22 +206,22 @@ Public Class ToolInfo
         col = New BrightIdeasSoftware.OLVColumn("#", "ID")
         col.CheckBoxes = False : col.MinimumWidth = 10 : col.Width = 20
         DataListView.AllColumns.Add(col)
-        col = New BrightIdeasSoftware.OLVColumn(MyNLS.GetNLString("ToolsInfo.ToolCommandName"), "Command")
+        col = New BrightIdeasSoftware.OLVColumn(MyNLS.GetNLString("ToolsInfo.ToolCommandName", 0), "Command")
         col.CheckBoxes = False : col.MinimumWidth = 50
         DataListView.AllColumns.Add(col)
-        col = New BrightIdeasSoftware.OLVColumn(MyNLS.GetNLString("ToolsInfo.ToolCommandDesc"), "Description")
+        col = New BrightIdeasSoftware.OLVColumn(MyNLS.GetNLString("ToolsInfo.ToolCommandDesc", 0), "Description")
         col.CheckBoxes = False : col.MinimumWidth = 100 : col.Width = 110
         DataListView.AllColumns.Add(col)
-        col = New BrightIdeasSoftware.OLVColumn(MyNLS.GetNLString("ToolsInfo.ToolCommandStatusBar"), "Message")
+        col = New BrightIdeasSoftware.OLVColumn(MyNLS.GetNLString("ToolsInfo.ToolCommandStatusBar", 0), "Message")
         col.CheckBoxes = False : col.MinimumWidth = 200
         DataListView.AllColumns.Add(col)
-        col = New BrightIdeasSoftware.OLVColumn(MyNLS.GetNLString("ToolsInfo.ToolCommandGroup"), "Group")
+        col = New BrightIdeasSoftware.OLVColumn(MyNLS.GetNLString("ToolsInfo.ToolCommandGroup", 0), "Group")
         col.CheckBoxes = False : col.MinimumWidth = 80
         DataListView.AllColumns.Add(col)
-        col = New BrightIdeasSoftware.OLVColumn(MyNLS.GetNLString("ToolsInfo.ToolCommandIcon"), "Icon")
+        col = New BrightIdeasSoftware.OLVColumn(MyNLS.GetNLString("ToolsInfo.ToolCommandIcon", 0), "Icon")
         col.CheckBoxes = False : col.MinimumWidth = 40
         DataListView.AllColumns.Add(col)
-        col = New BrightIdeasSoftware.OLVColumn(MyNLS.GetNLString("ToolsInfo.ToolCommandStyle"), "Style") : col.Name = "ButtonStyle"
+        col = New BrightIdeasSoftware.OLVColumn(MyNLS.GetNLString("ToolsInfo.ToolCommandStyle", 0), "Style") : col.Name = "ButtonStyle"
         col.CheckBoxes = False : col.MinimumWidth = 15 : col.Width = 50
         ' Shows the numeric Style as text instead of the raw integer.
         col.AspectToStringConverter = AddressOf GetButtonStyleText
@@ -277,7 +277,7 @@ Public Class ToolInfo
                 .InfoForm1Table1 = GlobalListView.SaveState().ToHexString()
                 .InfoForm1Table2 = DataListView.SaveState().ToHexString()
                 ' Runs after the values are stored, and before SaveMyUserChanges writes them.
-                CorrectWindowPositions(Me, .InfoForm1Top, .InfoForm1Left, .InfoForm1Width, .InfoForm1Height)
+                WindowsForms.CorrectWindowPositions(Me, .InfoForm1Top, .InfoForm1Left, .InfoForm1Width, .InfoForm1Height)
             ElseIf FormType = 2 Then
                 .InfoForm2Top = Me.Top
                 .InfoForm2Left = Me.Left
@@ -285,7 +285,7 @@ Public Class ToolInfo
                 .InfoForm2Height = Me.Height
                 .InfoForm2Table1 = GlobalListView.SaveState().ToHexString()
                 .InfoForm2Table2 = DataListView.SaveState().ToHexString()
-                CorrectWindowPositions(Me, .InfoForm2Top, .InfoForm2Left, .InfoForm2Width, .InfoForm2Height)
+                WindowsForms.CorrectWindowPositions(Me, .InfoForm2Top, .InfoForm2Left, .InfoForm2Width, .InfoForm2Height)
             End If
         End With
         ' save private options
@@ -298,13 +298,13 @@ Public Class ToolInfo
             If FormType = 1 Then
                 ' Stored values go through CorrectWindowPositions before they are applied to the
                 ' form.
-                CorrectWindowPositions(Me, .InfoForm1Top, .InfoForm1Left, .InfoForm1Width, .InfoForm1Height)
+                WindowsForms.CorrectWindowPositions(Me, .InfoForm1Top, .InfoForm1Left, .InfoForm1Width, .InfoForm1Height)
                 Me.Top = .InfoForm1Top
                 Me.Left = .InfoForm1Left
                 Me.Width = .InfoForm1Width
                 Me.Height = .InfoForm1Height
             ElseIf FormType = 2 Then
-                CorrectWindowPositions(Me, .InfoForm2Top, .InfoForm2Left, .InfoForm2Width, .InfoForm2Height)
+                WindowsForms.CorrectWindowPositions(Me, .InfoForm2Top, .InfoForm2Left, .InfoForm2Width, .InfoForm2Height)
                 Me.Top = .InfoForm2Top
                 Me.Left = .InfoForm2Left
                 Me.Width = .InfoForm2Width

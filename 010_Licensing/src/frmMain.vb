@@ -95,7 +95,7 @@ Public Class frmMain
     End If
     With ProgOptions.PrivateConfig
       ' Form
-      CorrectWindowPositions(Me, .MainFormTop, .MainFormLeft, .MainFormWidth, .MainFormHeight)
+      WindowsForms.CorrectWindowPositions(Me, .MainFormTop, .MainFormLeft, .MainFormWidth, .MainFormHeight)
 
       Me.Top = .MainFormTop
       Me.Left = .MainFormLeft
@@ -522,7 +522,7 @@ Public Class frmMain
       ' The online version check runs only for a real setup version (major above 0). A result of
       ' "?" means no version information could be obtained.
       If Not MyTools.SetupVersion Is Nothing And MyTools.SetupVersion.Major > 0 Then
-        If NewVersionAvailable(Tools.SetupVersion, helpstring) Then
+        If InternetHelper.NewVersionAvailable(Tools.SetupVersion, helpstring) Then
           NewVersion = helpstring
           helpstring = MyNLS.GetNLString("MainForm.NewVersion", NLSErr, New String() {helpstring})
           labInstalledSEVersion.ForeColor = Color.Red
@@ -617,7 +617,7 @@ Public Class frmMain
       .MainFormHeight = Me.Height
       .MainFormWidth = Me.Width
 
-      CorrectWindowPositions(Me, .MainFormTop, .MainFormLeft, .MainFormWidth, .MainFormHeight)
+      WindowsForms.CorrectWindowPositions(Me, .MainFormTop, .MainFormLeft, .MainFormWidth, .MainFormHeight)
     End With
     ProgOptions.SaveMyUserChanges()
   End Sub
