@@ -285,6 +285,27 @@ Public Class DraftManagerTests
     End Sub
 
     <Fact>
+    Public Sub KeepsPositionAndColumnWidthsForTheUser()
+        Assert.True(InitTool())
+        Dim Frm As Form = StartCommand()
+        List(Frm).Columns(1).Width = 77
+        Frm.Left = 50
+        Frm.Top = 60
+
+        Frm.Close()
+        ' closing the form ends the command; the options file of the user holds the form state
+        Assert.Null(App.ActiveCommand)
+        Dim Stored As String = File.ReadAllText(System.Environment.GetFolderPath(System.Environment.SpecialFolder.ApplicationData) & "\VALRETIA\VALRETIA_Tools\DftMgr.xml")
+        Assert.Contains("<int>77</int>", Stored)
+        Assert.Contains("<FormLeft>50</FormLeft>", Stored)
+
+        Frm = StartCommand()
+        Assert.Equal(77, List(Frm).Columns(1).Width)
+        Assert.Equal(50, Frm.Left)
+        Assert.Equal(60, Frm.Top)
+    End Sub
+
+    <Fact>
     Public Sub WithoutATeamcenterLoginTheCommandIsDisabledAndListsNothing()
         File.WriteAllText(Path.Combine(Store, "Login.txt"), "")
         Assert.True(InitTool())
