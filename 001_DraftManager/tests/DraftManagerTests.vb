@@ -161,6 +161,15 @@ Public Class DraftManagerTests
         Assert.Equal({0}, Tool.GetEnvironmentCommands("{D9B0BB85-3A6C-4086-A0BB-88A1AAD57A58}"))
         Assert.Null(Tool.GetEnvironmentCommands("{08244193-B78D-11D2-9216-00C04F79BE98}"))
         Assert.Equal(1, Tool.GetUpdatedUICommand(0))
+
+        ' the floating form hides while Solid Edge is minimised
+        Dim Frm As Form = StartCommand()
+        App.WindowState = 1
+        Tool.GetUpdatedUICommand(0)
+        Assert.False(Frm.Visible)
+        App.WindowState = 0
+        Tool.GetUpdatedUICommand(0)
+        Assert.True(Frm.Visible)
     End Sub
 
     <Fact>
