@@ -70,13 +70,8 @@ End Namespace
 Namespace SolidEdgeConstants_VALRETIA
     ''' <summary>The same values as SolidEdgeFramework_VALRETIA.DocumentTypeConstants.</summary>
     Public Enum DocumentTypeConstants
-        igUnknownDocument = 0
-        igPartDocument = 1
         igDraftDocument = 2
         igAssemblyDocument = 3
-        igSheetMetalDocument = 4
-        igWeldmentDocument = 6
-        igWeldmentAssemblyDocument = 7
     End Enum
 End Namespace
 
@@ -90,12 +85,6 @@ Namespace SolidEdgeAssembly_VALRETIA
     Partial Public Class Occurrences
         Implements IEnumerable
         Private _list As New List(Of Occurrence)
-
-        Public ReadOnly Property Count As Integer
-            Get
-                Return _list.Count
-            End Get
-        End Property
 
         ''' <summary>Places the document (a part, or an assembly as subassembly) into the assembly.</summary>
         Public Function Add(ByVal Document As SolidEdgeFramework_VALRETIA.SolidEdgeDocument) As Occurrence
@@ -138,12 +127,6 @@ Namespace SolidEdgeAssembly_VALRETIA
                 _list.Add(New SubOccurrence(occ))
             Next
         End Sub
-
-        Public ReadOnly Property Count As Integer
-            Get
-                Return _list.Count
-            End Get
-        End Property
 
         Public Function GetEnumerator() As IEnumerator Implements IEnumerable.GetEnumerator
             Return _list.GetEnumerator()

@@ -18,7 +18,6 @@ Namespace SolidEdgeFramework_VALRETIA
 
     Public Enum DocumentDownloadLevel
         DownLoad_Default = 0
-        DownLoad_All = 1
     End Enum
 
     Public Class SolidEdgeTCE
