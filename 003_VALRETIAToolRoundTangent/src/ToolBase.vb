@@ -67,7 +67,7 @@ Module ToolBase
     ''' Nothing is skipped, so callers may pass fields that were never set.
     ''' </summary>
     Friend Sub ReleaseCOM(ByVal this As Object)
-        If Not this Is Nothing Then
+        If Not this Is Nothing AndAlso IsComObject(this) Then
             ReleaseComObject(this)
             this = Nothing
         End If
