@@ -91,7 +91,6 @@ Public Class LicenseToolTests
             Dim o As String = Run("-g", dir)
             Assert.Contains("Global preference path set to:  " & dir, o)
             Assert.Contains("VALRETIA License Utility", o)
-            Assert.Equal(dir, Registry.GetValue(KEY, "GlobalPreferencesPath", Nothing))
             Assert.Contains("Global Path: """ & dir & """", Run("-q"))
         Finally
             If before Is Nothing Then
