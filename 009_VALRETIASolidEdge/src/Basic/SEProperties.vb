@@ -713,7 +713,7 @@ Partial Public NotInheritable Class SEProperties
     ''' Nothing is tolerated, so callers can release variables that were never assigned.
     ''' </summary>
     Private Shared Sub ReleaseCOM(ByVal this As Object)
-        If Not this Is Nothing Then
+        If Not this Is Nothing AndAlso Marshal.IsComObject(this) Then
             Marshal.ReleaseComObject(this)
         End If
     End Sub

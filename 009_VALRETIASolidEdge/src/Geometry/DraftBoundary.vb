@@ -495,7 +495,7 @@ Public Module DraftBoundary
 
 #Region "GeneralMethods"
     Private Sub ReleaseCOM(ByVal this As Object)
-        If Not this Is Nothing Then
+        If Not this Is Nothing AndAlso Marshal.IsComObject(this) Then
             ' After this call the object must not be used again by anyone holding the same
             ' reference.
             Marshal.ReleaseComObject(this)

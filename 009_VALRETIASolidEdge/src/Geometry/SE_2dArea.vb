@@ -635,7 +635,7 @@ Public Class SE_2dArea
 
 
     Private Shared Sub ReleaseCOM(ByVal [this] As Object)
-        If [this] IsNot Nothing Then System.Runtime.InteropServices.Marshal.ReleaseComObject([this])
+        If [this] IsNot Nothing AndAlso System.Runtime.InteropServices.Marshal.IsComObject([this]) Then System.Runtime.InteropServices.Marshal.ReleaseComObject([this])
     End Sub
 
 

@@ -129,7 +129,7 @@ Namespace Model
         ''' AttrType is written only when the attribute is found. Otherwise the caller's value stays
         ''' as it was, so read it only after a True result.
         ''' </summary>
-        Public Function IsAttributePresent(ByVal SEObjekt As Object, ByVal AttrName As String, ByRef AttrType As Integer) As Boolean
+        Public Function IsAttributePresent(ByVal SEObjekt As Object, ByVal AttrName As String, Optional ByRef AttrType As Integer = 0) As Boolean
             ' --------------------------------------------------------------------
             Dim result As Boolean = False
             Dim myAttributeSets As SolidEdgeFramework_VALRETIA.AttributeSets = Nothing
@@ -359,7 +359,7 @@ Namespace Model
         ''' </summary>
         Private Shared Sub ReleaseCOM(ByVal comObject As Object)
             ' --------------------------------------------------------------------
-            If comObject IsNot Nothing Then
+            If comObject IsNot Nothing AndAlso System.Runtime.InteropServices.Marshal.IsComObject(comObject) Then
                 System.Runtime.InteropServices.Marshal.ReleaseComObject(comObject)
             End If
         End Sub

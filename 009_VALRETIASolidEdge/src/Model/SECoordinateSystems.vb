@@ -352,7 +352,7 @@ Public NotInheritable Class SECoordinateSystems
   ''' Nothing is skipped. After release the runtime wrapper must not be used again.
   ''' </summary>
   Private Shared Sub ReleaseCOM(ByVal comObject As Object)
-    If comObject IsNot Nothing Then
+    If comObject IsNot Nothing AndAlso Marshal.IsComObject(comObject) Then
       Marshal.ReleaseComObject(comObject)
     End If
   End Sub

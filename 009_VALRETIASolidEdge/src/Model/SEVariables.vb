@@ -249,7 +249,7 @@ Public NotInheritable Class SEVariables
     ''' Skips Nothing, because Marshal.ReleaseComObject throws on a null reference.
     ''' </summary>
     Private Shared Sub ReleaseCOM(ByVal this As Object)
-        If this IsNot Nothing Then
+        If this IsNot Nothing AndAlso System.Runtime.InteropServices.Marshal.IsComObject(this) Then
             System.Runtime.InteropServices.Marshal.ReleaseComObject(this)
         End If
     End Sub
