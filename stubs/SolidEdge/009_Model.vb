@@ -13,7 +13,7 @@ Namespace SolidEdgeGeometry_VALRETIA
     End Enum
 
     ''' <summary>A curve or surface of the geometry: its kind, a point (centre or origin) and a direction.</summary>
-    Public Class Geometry
+    Public Class GeometryObject
         Public Sub New(ByVal Type As GNTTypePropertyConstants, ByVal Point As Double(), ByVal Direction As Double(), Optional ByVal Radius As Double = 0)
             Me.Type = Type
             Me.Point = Point
@@ -28,7 +28,7 @@ Namespace SolidEdgeGeometry_VALRETIA
     End Class
 
     Public Class Circle
-        Inherits Geometry
+        Inherits GeometryObject
 
         Public Sub New(ByVal Center As Double(), ByVal Axis As Double(), ByVal Radius As Double)
             MyBase.New(GNTTypePropertyConstants.igCircleType, Center, Axis, Radius)
@@ -60,7 +60,7 @@ Namespace SolidEdgeGeometry_VALRETIA
 
         ''' <summary>Points (x,y,z each) at NumParams (u,v) pairs.</summary>
         Public Sub GetPointAtParam(ByVal NumParams As Integer, ByRef Params As Array, ByRef Points As Array)
-            Dim o As Double() = CType(Geometry, Geometry).Point
+            Dim o As Double() = CType(Geometry, GeometryObject).Point
             Dim pts(NumParams * 3 - 1) As Double
             For n As Integer = 0 To NumParams - 1
                 Dim u As Double = CDbl(Params.GetValue(2 * n)), v As Double = CDbl(Params.GetValue(2 * n + 1))
@@ -76,7 +76,7 @@ Namespace SolidEdgeGeometry_VALRETIA
     Public Class Edge
         Private _faces As Face()
 
-        Public Sub New(ByVal Geometry As Geometry, ParamArray Faces As Face())
+        Public Sub New(ByVal Geometry As GeometryObject, ParamArray Faces As Face())
             Me.Geometry = Geometry
             _faces = Faces
         End Sub
@@ -85,7 +85,7 @@ Namespace SolidEdgeGeometry_VALRETIA
 
         Public ReadOnly Property Type As GNTTypePropertyConstants
             Get
-                Return CType(Geometry, Geometry).Type
+                Return CType(Geometry, GeometryObject).Type
             End Get
         End Property
 
@@ -129,12 +129,12 @@ Namespace SolidEdgePart_VALRETIA
             Dim z As Double() = {XAxis(1) * YAxis(2) - XAxis(2) * YAxis(1), XAxis(2) * YAxis(0) - XAxis(0) * YAxis(2), XAxis(0) * YAxis(1) - XAxis(1) * YAxis(0)}
             Dim dirs As Double()() = {XAxis, YAxis, z}
             For i As Integer = 0 To 2
-                _axes(i) = New SolidEdgeGeometry_VALRETIA.Edge(New SolidEdgeGeometry_VALRETIA.Geometry(SolidEdgeGeometry_VALRETIA.GNTTypePropertyConstants.igLineType, Origin, dirs(i)))
+                _axes(i) = New SolidEdgeGeometry_VALRETIA.Edge(New SolidEdgeGeometry_VALRETIA.GeometryObject(SolidEdgeGeometry_VALRETIA.GNTTypePropertyConstants.igLineType, Origin, dirs(i)))
             Next
             ' XY has the normal Z, YZ the normal X, ZX the normal Y.
-            _planes(0) = New SolidEdgeGeometry_VALRETIA.Face(New SolidEdgeGeometry_VALRETIA.Geometry(SolidEdgeGeometry_VALRETIA.GNTTypePropertyConstants.igPlaneType, Origin, z), XAxis, YAxis)
-            _planes(1) = New SolidEdgeGeometry_VALRETIA.Face(New SolidEdgeGeometry_VALRETIA.Geometry(SolidEdgeGeometry_VALRETIA.GNTTypePropertyConstants.igPlaneType, Origin, XAxis), YAxis, z)
-            _planes(2) = New SolidEdgeGeometry_VALRETIA.Face(New SolidEdgeGeometry_VALRETIA.Geometry(SolidEdgeGeometry_VALRETIA.GNTTypePropertyConstants.igPlaneType, Origin, YAxis), z, XAxis)
+            _planes(0) = New SolidEdgeGeometry_VALRETIA.Face(New SolidEdgeGeometry_VALRETIA.GeometryObject(SolidEdgeGeometry_VALRETIA.GNTTypePropertyConstants.igPlaneType, Origin, z), XAxis, YAxis)
+            _planes(1) = New SolidEdgeGeometry_VALRETIA.Face(New SolidEdgeGeometry_VALRETIA.GeometryObject(SolidEdgeGeometry_VALRETIA.GNTTypePropertyConstants.igPlaneType, Origin, XAxis), YAxis, z)
+            _planes(2) = New SolidEdgeGeometry_VALRETIA.Face(New SolidEdgeGeometry_VALRETIA.GeometryObject(SolidEdgeGeometry_VALRETIA.GNTTypePropertyConstants.igPlaneType, Origin, YAxis), z, XAxis)
         End Sub
 
         Public Property Name As String
@@ -161,7 +161,7 @@ Namespace SolidEdgePart_VALRETIA
                                       ByVal AxisMode As CoordinateSystemFeatureConstants, ByVal AxisGeometry As Object, ByVal AxisProperty As FeaturePropertyConstants,
                                       ByVal KeyPointObject As Object, ByVal KeyPointType As SolidEdgeFramework_VALRETIA.KeyPointType,
                                       ByVal X As Double, ByVal Y As Double, ByVal Z As Double) As CoordinateSystem
-            Dim g As SolidEdgeGeometry_VALRETIA.Geometry = CType(CType(KeyPointObject, SolidEdgeGeometry_VALRETIA.Edge).Geometry, SolidEdgeGeometry_VALRETIA.Geometry)
+            Dim g As SolidEdgeGeometry_VALRETIA.GeometryObject = CType(CType(KeyPointObject, SolidEdgeGeometry_VALRETIA.Edge).Geometry, SolidEdgeGeometry_VALRETIA.GeometryObject)
             Dim zAxis As Double() = g.Direction
             Dim xAxis As Double() = If(Math.Abs(zAxis(2)) < 0.999, New Double() {-zAxis(1), zAxis(0), 0}, New Double() {1, 0, 0})
             Dim n As Double = Math.Sqrt(xAxis(0) ^ 2 + xAxis(1) ^ 2 + xAxis(2) ^ 2)
