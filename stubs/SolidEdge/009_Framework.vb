@@ -54,7 +54,6 @@ Namespace SolidEdgeFramework_VALRETIA
 
     ''' <summary>One property set: its properties by name (a missing name raises, as Solid Edge does) or by id.</summary>
     Public Class Properties
-        Implements IEnumerable
         Private _list As New List(Of [Property])
 
         Public Sub New(ByVal Name As String)
@@ -62,8 +61,6 @@ Namespace SolidEdgeFramework_VALRETIA
         End Sub
 
         Public ReadOnly Property Name As String
-        ''' <summary>How often Save was called.</summary>
-        Public ReadOnly Property SaveCount As Integer
 
         Public ReadOnly Property Count As Integer
             Get
@@ -106,22 +103,17 @@ Namespace SolidEdgeFramework_VALRETIA
             Return p
         End Function
 
+        ''' <summary>The stand-in keeps its values in memory; there is nothing to write.</summary>
         Public Sub Save()
-            _SaveCount += 1
         End Sub
 
         Friend Sub Remove(ByVal p As [Property])
             _list.Remove(p)
         End Sub
-
-        Public Function GetEnumerator() As IEnumerator Implements IEnumerable.GetEnumerator
-            Return _list.ToList().GetEnumerator()
-        End Function
     End Class
 
     ''' <summary>The property sets of a document, by name or 1-based index, filled with Solid Edge's built-in properties.</summary>
     Public Class PropertySets
-        Implements IEnumerable
         Private _list As New List(Of Properties)
 
         Public Sub New()
@@ -154,10 +146,6 @@ Namespace SolidEdgeFramework_VALRETIA
         Public Function Item(ByVal Index As Object) As Properties
             If TypeOf Index Is String Then Return _list.First(Function(s) s.Name = CStr(Index))
             Return _list(CInt(Index) - 1)
-        End Function
-
-        Public Function GetEnumerator() As IEnumerator Implements IEnumerable.GetEnumerator
-            Return _list.GetEnumerator()
         End Function
     End Class
 
@@ -233,7 +221,6 @@ Namespace SolidEdgeFramework_VALRETIA
             _owner = Owner
             Me.Name = Name
             Me.Formula = Formula
-            Me.UnitsType = UnitType
             Dim v As Double
             Double.TryParse(Formula, Globalization.NumberStyles.Float, Globalization.CultureInfo.InvariantCulture, v)
             Value = v
@@ -242,7 +229,6 @@ Namespace SolidEdgeFramework_VALRETIA
         Public ReadOnly Property Type As SolidEdgeConstants_VALRETIA.ObjectType = SolidEdgeConstants_VALRETIA.ObjectType.igGlobalVariableObject
         Public Property Name As String
         Public Property Formula As String
-        Public ReadOnly Property UnitsType As Integer
         Public Property Value As Double
         Public Property ExposeName As String = ""
         Public Property Expose As Integer = SolidEdgeFramework_VALRETIA.Expose.igExposeNoExposed
@@ -337,7 +323,6 @@ Namespace SolidEdgeFramework_VALRETIA
     Partial Public Class SolidEdgeDocument
         Private _properties As PropertySets
         Private _variables As Variables
-        Private _attributeSets As New AttributeSets
 
         Public ReadOnly Property Properties As PropertySets
             Get
@@ -352,16 +337,6 @@ Namespace SolidEdgeFramework_VALRETIA
                 Return _variables
             End Get
         End Property
-
-        Public ReadOnly Property AttributeSets As AttributeSets
-            Get
-                Return _attributeSets
-            End Get
-        End Property
-
-        Public Function IsAttributeSetPresent(ByVal Name As String) As Boolean
-            Return _attributeSets.Contains(Name)
-        End Function
     End Class
 
 End Namespace

@@ -183,7 +183,6 @@ End Namespace
 Namespace SolidEdgeAssembly_VALRETIA
 
     Public Class Occurrence
-        Public Property Name As String = ""
         Public Property Subassembly As Boolean
         Public Property OccurrenceDocument As Object
         ''' <summary>Set True to activate the occurrence (load its geometry).</summary>
