@@ -102,6 +102,8 @@ Public Class DialogCloser
     Private WithEvents _timer As New System.Windows.Forms.Timer With {.Interval = 50}
     Private _report As Action(Of String)
     Public ReadOnly Property Shown As New List(Of String)
+    ''' <summary>Called with each dialog before it is closed, e.g. to read what it shows.</summary>
+    Public Property Inspect As Action(Of System.Windows.Forms.Form)
 
     Public Sub New(Optional ByVal Report As Action(Of String) = Nothing)
         _report = Report
@@ -111,6 +113,7 @@ Public Class DialogCloser
     Private Sub Tick() Handles _timer.Tick
         For Each f As System.Windows.Forms.Form In System.Windows.Forms.Application.OpenForms
             If f.Modal Then
+                If Inspect IsNot Nothing Then Inspect.Invoke(f)
                 Dim fi As FieldInfo = f.GetType().GetField("msgbox_text", BindingFlags.NonPublic Or BindingFlags.Instance)
                 Dim text As String = f.Text & ": " & If(fi IsNot Nothing, CStr(fi.GetValue(f)), f.GetType().Name)
                 Shown.Add(text)
