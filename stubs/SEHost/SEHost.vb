@@ -17,7 +17,7 @@ Public Module SEHost
             Try
                 asm = Assembly.LoadFrom(dll)
                 For Each t As Type In asm.GetExportedTypes()
-                    Dim p As ProgIdAttribute = CType(Attribute.GetCustomAttribute(t, GetType(ProgIdAttribute)), ProgIdAttribute)
+                    Dim p As ProgIdAttribute = CType(System.Attribute.GetCustomAttribute(t, GetType(ProgIdAttribute)), ProgIdAttribute)
                     If (p IsNot Nothing AndAlso p.Value = ProgId) OrElse t.FullName = ProgId Then Return Activator.CreateInstance(t)
                 Next
             Catch ex As BadImageFormatException
