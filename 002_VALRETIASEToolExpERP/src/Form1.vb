@@ -84,6 +84,16 @@ Partial Public Class Form1
 
     End Sub
 
+    ''' <summary>
+    ''' Shown again after OK or Cancel: the active document may have changed, so its data is read again.
+    ''' </summary>
+    Private Sub Form1_VisibleChanged(ByVal sender As Object, ByVal e As System.EventArgs)
+        If Me.Visible And Not _FormDataLoaded Then
+            Call FillFormInfo()
+            _FormDataLoaded = True
+        End If
+    End Sub
+
     Private Sub Mouse_MouseClick(ByVal sButton As Short, _
             ByVal sShift As Short, ByVal dX As Double, ByVal dY As Double, _
             ByVal dZ As Double, ByVal pWindowDispatch As Object, _

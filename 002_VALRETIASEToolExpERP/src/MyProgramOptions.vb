@@ -348,9 +348,9 @@ Public Class TransferOptions
     'Definitions for IML-tab
     '*************************
     <Category("Transfer"), Description("Use this field for a unique Identifier")> _
-                Public Property IdentifierSource As New SourceFieldSE Implements ITransferOptions.IdentifierSource
+                Public Property IdentifierSource As ITransferOptions.SourceField = New SourceFieldSE Implements ITransferOptions.IdentifierSource
     <Description("Use this field for Revision information"), Category("Transfer")> _
-                Public Property RevisionSource As New SourceFieldSE Implements ITransferOptions.RevisionSource
+                Public Property RevisionSource As ITransferOptions.SourceField = New SourceFieldSE Implements ITransferOptions.RevisionSource
     <Category("Transfer")> _
     Public Property ElementFields() As New List(Of ITransferOptions.TransferField) Implements ITransferOptions.ElementFields
     <Category("Transfer")> _

@@ -1,5 +1,4 @@
 Imports VALRETIA.Framework.Interfaces
-Imports VALRETIA.Framework.Interfaces.ITransferOutputOptions
 
 ''' <summary>
 ''' Preset output options behind ITransferOutputOptions. A new instance carries the values set in
@@ -69,12 +68,12 @@ Imports VALRETIA.Framework.Interfaces.ITransferOutputOptions
 
         TargetPath = "c:\temp\ERP"
         SkipElementsWithBOMExclude = False
-        OutputGeneralMode = eOutputMode.ModelNodeAndBOMinSeparateFiles ' 2
+        OutputGeneralMode = ITransferOutputOptions.eOutputMode.ModelNodeAndBOMinSeparateFiles ' 2
         OutputEncoding = "UTF-8"
-        OutputNodesMode = eOutputNodeMode.OneTextfilePerNodeInSubdirectories
+        OutputNodesMode = ITransferOutputOptions.eOutputNodeMode.OneTextfilePerNodeInSubdirectories
         '1
 
-        OutputBomMode = eOutputBomMode.BomSeparateTextFiles
+        OutputBomMode = ITransferOutputOptions.eOutputBomMode.BomSeparateTextFiles
         '1
 
         NodeSectionName = ""

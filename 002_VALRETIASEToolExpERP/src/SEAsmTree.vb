@@ -535,7 +535,7 @@ Friend Class SEAsmTree
     Private Sub ReleaseCOM(ByVal [this] As Object)
         ' Nothing is accepted so callers can release unconditionally.
         If [this] IsNot Nothing Then
-            System.Runtime.InteropServices.Marshal.ReleaseComObject([this])
+            If System.Runtime.InteropServices.Marshal.IsComObject([this]) Then System.Runtime.InteropServices.Marshal.ReleaseComObject([this])
         End If
     End Sub
 

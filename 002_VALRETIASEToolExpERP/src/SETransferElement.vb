@@ -78,7 +78,7 @@ Public Class SETransferElement
   ''' </summary>
   Friend Function GetLocalString(ByVal MessageKey As String, ByVal MessageDefault As String, ByVal P1 As String, ByVal p2 As String)
     If Local IsNot Nothing Then
-      Return Local.GetNLString(MessageKey, ,  _
+      Return Local.GetNLString(MessageKey, 0, _
                                P1, p2)
     End If
     Dim Text As String
@@ -419,9 +419,8 @@ Public Class SETransferElement
         Case "string"
           If Not _UniqueValueList.ContainsKey(value) Then _UniqueValueList.Add(value, value)
         Case "double"
-          ' Text that does not parse with the current culture is skipped rather than counted as
-          ' zero.
-          If (Double.TryParse(value, myDoubleValue)) Then
+          ' Text that does not parse with FormatProvider is skipped rather than counted as zero.
+          If (Double.TryParse(value, NumberStyles.Float, FormatProvider, myDoubleValue)) Then
             _Sum += myDoubleValue
           End If
         Case "bool"
@@ -450,6 +449,8 @@ Public Class SETransferElement
     End Sub
 
     Friend Property Delimiter As String
+    Friend Property NumberFormat As String = ""
+    Friend Property FormatProvider As CultureInfo = CultureInfo.InvariantCulture
 
     Friend Property ValueType As String
       Get
@@ -493,7 +494,7 @@ Public Class SETransferElement
             Return myResult
           Case "double"
             If _Sum.HasValue Then
-              Return _Sum.ToString
+              Return _Sum.Value.ToString(NumberFormat, FormatProvider)
             Else
               Return _DoubleDefault
             End If
@@ -553,6 +554,8 @@ Public Class SETransferElement
     Dim MyFieldData As New TransferFieldDataEx
 
     MyFieldData.DefaultValue = Field.SourceDefault
+    MyFieldData.NumberFormat = Field.TargetFormat
+    MyFieldData.FormatProvider = FormatProvider
 
     ' Every occurrence in AllChildren with a matching ID is added. Duplicate lines therefore sum
     ' their quantities, for example 2 and 3 give "5".

@@ -169,7 +169,7 @@ Module ToolBase
         If Not this Is Nothing Then
             ' Drops the wrapper's reference count by one; the caller must not use the object
             ' afterwards.
-            Marshal.ReleaseComObject(this)
+            If Marshal.IsComObject(this) Then Marshal.ReleaseComObject(this)
             this = Nothing
         End If
     End Sub

@@ -92,7 +92,7 @@ Friend Class ToolComand_ExportERP
                         MsgBox(MyNls.GetNLString("Output.TransferOK", rc, TP.TopElement.ID, TP.ElementList.Count.ToString, TP.UniqueAsmElementList.Count.ToString))
                     End If
                 Else
-                    MsgBox(MyNls.GetNLString("Output.TransferError", rc, TP.ErrText))
+                    MsgBox(MyNls.GetNLString("Output.TransferError", rc, TH.ErrorText))
                 End If
             Else
                 MsgBox(MyNls.GetNLString("Output.ParserUndefinedTopElement", rc, TP.ErrText))

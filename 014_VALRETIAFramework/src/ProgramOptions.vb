@@ -93,7 +93,7 @@ Namespace VALRETIA.Framework.Config
             GlobalError = ""
             Try
                 If File.Exists(GlobalFileName) Then
-                    ReadInto(XDocument.Load(GlobalFileName), _GlobalOptions)
+                    ReadInto(XDocument.Load(GlobalFileName, LoadOptions.PreserveWhitespace), _GlobalOptions)
                 ElseIf CreateNew Then
                     WriteFile(GlobalFileName, _GlobalOptions)
                 Else
@@ -139,11 +139,11 @@ Namespace VALRETIA.Framework.Config
                 Using Key As RegistryKey = Registry.CurrentUser.OpenSubKey(PrivatePath)
                     Dim Text As String = If(Key Is Nothing, Nothing, CStr(Key.GetValue(_Name)))
                     If String.IsNullOrEmpty(Text) Then Return False
-                    ReadInto(XDocument.Parse(Text), _PrivateOptions)
+                    ReadInto(XDocument.Parse(Text, LoadOptions.PreserveWhitespace), _PrivateOptions)
                 End Using
             Else
                 If Not File.Exists(PrivateFileName) Then Return False
-                ReadInto(XDocument.Load(PrivateFileName), _PrivateOptions)
+                ReadInto(XDocument.Load(PrivateFileName, LoadOptions.PreserveWhitespace), _PrivateOptions)
             End If
             Return True
         End Function
@@ -169,46 +169,60 @@ Namespace VALRETIA.Framework.Config
         Private Function ToXml(ByVal Options As List(Of Object)) As XDocument
             Dim Root As New XElement("ProgramOptions", New XAttribute("Name", _Name))
             For Each Opt As Object In Options
-                Dim OptElement As New XElement(Opt.GetType().Name)
-                For Each Prop As PropertyInfo In StoredProperties(Opt.GetType())
-                    Dim Value As Object = Prop.GetValue(Opt, Nothing)
-                    If Value Is Nothing Then Continue For
-                    If IsSimple(Prop.PropertyType) Then
-                        OptElement.Add(New XElement(Prop.Name, ComponentModel.TypeDescriptor.GetConverter(Prop.PropertyType).ConvertToInvariantString(Value)))
-                    Else
-                        Dim Writer As New StringWriter()
-                        Dim NoNamespaces As New XmlSerializerNamespaces()
-                        NoNamespaces.Add("", "")
-                        Call New XmlSerializer(Value.GetType()).Serialize(Writer, Value, NoNamespaces)
-                        OptElement.Add(New XElement(Prop.Name, XElement.Parse(Writer.ToString())))
-                    End If
-                Next
-                Root.Add(OptElement)
+                Root.Add(ToElement(Opt.GetType().Name, Opt))
             Next
             Return New XDocument(Root)
+        End Function
+
+        ''' <summary>A simple value as text, a list as one child per item, an object as one child per property.</summary>
+        Private Shared Function ToElement(ByVal Name As String, ByVal Value As Object) As XElement
+            Dim Element As New XElement(Name)
+            If IsSimple(Value.GetType()) Then
+                Element.Value = ComponentModel.TypeDescriptor.GetConverter(Value.GetType()).ConvertToInvariantString(Value)
+            ElseIf TypeOf Value Is IList Then
+                For Each Item As Object In CType(Value, IList)
+                    If Item IsNot Nothing Then Element.Add(ToElement(Item.GetType().Name, Item))
+                Next
+            Else
+                For Each Prop As PropertyInfo In StoredProperties(Value.GetType())
+                    Dim PropValue As Object = Prop.GetValue(Value, Nothing)
+                    If PropValue IsNot Nothing Then Element.Add(ToElement(Prop.Name, PropValue))
+                Next
+            End If
+            Return Element
         End Function
 
         ''' <summary>Sets the stored values into the objects; a value not stored keeps the object's own.</summary>
         Private Sub ReadInto(ByVal Doc As XDocument, ByVal Options As List(Of Object))
             For Each Opt As Object In Options
                 Dim OptElement As XElement = Doc.Root.Element(Opt.GetType().Name)
-                If OptElement Is Nothing Then Continue For
-                For Each Prop As PropertyInfo In StoredProperties(Opt.GetType())
-                    Dim ValueElement As XElement = OptElement.Element(Prop.Name)
-                    If ValueElement Is Nothing Then Continue For
-                    If IsSimple(Prop.PropertyType) Then
-                        Prop.SetValue(Opt, ComponentModel.TypeDescriptor.GetConverter(Prop.PropertyType).ConvertFromInvariantString(ValueElement.Value), Nothing)
-                    ElseIf ValueElement.HasElements Then
-                        ' The stored type is the one the object holds now (e.g. a subclass of the declared type).
-                        Dim Current As Object = Prop.GetValue(Opt, Nothing)
-                        Dim ValueType As Type = If(Current Is Nothing, Prop.PropertyType, Current.GetType())
-                        Using Reader As Xml.XmlReader = ValueElement.Elements().First().CreateReader()
-                            Prop.SetValue(Opt, New XmlSerializer(ValueType).Deserialize(Reader), Nothing)
-                        End Using
-                    End If
-                Next
+                If OptElement IsNot Nothing Then FromElement(OptElement, Opt.GetType(), Opt)
             Next
         End Sub
+
+        ''' <summary>Reads a value of the given type; an object is filled into Current when there is one.</summary>
+        Private Shared Function FromElement(ByVal Element As XElement, ByVal ValueType As Type, ByVal Current As Object) As Object
+            If IsSimple(ValueType) Then
+                Return ComponentModel.TypeDescriptor.GetConverter(ValueType).ConvertFromInvariantString(Element.Value)
+            End If
+            If GetType(IList).IsAssignableFrom(ValueType) Then
+                Dim List As IList = CType(Activator.CreateInstance(ValueType), IList)
+                Dim ItemType As Type = ValueType.GetGenericArguments().First()
+                For Each ItemElement As XElement In Element.Elements()
+                    List.Add(FromElement(ItemElement, ItemType, Nothing))
+                Next
+                Return List
+            End If
+            Dim Value As Object = If(Current, Activator.CreateInstance(ValueType))
+            For Each Prop As PropertyInfo In StoredProperties(Value.GetType())
+                Dim PropElement As XElement = Element.Element(Prop.Name)
+                If PropElement IsNot Nothing Then
+                    Dim PropValue As Object = If(IsSimple(Prop.PropertyType), Nothing, Prop.GetValue(Value, Nothing))
+                    Prop.SetValue(Value, FromElement(PropElement, Prop.PropertyType, PropValue), Nothing)
+                End If
+            Next
+            Return Value
+        End Function
 
         Private Shared Function StoredProperties(ByVal OptType As Type) As IEnumerable(Of PropertyInfo)
             Return OptType.GetProperties(BindingFlags.Public Or BindingFlags.Instance).Where(
