@@ -19,7 +19,7 @@ Imports Xunit
 Public Class ExpERPTests
     Implements IDisposable
 
-    Private Const ASSEMBLY_ENV As String = "{26618396-09d6-11d1-ba07-080036230602}"
+    Private Const PART_ENV As String = "{26618396-09d6-11d1-ba07-080036230602}"
     Private ReadOnly _Dir As String = Path.Combine(Path.GetTempPath(), "ExpERPTests_" & Guid.NewGuid().ToString("N"))
     Private ReadOnly _Global As String = Path.Combine(_Dir, "Global")
     Private ReadOnly _Target As String = Path.Combine(_Dir, "ERP")
@@ -143,7 +143,7 @@ Public Class ExpERPTests
         Assert.Equal(5, _Tool.GetCommandStyle(0))
         Assert.StartsWith("Writes the item and BOM files", _Tool.GetCommandStatusBar(0))
         Assert.Equal(1, _Tool.GetHelpContext(0))
-        Assert.Equal({0}, _Tool.GetEnvironmentCommands(ASSEMBLY_ENV))
+        Assert.Equal({0}, _Tool.GetEnvironmentCommands(PART_ENV))
         Assert.Equal({0}, _Tool.GetEnvironmentCommands("{08244193-b78d-11d2-9216-00c04f79be98}"))
         Assert.Null(_Tool.GetEnvironmentCommands("{26618394-09d6-11d1-ba07-080036230602}"))
         Assert.Empty(_Boxes)
