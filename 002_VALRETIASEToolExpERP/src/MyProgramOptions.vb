@@ -347,9 +347,9 @@ Public Class TransferOptions
 
     'Definitions for IML-tab
     '*************************
-    <Category("Transfer"), Description("Use this field for a unique Identifier")> _
+    <Category("Transfer"), Description("Use this field for a unique Identifier"), TypeConverter(GetType(SourceFieldConverter))> _
                 Public Property IdentifierSource As ITransferOptions.SourceField = New SourceFieldSE Implements ITransferOptions.IdentifierSource
-    <Description("Use this field for Revision information"), Category("Transfer")> _
+    <Description("Use this field for Revision information"), Category("Transfer"), TypeConverter(GetType(SourceFieldConverter))> _
                 Public Property RevisionSource As ITransferOptions.SourceField = New SourceFieldSE Implements ITransferOptions.RevisionSource
     <Category("Transfer")> _
     Public Property ElementFields() As New List(Of ITransferOptions.TransferField) Implements ITransferOptions.ElementFields

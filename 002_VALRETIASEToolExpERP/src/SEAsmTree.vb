@@ -211,12 +211,14 @@ Friend Class SEAsmTree
                                 If _FollowOccurrences Then
                                     SubAsmDoc = ThisOcc.OccurrenceDocument
                                     SubAsmOccs = SubAsmDoc.Occurrences
+                                    Dim ParentUserOccNames As List(Of String) = OccInfo.UserOccNames
                                     If OccInfo.DoOccUserProperties Then
                                         If Me.SEVersion.Major >= 109 Then
                                             OccInfo.UserOccNames = GetUserOccNames(SubAsmDoc)
                                         End If
                                     End If
                                     ActionResult = TraverseOccurrences(SubAsmOccs, Level, ThisOccInfo)
+                                    OccInfo.UserOccNames = ParentUserOccNames
                                     ' The collection and document obtained here belong to this
                                     ' call and are released once the recursion returns.
                                     ReleaseCOM(SubAsmOccs)

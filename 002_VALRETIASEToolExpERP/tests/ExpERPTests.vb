@@ -259,6 +259,36 @@ Public Class ExpERPTests
     End Sub
 
     <Fact>
+    Public Sub BomLinesCarryOccurrenceFlagsAndUserProperties()
+        Dim Doc As XDocument = WritePrefs()
+        Dim Fields As XElement = Doc.Root.Element("TransferOptions").Element("StructureFields")
+        For Each F As String() In {New String() {"InBom", "BL.OCC", "includeinbom", "BOOL", "True"}, New String() {"Pos", "BL.USER", "Pos", "STRING", ""}}
+            Fields.Add(New XElement("TransferField", New XElement("SourceElement", F(1)), New XElement("SourceName", F(2)),
+                                    New XElement("SourceType", F(3)), New XElement("SourceDefault", F(4)), New XElement("Name", F(0))))
+        Next
+        Doc.Save(Path.Combine(_Global, "ExpERP.xml"))
+        StartTool()
+        Dim P1 As PartDocument = Add(New PartDocument, "Part1.par", "P1", "Part one")
+        Dim S1 As SheetMetalDocument = Add(New SheetMetalDocument, "Sheet1.psm", "S1", "Cover")
+        Dim SubAsm As AssemblyDocument = Add(New AssemblyDocument, "Sub.asm", "A200", "Drive")
+        SubAsm.AssemblyProperties.DefaultCustomOccurrenceProperties.AddProperty("Note", "", "GLOBAL")
+        SubAsm.Occurrences.Add(S1).CustomProperties("Note") = "n"
+        Dim Top As AssemblyDocument = Add(New AssemblyDocument, "Top.asm", "A100", "Machine")
+        Top.AssemblyProperties.DefaultCustomOccurrenceProperties.AddProperty("Pos", "Position", "GLOBAL")
+        Top.AssemblyProperties.DefaultCustomOccurrenceProperties.AddProperty("Local", "", "LOCAL")
+        Top.Occurrences.Add(P1).CustomProperties("Pos") = "10"
+        Top.Occurrences.Add(P1).IncludeInBom = False
+        Top.Occurrences.Add(SubAsm).CustomProperties("Pos") = "20"
+        Top.Occurrences.Add(S1).CustomProperties("Pos") = "30"
+        RunExport()
+        Assert.Equal({"Parent|ItemID|Revision|Quantity|Unit|Title|InBom|Pos",
+                      "A100|P1|A|2|PCS|Part one|False|10",
+                      "A100|A200|A|1|PCS|Drive|True|20",
+                      "A100|S1|A|1|PCS|Cover|True|30"}, File.ReadAllLines(Path.Combine(_Target, "BOM_A100.txt")))
+        Assert.Equal("A200|S1|A|1|PCS|Cover|True|", File.ReadAllLines(Path.Combine(_Target, "BOM_A200.txt"))(1))
+    End Sub
+
+    <Fact>
     Public Sub QuantitiesAreWrittenInvariantInTheFormatAsked()
         Dim Doc As XDocument = WritePrefs()
         Dim Quantity As XElement = Doc.Root.Element("TransferOptions").Element("StructureFields").Elements().First(Function(f) f.Element("Name").Value = "Quantity")

@@ -23,8 +23,9 @@ Namespace SolidEdgeFramework_VALRETIA
 
     Partial Public Class SolidEdgeDocument
         ''' <summary>Values of the document's global parameters (PartGlobalConstants, SheetMetalGlobalConstants, ...);
-        ''' a new document has an empty material name.</summary>
-        Public ReadOnly Property GlobalParameters As New Dictionary(Of Object, Object) From {{SolidEdgePart_VALRETIA.PartGlobalConstants.igMaterialName, ""}}
+        ''' a new document has an empty material name and a sheet thickness of 1 mm.</summary>
+        Public ReadOnly Property GlobalParameters As New Dictionary(Of Object, Object) From {{SolidEdgePart_VALRETIA.PartGlobalConstants.igMaterialName, ""},
+                                                                                               {SolidEdgePart_VALRETIA.SheetMetalGlobalConstants.igSheetThickness, 0.001}}
 
         Public ReadOnly Property Parent As Object
             Get
