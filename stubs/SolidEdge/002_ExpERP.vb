@@ -117,10 +117,7 @@ Namespace SolidEdgeAssembly_VALRETIA
     Partial Public Class Occurrence
         Private _subs As SubOccurrences
 
-        Public Property Name As String = ""
         Public Property OccurrenceFileName As String
-        Public Property OccurrenceDocument As Object
-        Public Property Subassembly As Boolean
         Public Property Quantity As Integer = 1
         Public Property IsNongraphic As Boolean
         Public Property HasNongraphicQuantity As Boolean
