@@ -50,7 +50,7 @@ Public Class OutputFormatter
                     File.Delete(OldFile)
                 Next
             End If
-            ' Proves that the folder can be written before anything is read for the output
+            ' Proves that the folder can be written before the first file is started
             Dim TestFile As String = Path.Combine(_Options.TargetPath, Path.GetRandomFileName())
             File.WriteAllText(TestFile, "")
             File.Delete(TestFile)

@@ -93,12 +93,6 @@ Namespace SolidEdgeAssembly_VALRETIA
         Implements IEnumerable
         Private _list As New List(Of Occurrence)
 
-        Public ReadOnly Property Count As Integer
-            Get
-                Return _list.Count
-            End Get
-        End Property
-
         ''' <summary>Places the document (a part, or an assembly as subassembly); the name is "file:n".</summary>
         Public Function Add(ByVal Document As SolidEdgeFramework_VALRETIA.SolidEdgeDocument) As Occurrence
             Dim n As Integer = _list.Where(Function(o) o.OccurrenceFileName = Document.FullName).Count() + 1
