@@ -55,11 +55,11 @@ Public Class ExpERPTests
     End Function
 
     Private Function StartTool(Optional ByVal MajorVersion As Integer = 0) As Boolean
-        Dim Info As New VALRETIAToolInfo
-        Info.SetLanguage("en-US")
-        _App = New SolidEdgeFramework_VALRETIA.Application(If(MajorVersion = 0, Info.GetToolSEVersion(), MajorVersion))
-        _Tool = New VALRETIATool
         Using New MsgBoxCatcher(_Boxes)
+            Dim Info As New VALRETIAToolInfo
+            Info.SetLanguage("en-US")
+            _App = New SolidEdgeFramework_VALRETIA.Application(If(MajorVersion = 0, Info.GetToolSEVersion(), MajorVersion))
+            _Tool = New VALRETIATool
             Return _Tool.InitializeToolEx(Info.GetLanguage(), _App, _Global)
         End Using
     End Function
@@ -133,7 +133,9 @@ Public Class ExpERPTests
         WritePrefs()
         Assert.True(StartTool())
         Dim Info As New VALRETIAToolInfo
-        Info.SetLanguage("de-DE")
+        Using New MsgBoxCatcher(_Boxes)
+            Info.SetLanguage("de-DE")
+        End Using
         Assert.Equal({"ExpERP", "Export ERP", "Exportiert Metadaten in Dateien für den ERP-Import"}, {Info.GetToolShortName(), Info.GetToolName(), Info.GetToolDescription()})
         Assert.Equal({12, 110}, {Info.GetToolIndex(), Info.GetToolSEVersion()})
         Assert.Equal("{74DE1C5B-B42A-4EB0-81FE-496BB8003600}", Info.GetToolKey())
