@@ -1,0 +1,363 @@
+' Stand-in: the Solid Edge members the CAM Modeler (006) calls. Part documents hold their dimensions in
+' Variables, with tolerances, fit class, status and type; SaveCopyAs/SaveAs write the part (dimensions and
+' reference planes) to a plain XML file whatever the extension, and Documents.Open reads it back.
+' Not Solid Edge; the host (or a test) builds a part with AddDimension.
+Imports System.Globalization
+Imports System.Xml.Linq
+
+Namespace SolidEdgeFramework_VALRETIA
+
+    Public Enum ApplicationGlobalConstants
+        seDimColor = 1
+        seDrivenDimColor = 2
+        msoColNotDrvDim = 3
+        seConnectHighlightColor = 4
+        appGlobalParameterClassTable = 5
+    End Enum
+
+    Partial Public Class Application
+        ''' <summary>Global parameters by constant; colours are BGR values, 4294967295 means "not set".</summary>
+        Public ReadOnly Property GlobalParameters As New Dictionary(Of ApplicationGlobalConstants, Object) From {
+            {ApplicationGlobalConstants.seDimColor, CLng(&HC00000)},
+            {ApplicationGlobalConstants.seDrivenDimColor, CLng(&H8000)},
+            {ApplicationGlobalConstants.msoColNotDrvDim, 4294967295L}}
+
+        ''' <summary>The stand-in has no main window.</summary>
+        Public Property hWnd As Integer
+
+        Public ReadOnly Property ActiveDocumentType As DocumentTypeConstants
+            Get
+                If ActiveDocument Is Nothing Then Return DocumentTypeConstants.igUnknownDocument
+                Return CType(ActiveDocument, SolidEdgeDocument).Type
+            End Get
+        End Property
+
+        Public Sub GetGlobalParameter(ByVal Parameter As ApplicationGlobalConstants, ByRef Value As Object)
+            Value = If(GlobalParameters.ContainsKey(Parameter), GlobalParameters(Parameter), Nothing)
+        End Sub
+    End Class
+
+    Partial Public Class Documents
+        ''' <summary>Opens a part file written by SaveAs/SaveCopyAs and makes it the active document.</summary>
+        Public Function Open(ByVal Filename As String) As Object
+            Dim doc As New SolidEdgePart_VALRETIA.PartDocument
+            doc.Load(Filename)
+            Return AddDocument(doc)
+        End Function
+
+        Friend Sub Remove(ByVal Document As SolidEdgeDocument)
+            _list.Remove(Document)
+            If _app.ActiveDocument Is Document Then _app.ActiveDocument = _list.LastOrDefault()
+        End Sub
+    End Class
+
+    Public Class Windows
+        Private _list As New List(Of Window) From {New Window}
+
+        Public ReadOnly Property Count As Integer
+            Get
+                Return _list.Count
+            End Get
+        End Property
+
+        Public Function Item(ByVal Index As Integer) As Object
+            Return _list(Index - 1)
+        End Function
+    End Class
+
+    Public Class Window
+        Public ReadOnly Property View As New View
+    End Class
+
+    Public Class View
+        ''' <summary>How often Fit was called.</summary>
+        Public Property FitCount As Integer
+
+        Public Sub Fit()
+            FitCount += 1
+        End Sub
+    End Class
+
+    Public Class UnitsOfMeasure
+        ''' <summary>Distances (metres) as millimetres, angles (radians) as degrees, with two decimals and the unit.</summary>
+        Public Function FormatUnit(ByVal UnitType As Integer, ByVal Value As Double, Optional ByVal PrecisionConstant As Object = Nothing) As Object
+            Dim decimals As Integer = If(PrecisionConstant Is Nothing, 2, CInt(PrecisionConstant))
+            If UnitType = SolidEdgeConstants_VALRETIA.UnitTypeConstants.igUnitAngle Then
+                Return (Value * 180.0 / Math.PI).ToString("F" & decimals) & " °"
+            End If
+            Return (Value * 1000.0).ToString("F" & decimals) & " mm"
+        End Function
+    End Class
+
+    ''' <summary>The variables and dimensions of a document.</summary>
+    Partial Public Class Variables
+        Private _items As New List(Of Object)
+
+        Public Sub New(ByVal Parent As Object)
+            Me.Parent = Parent
+        End Sub
+
+        Public ReadOnly Property Parent As Object
+
+        ''' <summary>Host side: adds a dimension to the document.</summary>
+        Public Function AddDimension(ByVal Dimension As SolidEdgeFrameworkSupport_VALRETIA.Dimension) As SolidEdgeFrameworkSupport_VALRETIA.Dimension
+            _items.Add(Dimension)
+            Return Dimension
+        End Function
+
+        ''' <summary>Entries whose name fits the criteria (wildcards * and ?); VarType igDimension gives dimensions only.</summary>
+        Public Function Query(ByVal pFindCriterium As String, Optional ByVal NamedBy As Object = Nothing, Optional ByVal VarType As Object = Nothing, Optional ByVal CaseInsensitive As Object = Nothing) As Object
+            Dim result As New VariableList
+            Dim pattern As String = pFindCriterium
+            If CaseInsensitive IsNot Nothing AndAlso CBool(CaseInsensitive) Then pattern = pattern.ToLower()
+            For Each o As Object In _items
+                Dim name As String = CallByName(o, "Name", CallType.Get)
+                If CaseInsensitive IsNot Nothing AndAlso CBool(CaseInsensitive) Then name = name.ToLower()
+                If Not (name Like pattern) Then Continue For
+                If VarType IsNot Nothing AndAlso CInt(VarType) = SolidEdgeConstants_VALRETIA.VariableVarType.igDimension AndAlso
+                   Not TypeOf o Is SolidEdgeFrameworkSupport_VALRETIA.Dimension Then Continue For
+                result.Add(o)
+            Next
+            Return result
+        End Function
+
+        Friend ReadOnly Property Items As List(Of Object)
+            Get
+                Return _items
+            End Get
+        End Property
+    End Class
+
+    Public Class VariableList
+        Implements IEnumerable
+        Private _items As New List(Of Object)
+
+        Friend Sub Add(ByVal Item As Object)
+            _items.Add(Item)
+        End Sub
+
+        Public ReadOnly Property Count As Integer
+            Get
+                Return _items.Count
+            End Get
+        End Property
+
+        Public Function Item(ByVal Index As Integer) As Object
+            Return _items(Index - 1)
+        End Function
+
+        Public Function GetEnumerator() As IEnumerator Implements IEnumerable.GetEnumerator
+            Return _items.GetEnumerator()
+        End Function
+    End Class
+
+End Namespace
+
+Namespace SolidEdgeConstants_VALRETIA
+    Public Enum VariableVarType
+        igVariable = 1
+        igDimension = 2
+        igCVariableType = 3
+    End Enum
+
+    Public Enum UnitTypeConstants
+        igUnitDistance = 1
+        igUnitAngle = 10
+    End Enum
+End Namespace
+
+Namespace SolidEdgeFrameworkSupport_VALRETIA
+
+    Public Enum DimTypeConstants
+        igLinearDistance = 1
+        igAngle = 2
+        igRadial = 3
+        igDiameter = 4
+        igCylindricalDiameterDistance = 5
+        igDimTypeLinear = 101
+        igDimTypeAngular = 102
+        igDimTypeRadial = 103
+        igDimTypeRadialDiameter = 104
+        igDimTypeCircularDiameter = 105
+        igDimTypeSymmetricDiameter = 106
+        igDimTypeArcLength = 107
+        igDimTypeCoordinate = 108
+    End Enum
+
+    Public Enum DimStatusConstants
+        igDriving = 1
+        igAssociative = 2
+        igNotDriving = 3
+        igFeature = 4
+        igSuppressed = 5
+        igOneEndDeleted = 6
+    End Enum
+
+    Public Enum DimDispTypeConstants
+        igDimDispNominal = 0
+        igDimDispTypeNoParen = 1
+        igDimDispTypeBaseNoParen = 2
+        igDimDispTypeRefNoParen = 3
+        igDimDispTypeDimNP = 4
+        igDimDispTypeDimPlusMin = 5
+        igDimDispTypeNoParenPlusMin = 6
+        igDimDispTypeClass = 7
+        igDimDispTypeNoParenClass = 8
+        igDimDispTypeHoleShaftNoParenDimPlusMin = 9
+        seDimDispAddTolAlpha = 10
+        seDimDispAddTolAlphaPlusMinus = 11
+        seDimDispDimAndClassTolAlpha = 12
+        seDimDispProjectedAndNoParen = 13
+        seDimDispTypeNoParenSS = 14
+    End Enum
+
+    Public Enum DimDecimalRoundOffTypeConstants
+        igDim1DN = 1
+        igDim2DN = 2
+        igDim3DN = 3
+        igDim4DN = 4
+        igDim5DN = 5
+        igDim6DN = 6
+        igDim7DN = 7
+        igDim8DN = 8
+    End Enum
+
+    Public Class DimStyle
+        Public Property PrimaryTrailingZeros As Boolean
+        Public Property PrimaryDecimalRoundOff As DimDecimalRoundOffTypeConstants = DimDecimalRoundOffTypeConstants.igDim3DN
+    End Class
+
+    ''' <summary>A dimension: value in metres (radians for angles), tolerances as the texts Solid Edge shows (mm).</summary>
+    Partial Public Class Dimension
+        Private _comment As String = ""
+
+        Public Property Name As String = ""
+        Public Property SystemName As String = ""
+        Public ReadOnly Property DisplayName As String
+            Get
+                Return Name
+            End Get
+        End Property
+        Public Property Value As Double
+        Public Property DimensionType As DimTypeConstants = DimTypeConstants.igLinearDistance
+        Public Property StatusEx As DimStatusConstants = DimStatusConstants.igDriving
+        Public Property DisplayType As DimDispTypeConstants = DimDispTypeConstants.igDimDispNominal
+        Public Property PrimaryUpperTolerance As String = ""
+        Public Property PrimaryLowerTolerance As String = ""
+        ''' <summary>The fit class, e.g. "H7".</summary>
+        Public Property PrimaryToleranceSymbol As String = ""
+        Public Property UseStandardLimitAndFitTolerance As Boolean
+        Public ReadOnly Property Style As New DimStyle
+
+        Public Function GetComment() As String
+            Return _comment
+        End Function
+
+        Public Sub SetComment(ByVal Comment As String)
+            _comment = Comment
+        End Sub
+    End Class
+
+End Namespace
+
+Namespace SolidEdgePart_VALRETIA
+
+    Public Class RefPlane
+        Public Property Name As String
+        Public Property Visible As Boolean = True
+    End Class
+
+    Public Class RefPlanes
+        Inherits List(Of RefPlane)
+
+        Public Function Item(ByVal Index As Integer) As RefPlane
+            Return Me(Index - 1)
+        End Function
+    End Class
+
+    Partial Public Class PartDocument
+        Private _variables As SolidEdgeFramework_VALRETIA.Variables
+
+        Public ReadOnly Property RefPlanes As New RefPlanes From {New RefPlane With {.Name = "Top"}, New RefPlane With {.Name = "Right"}, New RefPlane With {.Name = "Front"}}
+        Public ReadOnly Property Windows As New SolidEdgeFramework_VALRETIA.Windows
+        Public ReadOnly Property UnitsOfMeasure As New SolidEdgeFramework_VALRETIA.UnitsOfMeasure
+
+        Public ReadOnly Property Variables As SolidEdgeFramework_VALRETIA.Variables
+            Get
+                If _variables Is Nothing Then _variables = New SolidEdgeFramework_VALRETIA.Variables(Me)
+                Return _variables
+            End Get
+        End Property
+
+        ''' <summary>Host side: adds a dimension to the part.</summary>
+        Public Function AddDimension(ByVal Name As String, ByVal Value As Double, Optional ByVal UpperTolerance As String = "", Optional ByVal LowerTolerance As String = "", Optional ByVal FitClass As String = "", Optional ByVal Status As SolidEdgeFrameworkSupport_VALRETIA.DimStatusConstants = SolidEdgeFrameworkSupport_VALRETIA.DimStatusConstants.igDriving, Optional ByVal Type As SolidEdgeFrameworkSupport_VALRETIA.DimTypeConstants = SolidEdgeFrameworkSupport_VALRETIA.DimTypeConstants.igLinearDistance) As SolidEdgeFrameworkSupport_VALRETIA.Dimension
+            Dim d As New SolidEdgeFrameworkSupport_VALRETIA.Dimension With {
+                .Name = Name, .SystemName = "D" & (Variables.Items.Count + 1).ToString(), .Value = Value,
+                .PrimaryUpperTolerance = UpperTolerance, .PrimaryLowerTolerance = LowerTolerance, .PrimaryToleranceSymbol = FitClass,
+                .StatusEx = Status, .DimensionType = Type}
+            If UpperTolerance <> "" OrElse FitClass <> "" Then d.DisplayType = SolidEdgeFrameworkSupport_VALRETIA.DimDispTypeConstants.igDimDispTypeNoParenPlusMin
+            Return Variables.AddDimension(d)
+        End Function
+
+        Public Sub Activate()
+            CType(Application, SolidEdgeFramework_VALRETIA.Application).ActiveDocument = Me
+        End Sub
+
+        Public Sub Close(Optional ByVal SaveChanges As Object = Nothing)
+            If SaveChanges IsNot Nothing AndAlso CBool(SaveChanges) Then SaveAs(FullName)
+            CType(Application, SolidEdgeFramework_VALRETIA.Application).Documents.Remove(Me)
+        End Sub
+
+        Public Sub SaveCopyAs(ByVal NewName As String)
+            Write(NewName)
+        End Sub
+
+        Public Sub SaveAs(ByVal NewName As String)
+            Write(NewName)
+            FullName = NewName
+            Path = IO.Path.GetDirectoryName(NewName)
+            Name = IO.Path.GetFileName(NewName)
+        End Sub
+
+        Private Sub Write(ByVal FileName As String)
+            Dim inv As CultureInfo = CultureInfo.InvariantCulture
+            Dim root As New XElement("StandInPart")
+            For Each p As RefPlane In RefPlanes
+                root.Add(New XElement("RefPlane", New XAttribute("Name", p.Name), New XAttribute("Visible", p.Visible)))
+            Next
+            For Each d As SolidEdgeFrameworkSupport_VALRETIA.Dimension In Variables.Items.OfType(Of SolidEdgeFrameworkSupport_VALRETIA.Dimension)()
+                root.Add(New XElement("Dimension", New XAttribute("Name", d.Name), New XAttribute("SystemName", d.SystemName),
+                    New XAttribute("Value", d.Value.ToString("R", inv)), New XAttribute("Type", CInt(d.DimensionType)),
+                    New XAttribute("Status", CInt(d.StatusEx)), New XAttribute("DisplayType", CInt(d.DisplayType)),
+                    New XAttribute("Upper", d.PrimaryUpperTolerance), New XAttribute("Lower", d.PrimaryLowerTolerance),
+                    New XAttribute("Class", d.PrimaryToleranceSymbol), New XAttribute("UseStandard", d.UseStandardLimitAndFitTolerance),
+                    New XAttribute("TrailingZeros", d.Style.PrimaryTrailingZeros), New XAttribute("RoundOff", CInt(d.Style.PrimaryDecimalRoundOff)),
+                    New XAttribute("Comment", d.GetComment())))
+            Next
+            root.Save(FileName)
+        End Sub
+
+        Friend Sub Load(ByVal FileName As String)
+            Dim inv As CultureInfo = CultureInfo.InvariantCulture
+            Dim root As XElement = XElement.Load(FileName)
+            FullName = FileName
+            Path = IO.Path.GetDirectoryName(FileName)
+            Name = IO.Path.GetFileName(FileName)
+            For Each p As XElement In root.Elements("RefPlane")
+                RefPlanes.First(Function(r) r.Name = p.@Name).Visible = CBool(p.@Visible)
+            Next
+            For Each e As XElement In root.Elements("Dimension")
+                Dim d As New SolidEdgeFrameworkSupport_VALRETIA.Dimension With {
+                    .Name = e.@Name, .SystemName = e.@SystemName, .Value = Double.Parse(e.@Value, inv),
+                    .DimensionType = CInt(e.@Type), .StatusEx = CInt(e.@Status), .DisplayType = CInt(e.@DisplayType),
+                    .PrimaryUpperTolerance = e.@Upper, .PrimaryLowerTolerance = e.@Lower, .PrimaryToleranceSymbol = e.@Class,
+                    .UseStandardLimitAndFitTolerance = CBool(e.@UseStandard)}
+                d.Style.PrimaryTrailingZeros = CBool(e.@TrailingZeros)
+                d.Style.PrimaryDecimalRoundOff = CInt(e.@RoundOff)
+                d.SetComment(e.@Comment)
+                Variables.AddDimension(d)
+            Next
+        End Sub
+    End Class
+
+End Namespace
