@@ -642,7 +642,7 @@ namespace GarteRel
 
       if (string.IsNullOrEmpty(OutputFilePath))
       {
-        path = Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.ApplicationData),
+        path = Path.Combine(System.Environment.GetFolderPath(System.Environment.SpecialFolder.ApplicationData),
                                    "VALRETIA\\Temp");
         if (!Directory.Exists(path))
         {

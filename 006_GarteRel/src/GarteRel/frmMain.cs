@@ -6,7 +6,7 @@ using System.Windows.Forms;
 
 using SolidEdgePart_VALRETIA;
 using SolidEdgeFramework_VALRETIA;
-using SolidEdgeConstant_VALRETIA;
+using SolidEdgeConstants_VALRETIA;
 
 using Qios.DevSuite.Components;
 using Qios.DevSuite.Components.Ribbon;
@@ -559,7 +559,9 @@ namespace GarteRel
                             rect.Y = rect.Y + this.listViewNF1.Top;
                             rect.X = rect.X + this.listViewNF1.Left;
                             this.comboBox1.Bounds = rect;
+                            this.comboBox1.SelectedIndexChanged -= this.comboBox1_SelectedIndexChanged;
                             this.comboBox1.Text = lvSelectedItem.SubItems[6].Text;
+                            this.comboBox1.SelectedIndexChanged += this.comboBox1_SelectedIndexChanged;
                             this.comboBox1.Visible = true;
                             this.comboBox1.BringToFront();
                             this.comboBox1.Focus();
@@ -682,6 +684,7 @@ namespace GarteRel
                 this.qBtnSearchFolder.Enabled = false;
             }
             this.toolTip1.SetToolTip(this.cbxSaveToSamePath, "Verzeichnis: " + this.tbxOutPath.Text);
+            VALRETIATool.MyCommands.CamModel.SetTargetPath(VALRETIATool.MyOptions.ModelOptions.UserDefinedPath, VALRETIATool.MyOptions.ModelOptions.OutFilePath);
         }
 
         private void qBtnSearchFolder_ItemActivated(object sender, QCompositeEventArgs e)
@@ -702,7 +705,7 @@ namespace GarteRel
                 this.tbxOutPath.Text = "???";
                 this.toolTip1.SetToolTip(this.tbxOutPath, "Verzeichnis: " + this.tbxOutPath.Text);
             }
-            VALRETIATool.MyCommands.CamModel.SetTargetPath(false, VALRETIATool.MyOptions.ModelOptions.OutFilePath);
+            VALRETIATool.MyCommands.CamModel.SetTargetPath(true, VALRETIATool.MyOptions.ModelOptions.OutFilePath);
         }
 
         private void tbxOutPath_Leave(object sender, EventArgs e)
@@ -716,7 +719,7 @@ namespace GarteRel
                 this.tbxOutPath.Text = VALRETIATool.MyOptions.ModelOptions.OutFilePath; 
             }
             this.toolTip1.SetToolTip(this.tbxOutPath, "Verzeichnis: " + this.tbxOutPath.Text);
-            VALRETIATool.MyCommands.CamModel.SetTargetPath(false, VALRETIATool.MyOptions.ModelOptions.OutFilePath);
+            VALRETIATool.MyCommands.CamModel.SetTargetPath(true, VALRETIATool.MyOptions.ModelOptions.OutFilePath);
         }
 
         private void cboFileSuffix_SelectedIndexChanged(object sender, EventArgs e)
@@ -834,7 +837,7 @@ namespace GarteRel
         private void ProgressNextHandler()
         {
             this.toolStripProgressBar.Value += 1;
-            Application.DoEvents();
+            System.Windows.Forms.Application.DoEvents();
         }
         #endregion
 
