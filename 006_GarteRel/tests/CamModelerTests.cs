@@ -48,7 +48,6 @@ namespace GarteRel.Tests
   public class CamModelerTests : IDisposable
   {
     private const BindingFlags Any = BindingFlags.Public | BindingFlags.NonPublic | BindingFlags.Instance | BindingFlags.Static;
-    private const string PartEnv = "{26618395-09D6-11D1-BA07-080036230602}";
 
     private readonly string _dir = Path.Combine(Path.GetTempPath(), "cam_" + Guid.NewGuid().ToString("N"));
     private readonly DialogCloser _closer = new DialogCloser();
@@ -181,8 +180,8 @@ namespace GarteRel.Tests
       Assert.Equal(1, _tool.GetCommandCount());
       Assert.Equal("CAM Modeler", _tool.GetCommandText(0));
       Assert.Equal("CamMod.png", _tool.GetCommandIconFile(0));
-      Assert.Equal(new Collection<int> { 0 }, _tool.GetEnvironmentCommands(PartEnv.ToLower()));
-      Assert.Null(_tool.GetEnvironmentCommands("{08244193-b78d-11d2-9216-00c04f79be98}"));
+      Assert.Equal(new Collection<int> { 0 }, _tool.GetEnvironmentCommands(_app.Environments.Item("Part").CATID.ToLower()));
+      Assert.Null(_tool.GetEnvironmentCommands(_app.Environments.Item("Detail").CATID.ToLower()));
       Assert.Equal(1, _tool.GetUpdatedUICommand(0));
     }
 

@@ -21,7 +21,7 @@ namespace GarteRel
     internal const string MY_TOOL_DEFAULT_LANGUAGE = "en-US";
 
     // Part environment (lower case, as the host compares it)
-    internal const string ENV_PART = "{26618395-09d6-11d1-ba07-080036230602}";
+    internal const string ENV_PART = "{26618396-09d6-11d1-ba07-080036230602}";
 
     // Fallback position whenever a stored position is rejected as 0,0
     internal const int FORM_DEF_X = 10;
