@@ -9,6 +9,7 @@ using GarteRel;
 using SolidEdgeFramework_VALRETIA;
 using Application = SolidEdgeFramework_VALRETIA.Application;
 using Timer = System.Windows.Forms.Timer;
+using TextBox = System.Windows.Forms.TextBox;
 using SolidEdgeFrameworkSupport_VALRETIA;
 using SolidEdgePart_VALRETIA;
 using Xunit;
@@ -64,12 +65,16 @@ namespace GarteRel.Tests
 
       _part = new PartDocument { Name = "Shaft.par", FullName = Path.Combine(_dir, "Shaft.par"), Path = _dir };
       _part.AddDimension("Length", 0.050, "+0.1", "-0.05");
-      _part.AddDimension("Bore", 0.020, "+0.021", "0", "H7");
+      _part.AddDimension("Bore", 0.020, "", "", "H7");
+      _part.AddDimension("Groove", 0.005, "", "", "X9");
       _part.AddDimension("Width", 0.030);
       _part.AddDimension("Slope", 0.5, "+0.01", "-0.01", "", DimStatusConstants.igDriving, DimTypeConstants.igAngle);
       _part.AddDimension("Pocket", 0.010, "", "", "", DimStatusConstants.igFeature);
       _part.AddDimension("Broken", 0.040, "abc", "-0.1");
       _app.Documents.AddDocument(_part);
+      string classes = Path.Combine(_dir, "classes.txt");
+      File.WriteAllText(classes, "; class;over;up to;upper;lower (um)\nH7;18;30;21;0\nH7;30;50;25;0\n");
+      _app.GlobalParameters[ApplicationGlobalConstants.appGlobalParameterClassTable] = classes;
     }
 
     public void Dispose()
@@ -203,14 +208,16 @@ namespace GarteRel.Tests
 
       ListViewItem length = Row(form, "Length");
       Assert.Equal(50.0.ToString("F2"), length.SubItems[2].Text);
-      Assert.Equal(new[] { "", "+" + 0.1.ToString("F2"), (-0.05).ToString("F2") }, new[] { length.SubItems[3].Text, length.SubItems[4].Text, length.SubItems[5].Text });
+      Assert.Equal(new[] { "", "+" + 0.1.ToString("F2"), "-" + 0.05.ToString("F2") }, new[] { length.SubItems[3].Text, length.SubItems[4].Text, length.SubItems[5].Text });
+      // a fit class takes its deviations from the class table at the nominal size; a class the table lacks has none
       ListViewItem bore = Row(form, "Bore");
-      Assert.Equal(new[] { "H7", "+" + 0.021.ToString("F2"), "+" + 0.0.ToString("F2") }, new[] { bore.SubItems[3].Text, bore.SubItems[4].Text, bore.SubItems[5].Text });
+      Assert.Equal(new[] { "H7", "+" + 0.021.ToString("F2"), "0" }, new[] { bore.SubItems[3].Text, bore.SubItems[4].Text, bore.SubItems[5].Text });
+      Assert.Equal(new[] { "X9", "" }, new[] { Row(form, "Groove").SubItems[3].Text, Row(form, "Groove").SubItems[4].Text });
       Assert.Equal("", Row(form, "Width").SubItems[4].Text);
       // an unreadable tolerance is listed but cannot be chosen; angles and (without the option) feature dimensions are not listed
       Assert.Equal(new[] { "?", "?" }, new[] { Row(form, "Broken").SubItems[4].Text, Row(form, "Broken").SubItems[5].Text });
       Assert.False((bool)Get(Info(form, "Broken"), "Enabled"));
-      Assert.Equal(new[] { "Bore", "Broken", "Length", "Width" }, List(form).Items.Cast<ListViewItem>().Select(i => i.SubItems[1].Text).OrderBy(n => n));
+      Assert.Equal(new[] { "Bore", "Broken", "Groove", "Length", "Width" }, List(form).Items.Cast<ListViewItem>().Select(i => i.SubItems[1].Text).OrderBy(n => n));
 
       ((CheckBox)Get(form, "cbxDoSynch")).Checked = true;
       Assert.Contains(List(form).Items.Cast<ListViewItem>(), i => i.SubItems[1].Text == "Pocket");

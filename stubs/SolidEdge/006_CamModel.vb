@@ -89,77 +89,9 @@ Namespace SolidEdgeFramework_VALRETIA
         End Function
     End Class
 
-    ''' <summary>The variables and dimensions of a document.</summary>
-    Partial Public Class Variables
-        Private _items As New List(Of Object)
-
-        Public Sub New(ByVal Parent As Object)
-            Me.Parent = Parent
-        End Sub
-
-        Public ReadOnly Property Parent As Object
-
-        ''' <summary>Host side: adds a dimension to the document.</summary>
-        Public Function AddDimension(ByVal Dimension As SolidEdgeFrameworkSupport_VALRETIA.Dimension) As SolidEdgeFrameworkSupport_VALRETIA.Dimension
-            _items.Add(Dimension)
-            Return Dimension
-        End Function
-
-        ''' <summary>Entries whose name fits the criteria (wildcards * and ?); VarType igDimension gives dimensions only.</summary>
-        Public Function Query(ByVal pFindCriterium As String, Optional ByVal NamedBy As Object = Nothing, Optional ByVal VarType As Object = Nothing, Optional ByVal CaseInsensitive As Object = Nothing) As Object
-            Dim result As New VariableList
-            Dim pattern As String = pFindCriterium
-            If CaseInsensitive IsNot Nothing AndAlso CBool(CaseInsensitive) Then pattern = pattern.ToLower()
-            For Each o As Object In _items
-                Dim name As String = CallByName(o, "Name", CallType.Get)
-                If CaseInsensitive IsNot Nothing AndAlso CBool(CaseInsensitive) Then name = name.ToLower()
-                If Not (name Like pattern) Then Continue For
-                If VarType IsNot Nothing AndAlso CInt(VarType) = SolidEdgeConstants_VALRETIA.VariableVarType.igDimension AndAlso
-                   Not TypeOf o Is SolidEdgeFrameworkSupport_VALRETIA.Dimension Then Continue For
-                result.Add(o)
-            Next
-            Return result
-        End Function
-
-        Friend ReadOnly Property Items As List(Of Object)
-            Get
-                Return _items
-            End Get
-        End Property
-    End Class
-
-    Public Class VariableList
-        Implements IEnumerable
-        Private _items As New List(Of Object)
-
-        Friend Sub Add(ByVal Item As Object)
-            _items.Add(Item)
-        End Sub
-
-        Public ReadOnly Property Count As Integer
-            Get
-                Return _items.Count
-            End Get
-        End Property
-
-        Public Function Item(ByVal Index As Integer) As Object
-            Return _items(Index - 1)
-        End Function
-
-        Public Function GetEnumerator() As IEnumerator Implements IEnumerable.GetEnumerator
-            Return _items.GetEnumerator()
-        End Function
-    End Class
-
 End Namespace
 
 Namespace SolidEdgeConstants_VALRETIA
-    Public Enum VariableVarType
-        igVariable = 1
-        igDimension = 2
-        igCVariableType = 3
-    End Enum
-
     Public Enum UnitTypeConstants
         igUnitDistance = 1
         igUnitAngle = 10
@@ -167,31 +99,6 @@ Namespace SolidEdgeConstants_VALRETIA
 End Namespace
 
 Namespace SolidEdgeFrameworkSupport_VALRETIA
-
-    Public Enum DimTypeConstants
-        igLinearDistance = 1
-        igAngle = 2
-        igRadial = 3
-        igDiameter = 4
-        igCylindricalDiameterDistance = 5
-        igDimTypeLinear = 101
-        igDimTypeAngular = 102
-        igDimTypeRadial = 103
-        igDimTypeRadialDiameter = 104
-        igDimTypeCircularDiameter = 105
-        igDimTypeSymmetricDiameter = 106
-        igDimTypeArcLength = 107
-        igDimTypeCoordinate = 108
-    End Enum
-
-    Public Enum DimStatusConstants
-        igDriving = 1
-        igAssociative = 2
-        igNotDriving = 3
-        igFeature = 4
-        igSuppressed = 5
-        igOneEndDeleted = 6
-    End Enum
 
     Public Enum DimDispTypeConstants
         igDimDispNominal = 0
@@ -211,51 +118,9 @@ Namespace SolidEdgeFrameworkSupport_VALRETIA
         seDimDispTypeNoParenSS = 14
     End Enum
 
-    Public Enum DimDecimalRoundOffTypeConstants
-        igDim1DN = 1
-        igDim2DN = 2
-        igDim3DN = 3
-        igDim4DN = 4
-        igDim5DN = 5
-        igDim6DN = 6
-        igDim7DN = 7
-        igDim8DN = 8
-    End Enum
-
-    Public Class DimStyle
-        Public Property PrimaryTrailingZeros As Boolean
-        Public Property PrimaryDecimalRoundOff As DimDecimalRoundOffTypeConstants = DimDecimalRoundOffTypeConstants.igDim3DN
-    End Class
-
-    ''' <summary>A dimension: value in metres (radians for angles), tolerances as the texts Solid Edge shows (mm).</summary>
     Partial Public Class Dimension
-        Private _comment As String = ""
-
-        Public Property Name As String = ""
-        Public Property SystemName As String = ""
-        Public ReadOnly Property DisplayName As String
-            Get
-                Return Name
-            End Get
-        End Property
-        Public Property Value As Double
-        Public Property DimensionType As DimTypeConstants = DimTypeConstants.igLinearDistance
-        Public Property StatusEx As DimStatusConstants = DimStatusConstants.igDriving
         Public Property DisplayType As DimDispTypeConstants = DimDispTypeConstants.igDimDispNominal
-        Public Property PrimaryUpperTolerance As String = ""
-        Public Property PrimaryLowerTolerance As String = ""
-        ''' <summary>The fit class, e.g. "H7".</summary>
-        Public Property PrimaryToleranceSymbol As String = ""
         Public Property UseStandardLimitAndFitTolerance As Boolean
-        Public ReadOnly Property Style As New DimStyle
-
-        Public Function GetComment() As String
-            Return _comment
-        End Function
-
-        Public Sub SetComment(ByVal Comment As String)
-            _comment = Comment
-        End Sub
     End Class
 
 End Namespace
@@ -276,18 +141,9 @@ Namespace SolidEdgePart_VALRETIA
     End Class
 
     Partial Public Class PartDocument
-        Private _variables As SolidEdgeFramework_VALRETIA.Variables
-
         Public ReadOnly Property RefPlanes As New RefPlanes From {New RefPlane With {.Name = "Top"}, New RefPlane With {.Name = "Right"}, New RefPlane With {.Name = "Front"}}
         Public ReadOnly Property Windows As New SolidEdgeFramework_VALRETIA.Windows
         Public ReadOnly Property UnitsOfMeasure As New SolidEdgeFramework_VALRETIA.UnitsOfMeasure
-
-        Public ReadOnly Property Variables As SolidEdgeFramework_VALRETIA.Variables
-            Get
-                If _variables Is Nothing Then _variables = New SolidEdgeFramework_VALRETIA.Variables(Me)
-                Return _variables
-            End Get
-        End Property
 
         ''' <summary>Host side: adds a dimension to the part.</summary>
         Public Function AddDimension(ByVal Name As String, ByVal Value As Double, Optional ByVal UpperTolerance As String = "", Optional ByVal LowerTolerance As String = "", Optional ByVal FitClass As String = "", Optional ByVal Status As SolidEdgeFrameworkSupport_VALRETIA.DimStatusConstants = SolidEdgeFrameworkSupport_VALRETIA.DimStatusConstants.igDriving, Optional ByVal Type As SolidEdgeFrameworkSupport_VALRETIA.DimTypeConstants = SolidEdgeFrameworkSupport_VALRETIA.DimTypeConstants.igLinearDistance) As SolidEdgeFrameworkSupport_VALRETIA.Dimension

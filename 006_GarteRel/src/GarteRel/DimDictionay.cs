@@ -3,6 +3,7 @@ using System.Linq;
 using SolidEdgeFramework_VALRETIA;
 using SolidEdgeFrameworkSupport_VALRETIA;
 using SolidEdgePart_VALRETIA;
+using VALRETIA.SolidEdge.Basic;
 
 namespace GarteRel
 {
@@ -21,9 +22,18 @@ namespace GarteRel
     internal event ProgressEvent InitProgressEvent;
     internal event ProgressEvent NextProgressStepEvent;
 
-    /// <summary>Decimals of the values and of the tolerances shown in the list.</summary>
-    internal int DecimalsValue { get; set; }
-    internal int DecimalsTolerance { get; set; }
+    /// <summary>Decimals of the values and of the tolerances shown in the list: the dimensions are read again with them.</summary>
+    internal int DecimalsValue
+    {
+      get { return SEDimInfo.ValueDecimals; }
+      set { SEDimInfo.ValueDecimals = value; Reread(); }
+    }
+
+    internal int DecimalsTolerance
+    {
+      get { return SEDimTolInfo.ToleranceDecimals; }
+      set { SEDimTolInfo.ToleranceDecimals = value; Reread(); }
+    }
 
     /// <summary>One of ProcessOptions: with processSynchronousDims the dimensions of synchronous features are read too.</summary>
     internal int ProcessOption { get; set; }
@@ -31,10 +41,16 @@ namespace GarteRel
     internal int ProcessSteps { get; private set; }
 
     /// <summary>
-    /// Reads all dimensions of the part.
+    /// Reads all dimensions of the part: fit classes with the class table of Solid Edge, tolerances as shown.
     /// </summary>
     internal void ReadPartDims(PartDocument PartDoc)
     {
+      object ClassTable = null;
+      ((Application)PartDoc.Application).GetGlobalParameter(ApplicationGlobalConstants.appGlobalParameterClassTable, ref ClassTable);
+      SEDimTolInfo.SEClassesFile = ClassTable == null ? "" : ClassTable.ToString();
+      SEDimTolInfo.ProcessUnitTolerances = true;
+      SEDimInfo.ShowTrailingZeros = true;
+
       Clear();
       Variables SEVars = (Variables)PartDoc.Variables;
       VariableList DimList = (VariableList)SEVars.Query("*", null, (int)SolidEdgeConstants_VALRETIA.VariableVarType.igCVariableType, false);
@@ -45,7 +61,7 @@ namespace GarteRel
 
       foreach (Dimension ModelDimension in Dims)
       {
-        SEComputedDimTolInfo DimInfo = new SEComputedDimTolInfo(ModelDimension, this);
+        SEComputedDimTolInfo DimInfo = new SEComputedDimTolInfo(ModelDimension);
         if (DimInfo.DimStatus == DimStatusConstants.igFeature)
         {
           DimInfo.FeatureDim = ProcessOption == (int)ProcessOptions.processSynchronousDims
@@ -54,6 +70,12 @@ namespace GarteRel
         this[DimInfo.SystemName] = DimInfo;
         if (NextProgressStepEvent != null) NextProgressStepEvent();
       }
+    }
+
+    private void Reread()
+    {
+      foreach (string Key in Keys.ToList())
+        this[Key] = this[Key].Reread();
     }
 
     internal bool IsAnyDimensionSelected()
