@@ -303,6 +303,9 @@ namespace GarteRel.Tests
       ((CheckBox)Get(form, "cbxSaveToSamePath")).Checked = true;
       Click(Get(form, "qRibbonItemCheckClassAndTol"));
       Choose(form, "radioButtonMax");
+      TextBox comment = ((Qios.DevSuite.Components.QCompositeItemInputBox)Get(form, "qCompositeItemInputBox1")).InputBox;
+      comment.Text = "for milling";
+      Call(form, "qCompositeItemInputBox1_InputBox_Leave", null, EventArgs.Empty);
       Click(Get(form, "qRibbonItemSaveModel"));
 
       string file = Path.Combine(_dir, "Shaft_CAM_Max.par");
@@ -320,6 +323,7 @@ namespace GarteRel.Tests
       Assert.All(dims, d => Assert.Equal("", d.PrimaryUpperTolerance + d.PrimaryLowerTolerance + d.PrimaryToleranceSymbol));
       Assert.All(dims, d => Assert.Equal(DimDispTypeConstants.igDimDispNominal, d.DisplayType));
       Assert.All(cam.RefPlanes, p => Assert.False(p.Visible));
+      Assert.Equal("for milling", cam.Properties.Item("SummaryInformation").Item("Comments").Value);
       // the part itself keeps its tolerances
       Assert.Equal("+0.1", ((Dimension)((VariableList)_part.Variables.Query("Length")).Item(1)).PrimaryUpperTolerance);
     }

@@ -1,7 +1,7 @@
 ' Stand-in: the Solid Edge members the CAM Modeler (006) calls. Part documents hold their dimensions in
 ' Variables, with tolerances, fit class, status and type; SaveCopyAs/SaveAs write the part (dimensions and
 ' reference planes) to a plain XML file whatever the extension, and Documents.Open reads it back.
-' Not Solid Edge; the host (or a test) builds a part with AddDimension.
+' Text properties are kept too. Not Solid Edge; the host (or a test) builds a part with AddDimension.
 Imports System.Globalization
 Imports System.Xml.Linq
 
@@ -190,6 +190,11 @@ Namespace SolidEdgePart_VALRETIA
                     New XAttribute("TrailingZeros", d.Style.PrimaryTrailingZeros), New XAttribute("RoundOff", CInt(d.Style.PrimaryDecimalRoundOff)),
                     New XAttribute("Comment", d.GetComment())))
             Next
+            For Each ps As SolidEdgeFramework_VALRETIA.Properties In Properties
+                For Each p As SolidEdgeFramework_VALRETIA.Property In ps
+                    If TypeOf p.Value Is String AndAlso CStr(p.Value) <> "" Then root.Add(New XElement("Property", New XAttribute("Set", ps.Name), New XAttribute("Name", p.Name), New XAttribute("Value", p.Value)))
+                Next
+            Next
             root.Save(FileName)
         End Sub
 
@@ -212,6 +217,11 @@ Namespace SolidEdgePart_VALRETIA
                 d.Style.PrimaryDecimalRoundOff = CInt(e.@RoundOff)
                 d.SetComment(e.@Comment)
                 Variables.AddDimension(d)
+            Next
+            For Each e As XElement In root.Elements("Property")
+                Dim ps As SolidEdgeFramework_VALRETIA.Properties = Properties.Item(e.@Set)
+                Dim p As SolidEdgeFramework_VALRETIA.Property = ps.Cast(Of SolidEdgeFramework_VALRETIA.Property)().FirstOrDefault(Function(x) x.Name = e.@Name)
+                If p Is Nothing Then ps.Add(e.@Name, e.@Value) Else p.Value = e.@Value
             Next
         End Sub
     End Class
