@@ -374,6 +374,7 @@ Friend Module ToolBase
     ' realease the com interface resource
     Friend Sub ReleaseCOM(ByVal this As Object)
         If this IsNot Nothing Then
+            If Not Marshal.IsComObject(this) Then Exit Sub
             Marshal.ReleaseComObject(this)
             this = Nothing
         End If

@@ -122,7 +122,7 @@ Public Class ToolGlobalPreferences
         End Get
     End Property
 
-    Private _FilePrefsVersion As Integer = 0
+    Private _FilePrefsVersion As Integer = 1
     <CategoryAttribute("Class"),
         DefaultValue(1),
         Description("Version of these preferences = 1, do NOT change"),
