@@ -74,6 +74,21 @@ Public Class SymColTests
     End Sub
 
     <Fact>
+    Public Sub StartCommandRunsASolidEdgeCommandUntilItIsEnded()
+        _tool.StartCommand(0, _doc)
+
+        Dim cmd As Command = _app.ActiveCommand
+        Assert.Equal(2, cmd.Flags)
+        Assert.NotNull(VALRETIATool.MyCommands.CurrentCommand)
+        ' Activate reached the command steps, whose WPF dialog Mono cannot load: reported, not thrown
+        Assert.Contains("SurfaceDialog", _closer.Shown.Single())
+        cmd.Done = True
+        Assert.Null(VALRETIATool.MyCommands.CurrentCommand)
+        cmd.Start()                                     ' its events no longer reach the tool
+        Assert.Single(_closer.Shown)
+    End Sub
+
+    <Fact>
     Public Sub DrawsTheGeneralSymbolAndTheSheetsSymbolsInParenthesesAsAGroup()
         AddSymbol(6, "Ra 3,2")
         AddSymbol(6, "Rz 25")
