@@ -4,17 +4,7 @@
 Namespace SolidEdgeFramework_VALRETIA
 
     Partial Public Class Application
-        Public Property hWnd As Integer
-        Public Property WindowState As Integer
-        Public Property StatusBar As String = ""
         Public ReadOnly Property MaterialTable As New MatTable
-
-        Public ReadOnly Property ActiveDocumentType As DocumentTypeConstants
-            Get
-                If ActiveDocument Is Nothing Then Return DocumentTypeConstants.igUnknownDocument
-                Return CType(ActiveDocument, SolidEdgeDocument).Type
-            End Get
-        End Property
 
         Public Function GetMaterialTable() As MatTable
             Return MaterialTable
@@ -36,10 +26,6 @@ Namespace SolidEdgeFramework_VALRETIA
         Public Sub GetGlobalParameter(ByVal Parameter As Object, ByRef Value As Object)
             If Not GlobalParameters.TryGetValue(Parameter, Value) Then Throw New ArgumentException("Parameter not set: " & Parameter.ToString())
         End Sub
-    End Class
-
-    Partial Public Class Command
-        Public Event KeyPress(ByRef KeyAscii As Short)
     End Class
 
     ''' <summary>The material table; the gage of a sheet-metal document is its SheetMetalGage value.</summary>
@@ -112,6 +98,7 @@ Namespace SolidEdgeAssembly_VALRETIA
         Private _subs As SubOccurrences
 
         Public Property OccurrenceFileName As String
+        Public Property Name As String
         Public Property Quantity As Integer = 1
         Public Property IsNongraphic As Boolean
         Public Property HasNongraphicQuantity As Boolean
@@ -245,32 +232,6 @@ Namespace SolidEdgeAssembly_VALRETIA
 End Namespace
 
 Namespace SolidEdgeDraft_VALRETIA
-
-    Partial Public Class DraftDocument
-        Public Property ActiveSheet As Sheet = New Sheet
-        Public ReadOnly Property ModelLinks As New ModelLinks
-    End Class
-
-    ''' <summary>The models a drawing shows; a host adds them with Add.</summary>
-    Partial Public Class ModelLinks
-        Private _list As New List(Of ModelLink)
-
-        Public ReadOnly Property Count As Integer
-            Get
-                Return _list.Count
-            End Get
-        End Property
-
-        Public Function Add(ByVal ModelDocument As Object) As ModelLink
-            Dim lk As New ModelLink With {.ModelDocument = ModelDocument}
-            _list.Add(lk)
-            Return lk
-        End Function
-    End Class
-
-    Partial Public Class ModelLink
-        Public Property ModelDocument As Object
-    End Class
 
     Partial Public Class Sheet
         Public ReadOnly Property DrawingViews As New DrawingViews

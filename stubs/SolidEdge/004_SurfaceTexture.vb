@@ -47,23 +47,6 @@ End Namespace
 
 Namespace SolidEdgeFramework_VALRETIA
 
-    Partial Public Class Application
-        Public Property StatusBar As String = ""
-        Public Property hWnd As Integer
-        ''' <summary>1 = minimized.</summary>
-        Public Property WindowState As Integer
-
-        Public ReadOnly Property ActiveDocumentType As DocumentTypeConstants
-            Get
-                If ActiveDocument Is Nothing Then Return DocumentTypeConstants.igUnknownDocument
-                Return CType(ActiveDocument, SolidEdgeDocument).Type
-            End Get
-        End Property
-    End Class
-
-    Partial Public Class Command
-        Public Event KeyPress(ByRef KeyAscii As Short)
-    End Class
 
 End Namespace
 

@@ -22,16 +22,6 @@ Namespace SolidEdgeFramework_VALRETIA
             {ApplicationGlobalConstants.seDrivenDimColor, CLng(&H8000)},
             {ApplicationGlobalConstants.msoColNotDrvDim, 4294967295L}}
 
-        ''' <summary>The stand-in has no main window.</summary>
-        Public Property hWnd As Integer
-
-        Public ReadOnly Property ActiveDocumentType As DocumentTypeConstants
-            Get
-                If ActiveDocument Is Nothing Then Return DocumentTypeConstants.igUnknownDocument
-                Return CType(ActiveDocument, SolidEdgeDocument).Type
-            End Get
-        End Property
-
         Public Sub GetGlobalParameter(ByVal Parameter As ApplicationGlobalConstants, ByRef Value As Object)
             Value = If(GlobalParameters.ContainsKey(Parameter), GlobalParameters(Parameter), Nothing)
         End Sub

@@ -54,6 +54,7 @@ Namespace SolidEdgeFramework_VALRETIA
 
     ''' <summary>One property set: its properties by name (a missing name raises, as Solid Edge does) or by id.</summary>
     Public Class Properties
+        Implements IEnumerable
         Private _list As New List(Of [Property])
 
         Public Sub New(ByVal Name As String)
@@ -110,10 +111,15 @@ Namespace SolidEdgeFramework_VALRETIA
         Friend Sub Remove(ByVal p As [Property])
             _list.Remove(p)
         End Sub
+
+        Public Function GetEnumerator() As IEnumerator Implements IEnumerable.GetEnumerator
+            Return _list.ToList().GetEnumerator()
+        End Function
     End Class
 
     ''' <summary>The property sets of a document, by name or 1-based index, filled with Solid Edge's built-in properties.</summary>
     Public Class PropertySets
+        Implements IEnumerable
         Private _list As New List(Of Properties)
 
         Public Sub New()
@@ -146,6 +152,10 @@ Namespace SolidEdgeFramework_VALRETIA
         Public Function Item(ByVal Index As Object) As Properties
             If TypeOf Index Is String Then Return _list.First(Function(s) s.Name = CStr(Index))
             Return _list(CInt(Index) - 1)
+        End Function
+
+        Public Function GetEnumerator() As IEnumerator Implements IEnumerable.GetEnumerator
+            Return _list.GetEnumerator()
         End Function
     End Class
 

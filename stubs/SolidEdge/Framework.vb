@@ -79,6 +79,10 @@ Namespace SolidEdgeFramework_VALRETIA
 
         Public Property Version As String
         Public Property Visible As Boolean = True
+        Public Property hWnd As Integer
+        ''' <summary>1 = minimized.</summary>
+        Public Property WindowState As Integer
+        Public Property StatusBar As String = ""
         Public Property DisplayAlerts As Boolean = True
         Public ReadOnly Property ApplicationEvents As Object
             Get
@@ -101,6 +105,13 @@ Namespace SolidEdgeFramework_VALRETIA
             End Get
         End Property
         Public Property ActiveDocument As Object
+
+        Public ReadOnly Property ActiveDocumentType As DocumentTypeConstants
+            Get
+                If ActiveDocument Is Nothing Then Return DocumentTypeConstants.igUnknownDocument
+                Return CType(ActiveDocument, SolidEdgeDocument).Type
+            End Get
+        End Property
         ''' <summary>The command a tool created last; the host raises its events.</summary>
         Public Property ActiveCommand As Command
 
@@ -265,7 +276,7 @@ Namespace SolidEdgeFramework_VALRETIA
         End Sub
     End Class
 
-    Public Class Documents
+    Partial Public Class Documents
         Implements IEnumerable
         Private _app As Application
         Private _list As New List(Of SolidEdgeDocument)
@@ -324,6 +335,7 @@ Namespace SolidEdgeFramework_VALRETIA
         Public Event Deactivate()
         Public Event Terminate()
         Public Event Idle(ByVal lCount As Integer, ByRef pbMore As Boolean)
+        Public Event KeyPress(ByRef KeyAscii As Short)
 
         Public Sub New(ByVal Application As Application, ByVal Flags As Integer)
             _app = Application
@@ -347,8 +359,9 @@ Namespace SolidEdgeFramework_VALRETIA
                 Return _done
             End Get
             Set(value As Boolean)
+                Dim wasDone As Boolean = _done
                 _done = value
-                If value Then
+                If value AndAlso Not wasDone Then
                     RaiseEvent Terminate()
                     If _app.ActiveCommand Is Me Then _app.ActiveCommand = Nothing
                 End If
