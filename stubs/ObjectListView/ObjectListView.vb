@@ -32,6 +32,7 @@ Namespace BrightIdeasSoftware
 
     Public Class ObjectListView
         Inherits ListView
+        Implements System.ComponentModel.ISupportInitialize
 
         Public ReadOnly Property AllColumns As New List(Of OLVColumn)
         Public ReadOnly Property Objects As New List(Of Object)
@@ -42,6 +43,12 @@ Namespace BrightIdeasSoftware
         Public Property CellEditUseWholeCell As Boolean
         Public Property HighlightBackgroundColor As Drawing.Color
         Public Property HighlightForegroundColor As Drawing.Color
+
+        Public Sub BeginInit() Implements System.ComponentModel.ISupportInitialize.BeginInit
+        End Sub
+
+        Public Sub EndInit() Implements System.ComponentModel.ISupportInitialize.EndInit
+        End Sub
 
         Public Sub RebuildColumns()
             Columns.Clear()
