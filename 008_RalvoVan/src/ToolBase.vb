@@ -30,9 +30,9 @@ Module ToolBase
         End If
         If Opt.PrivateOptType = ProgramOptions.OptTypePrivate.REG_USER Then
             Opt.PrivatePath = PRIVATE_REG_SUB_PATH
-            PrivateOptLocation = System.IO.Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.ApplicationData), PRIVATE_CONFIG_FILE_SUB_PATH)
+            PrivateOptLocation = System.IO.Path.Combine(System.Environment.GetFolderPath(System.Environment.SpecialFolder.ApplicationData), PRIVATE_CONFIG_FILE_SUB_PATH)
         Else
-            Opt.PrivatePath = System.IO.Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.ApplicationData), PRIVATE_CONFIG_FILE_SUB_PATH)
+            Opt.PrivatePath = System.IO.Path.Combine(System.Environment.GetFolderPath(System.Environment.SpecialFolder.ApplicationData), PRIVATE_CONFIG_FILE_SUB_PATH)
             PrivateOptLocation = Opt.PrivatePath
         End If
 

@@ -1,0 +1,65 @@
+' Stand-in: the Solid Edge application members, window and object type that the Dimension Editor
+' (008) calls. Not Solid Edge; a host or test sets the window state, the handle and the select set.
+Namespace SolidEdgeFramework_VALRETIA
+
+    Public Enum ObjectType
+        igDimension = 488188096
+    End Enum
+
+    Partial Public Class Application
+        Private _window As New Window
+
+        ''' <summary>Handle of the main window; the stand-in has no window of its own.</summary>
+        Public Property hWnd As Integer
+        ''' <summary>One of SolidEdgeFramework.SeWindowState (1 = minimized).</summary>
+        Public Property WindowState As Integer = SolidEdgeFramework.SeWindowState.seWindowStateNormal
+        Public Property StatusBar As String = ""
+
+        Public ReadOnly Property ActiveDocumentType As DocumentTypeConstants
+            Get
+                If ActiveDocument Is Nothing Then Return DocumentTypeConstants.igUnknownDocument
+                Return CType(ActiveDocument, SolidEdgeDocument).Type
+            End Get
+        End Property
+
+        Public ReadOnly Property ActiveWindow As Object
+            Get
+                Return _window
+            End Get
+        End Property
+    End Class
+
+    ''' <summary>A document window; its select set holds what the user (or a test) has selected.</summary>
+    Partial Public Class Window
+        Public ReadOnly Property SelectSet As New SelectSet
+    End Class
+
+    Partial Public Class SelectSet
+        Private _list As New List(Of Object)
+
+        Public ReadOnly Property Count As Integer
+            Get
+                Return _list.Count
+            End Get
+        End Property
+
+        ''' <summary>1-based, as in Solid Edge.</summary>
+        Public Function Item(ByVal Index As Object) As Object
+            Return _list(CInt(Index) - 1)
+        End Function
+
+        ''' <summary>Selects an object, as a click in Solid Edge would.</summary>
+        Public Sub Add(ByVal Dispatch As Object)
+            _list.Add(Dispatch)
+        End Sub
+    End Class
+
+End Namespace
+
+Namespace SolidEdgeFramework_VALRETIA.SolidEdgeFramework
+    Public Enum SeWindowState
+        seWindowStateNormal = 0
+        seWindowStateMinimize = 1
+        seWindowStateMaximize = 2
+    End Enum
+End Namespace
