@@ -108,7 +108,7 @@ Module ToolBase
     Friend Sub ReleaseCOM(ByVal this As Object)
 
         If Not this Is Nothing Then
-            Marshal.ReleaseComObject(this)
+            If Marshal.IsComObject(this) Then Marshal.ReleaseComObject(this)
             this = Nothing
         End If
 

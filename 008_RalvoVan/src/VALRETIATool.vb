@@ -108,6 +108,7 @@ Public Class VALRETIATool
         Else
             ' Commands are unlocked only when the first version field equals MY_SE_VERSION.
             _CommandsUnlocked = CheckSEVersion(_SEApplication, MY_SE_VERSION)
+            _SolidEdgeMPack = GetSEMPVersion(_SEApplication)
         End If
 
         If _Nls Is Nothing Then

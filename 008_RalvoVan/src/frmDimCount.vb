@@ -24,13 +24,13 @@ Friend Class frmDimCount
         End If
         prv = Nothing
 
-        Me.Hide()
+        Me.Close()
 
     End Sub
 
     Private Sub Abort_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles CommandAbort.Click
 
-        Me.Hide()
+        Me.Close()
 
     End Sub
 
