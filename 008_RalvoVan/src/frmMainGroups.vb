@@ -1282,6 +1282,7 @@ Friend Class frmMainGroups
                 ' keeps the list free of duplicates, so there is at most one.
                 If DirectCast(thisObj, Button).Tag = GroupPosition Then
                     thisFlowLayout.Controls.Remove(DirectCast(thisObj, Button))
+                    DirectCast(thisObj, Button).Dispose()
                     Exit For
                 End If
             Next
