@@ -37,9 +37,9 @@ Public Class DimEdTests
     End Sub
 
     ''' <summary>What 012 does after the licence check: init, then the command on the active document.</summary>
-    Private Function StartPalette(Optional ByVal Language As String = "en-US") As Form
+    Private Function StartPalette() As Form
         _tool = New VALRETIATool()
-        Assert.True(_tool.InitializeToolEx(Language, _app, ""))
+        Assert.True(_tool.InitializeToolEx("en-US", _app, ""))
         _tool.StartCommand(0, _doc)
         Return Palette()
     End Function
