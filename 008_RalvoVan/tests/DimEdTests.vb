@@ -63,7 +63,7 @@ Public Class DimEdTests
     End Sub
 
     Private Shared Function LinearDimension() As Dimension
-        Dim d As New Dimension(DimTypeConstants.igDimTypeLinear, 0.1)
+        Dim d As New Dimension With {.DimensionType = DimTypeConstants.igDimTypeLinear, .Value = 0.1}
         d.AddTerminator(0, 0, 0)
         d.AddTerminator(0.1, 0, 0)
         Return d
@@ -235,7 +235,7 @@ Public Class DimEdTests
         Dim f As Form = StartPalette()
         Dim count As String = "5"
         _closer.OnModal = Sub(dlg)
-                              Find(Of TextBox)(dlg, "Text1").Text = count
+                              Find(Of System.Windows.Forms.TextBox)(dlg, "Text1").Text = count
                               Find(Of Button)(dlg, "CommandOK").PerformClick()
                           End Sub
         Dim d As Dimension = LinearDimension()
@@ -246,7 +246,7 @@ Public Class DimEdTests
         Assert.Equal("n x with the single value (n: 5), select a dimension", _app.StatusBar)
         ' A full circle of an angular dimension always shows the sum.
         count = "6"
-        Dim angle As New Dimension(DimTypeConstants.igDimTypeAngular, Math.PI / 3)
+        Dim angle As New Dimension With {.DimensionType = DimTypeConstants.igDimTypeAngular, .Value = Math.PI / 3}
         Apply(DimFunctions.MultiplyXnFullCircle, angle)
         Assert.Equal("6 x 60°", angle.PrefixString)
         Assert.Equal("( = 360° )", angle.SuffixString)

@@ -1,18 +1,7 @@
-' Stand-in: the dimension of Solid Edge's FrameworkSupport interop with its style and display data,
-' as the Dimension Editor (008) reads and sets them. Not Solid Edge: a dimension holds its display
-' settings and the points of its terminators, which a host or test gives it.
+' Stand-in: the display settings of Solid Edge's FrameworkSupport dimension (beyond those of 009_Dimension.vb)
+' with its style and display data, as the Dimension Editor (008) reads and sets them. Not Solid Edge: a
+' dimension holds its display settings and the points of its terminators, which a host or test gives it.
 Namespace SolidEdgeFrameworkSupport_VALRETIA
-
-    Public Enum DimTypeConstants
-        igDimTypeLinear = 1
-        igDimTypeRadial = 2
-        igDimTypeAngular = 3
-        igDimTypeCircularDiameter = 4
-        igDimTypeRadialDiameter = 5
-        igDimTypeSymmetricDiameter = 6
-        igDimTypeArcLength = 7
-        igDimTypeCoordinate = 8
-    End Enum
 
     Public Enum DimTermTypeConstants
         igTerminatorArrowHead = 1
@@ -70,23 +59,7 @@ Namespace SolidEdgeFrameworkSupport_VALRETIA
     End Enum
 
     Partial Public Class Dimension
-        Private _style As New DimStyle
         Private _terminators As New List(Of Double())
-
-        ''' <summary>A dimension of the given type and value (metres, or radians for angular ones).</summary>
-        Public Sub New(ByVal DimensionType As DimTypeConstants, ByVal Value As Double)
-            Me.DimensionType = DimensionType
-            Me.Value = Value
-        End Sub
-
-        Public ReadOnly Property Type As SolidEdgeFramework_VALRETIA.ObjectType = SolidEdgeFramework_VALRETIA.ObjectType.igDimension
-        Public ReadOnly Property DimensionType As DimTypeConstants
-        Public ReadOnly Property Value As Double
-        Public ReadOnly Property Style As DimStyle
-            Get
-                Return _style
-            End Get
-        End Property
 
         Public Property TerminatorPosition As Boolean
         Public Property BreakPosition As DimBreakPositionConstants
@@ -97,9 +70,6 @@ Namespace SolidEdgeFrameworkSupport_VALRETIA
         Public Property SubfixString As String = ""
         Public Property SubfixString2 As String = ""
         Public Property OverrideString As String = ""
-        Public Property PrimaryUpperTolerance As String = ""
-        Public Property PrimaryLowerTolerance As String = ""
-        Public Property PrimaryToleranceSymbol As String = ""
         ''' <summary>Fit classes of the tolerance symbol, e.g. "H7" and "g6".</summary>
         Public Property HoleClassString As String = ""
         Public Property ShaftClassString As String = ""
@@ -124,9 +94,9 @@ Namespace SolidEdgeFrameworkSupport_VALRETIA
             For i As Integer = 0 To _terminators.Count - 1
                 Dim p As Double() = _terminators(i)
                 Dim isOrigin As Boolean = (i = 0)
-                Dim shown As Boolean = _style.TerminatorDisplay = DimTermDisplayTypeConstants.seDimTermDisplayBoth OrElse
-                    (_style.TerminatorDisplay = DimTermDisplayTypeConstants.seDimTermDisplayOrigin) = isOrigin
-                data.Add(If(isOrigin, _style.OriginTerminatorType, _style.TerminatorType), shown, p(0), p(1), p(2))
+                Dim shown As Boolean = Style.TerminatorDisplay = DimTermDisplayTypeConstants.seDimTermDisplayBoth OrElse
+                    (Style.TerminatorDisplay = DimTermDisplayTypeConstants.seDimTermDisplayOrigin) = isOrigin
+                data.Add(If(isOrigin, Style.OriginTerminatorType, Style.TerminatorType), shown, p(0), p(1), p(2))
             Next
             Return data
         End Function
