@@ -144,6 +144,15 @@ Public Class DimEdTests
     End Sub
 
     <Fact>
+    Public Sub InAPartThePaletteShowsTheDimensionsOfTheSelectedFeatures()
+        _app.ActivateEnvironment("Part")
+        Dim feature As New SelectedFeature()
+        CType(_app.ActiveWindow, Window).SelectSet.Add(feature)
+        StartPalette()
+        Assert.True(feature.ShowDimensions)
+    End Sub
+
+    <Fact>
     Public Sub StartWithoutADocumentOnlyShowsAMessage()
         _tool = New VALRETIATool()
         _tool.InitializeToolEx("en-US", _app, "")
@@ -286,6 +295,11 @@ Public Class DimEdTests
         Menu.Items(0).PerformClick()
         Menu.Close()
     End Sub
+End Class
+
+''' <summary>A selected part feature, whose dimensions can be shown.</summary>
+Public Class SelectedFeature
+    Public Property ShowDimensions As Boolean
 End Class
 
 ''' <summary>A picked object that is no dimension, e.g. a line.</summary>
