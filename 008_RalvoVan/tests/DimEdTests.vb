@@ -228,6 +228,35 @@ Public Class DimEdTests
     End Sub
 
     <Fact>
+    Public Sub FitListsNeedAToleranceSymbolAndTheirClasses()
+        Dim f As Form = StartPalette()
+        Dim list As ComboBox = Find(Of ComboBox)(f, "DropDwnToleranceDisplay")
+        Dim holeOnly As Dimension = LinearDimension()
+        holeOnly.PrimaryToleranceSymbol = "H7"
+        holeOnly.HoleClassString = "H7"
+        Buttons(f).First(Function(b) CInt(b.Tag) = DimFunctions.DimValueTolClass).PerformClick()
+        list.SelectedIndex = 2
+        _app.ActiveCommand.Mouse.FireClick(0, 0, 0, holeOnly)
+        Assert.Equal(DimDispTypeConstants.igDimDispTypeClass, holeOnly.DisplayType)
+        Assert.True(holeOnly.UseStandardLimitAndFitTolerance)
+        ' A hole/shaft fit needs both classes.
+        holeOnly = LinearDimension()
+        holeOnly.PrimaryToleranceSymbol = "H7"
+        holeOnly.HoleClassString = "H7"
+        Dim fit As Dimension = LinearDimension()
+        fit.PrimaryToleranceSymbol = "H7/g6"
+        fit.HoleClassString = "H7"
+        fit.ShaftClassString = "g6"
+        Buttons(f).First(Function(b) CInt(b.Tag) = DimFunctions.DimValueHoleShaft).PerformClick()
+        Assert.Equal(3, list.Items.Count)
+        list.SelectedIndex = 1
+        _app.ActiveCommand.Mouse.FireClick(0, 0, 0, holeOnly)
+        _app.ActiveCommand.Mouse.FireClick(0, 0, 0, fit)
+        Assert.Equal(DimDispTypeConstants.igDimDispTypeNoParen, holeOnly.DisplayType)
+        Assert.Equal(DimDispTypeConstants.igDimDispTypeDimPlusMin, fit.DisplayType)
+    End Sub
+
+    <Fact>
     Public Sub AlphaTolerancesNeedMaintenancePackTwo()
         Dim f As Form = StartPalette()
         Dim d As Dimension = LinearDimension()
