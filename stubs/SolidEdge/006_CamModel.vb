@@ -108,11 +108,6 @@ Namespace SolidEdgeFrameworkSupport_VALRETIA
         seDimDispTypeNoParenSS = 14
     End Enum
 
-    Partial Public Class Dimension
-        Public Property DisplayType As DimDispTypeConstants = DimDispTypeConstants.igDimDispNominal
-        Public Property UseStandardLimitAndFitTolerance As Boolean
-    End Class
-
 End Namespace
 
 Namespace SolidEdgePart_VALRETIA

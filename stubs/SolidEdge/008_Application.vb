@@ -9,19 +9,6 @@ Namespace SolidEdgeFramework_VALRETIA
     Partial Public Class Application
         Private _window As New Window
 
-        ''' <summary>Handle of the main window; the stand-in has no window of its own.</summary>
-        Public Property hWnd As Integer
-        ''' <summary>One of SolidEdgeFramework.SeWindowState (1 = minimized).</summary>
-        Public Property WindowState As Integer = SolidEdgeFramework.SeWindowState.seWindowStateNormal
-        Public Property StatusBar As String = ""
-
-        Public ReadOnly Property ActiveDocumentType As DocumentTypeConstants
-            Get
-                If ActiveDocument Is Nothing Then Return DocumentTypeConstants.igUnknownDocument
-                Return CType(ActiveDocument, SolidEdgeDocument).Type
-            End Get
-        End Property
-
         Public ReadOnly Property ActiveWindow As Object
             Get
                 Return _window

@@ -41,23 +41,6 @@ Namespace SolidEdgeFrameworkSupport_VALRETIA
         seDimNTSNoSymbol = 0
     End Enum
 
-    Public Enum DimDispTypeConstants
-        igDimDispTypeNoParen = 0
-        igDimDispTypeRefNoParen = 1
-        igDimDispTypeBaseNoParen = 2
-        igDimDispTypeNoParenPlusMin = 3
-        igDimDispTypeNoParenClass = 4
-        igDimDispTypeClass = 5
-        igDimDispTypeDimNP = 6
-        igDimDispTypeDimPlusMin = 7
-        igDimDispTypeHoleShaftNoParenDimPlusMin = 8
-        seDimDispTypeNoParenSS = 9
-        seDimDispProjectedAndNoParen = 10
-        seDimDispAddTolAlpha = 11
-        seDimDispAddTolAlphaPlusMinus = 12
-        seDimDispDimAndClassTolAlpha = 13
-    End Enum
-
     Partial Public Class Dimension
         Private _terminators As New List(Of Double())
 
