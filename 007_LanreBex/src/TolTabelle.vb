@@ -527,7 +527,7 @@ Module TolTabelle
             AutoDockY = 0.0#
             ' AutoDoc fills StartX and StartY through ByRef. The manual offsets are ignored.
             AutoDoc.GetAutoDockPosition(ThisSheet, TabAttributes, StartX, StartY,
-                                        TCmd.SETable(DimCount), TCmd.SETable.Width)
+                                        TCmd.SETable.Height(DimCount), TCmd.SETable.Width)
         Else
             SSetup = ThisSheet.SheetSetup
             Select Case TabAttributes.SelectPosWPF

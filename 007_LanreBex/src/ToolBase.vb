@@ -460,6 +460,7 @@ Friend Module ToolBase
     Friend Sub ReleaseCOM(ByVal this As Object)
 
         If this Is Nothing = False Then
+            If Not System.Runtime.InteropServices.Marshal.IsComObject(this) Then Return
             ' The parameter is ByVal, so clearing it does not clear the caller's variable; the
             ' caller must not use the object afterwards.
             System.Runtime.InteropServices.Marshal.ReleaseComObject(this)

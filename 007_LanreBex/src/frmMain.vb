@@ -62,6 +62,23 @@ Friend Class frmMain
 
     End Sub
 
+    ''' <summary>
+    ''' Shown: takes the displayed settings of the command and fills the form. Hidden: keeps the form
+    ''' position in the private options.
+    ''' </summary>
+    Private Sub Form1_VisibleChanged(ByVal sender As Object, ByVal e As System.EventArgs)
+        If Me.Visible Then
+            If Not initialized Then
+                FormTabAttributes = CType(VALRETIATool.MyCommands.CurrentCommand.CmdDefinition.ToolSteps, Command1Steps).DisplayedTabAttributes
+                InitializeForm(VALRETIATool.MyCommands.CurrentCommand)
+            End If
+        Else
+            With VALRETIATool.ToolOptions.PrivateConfig
+                ToolBase.GetCurrentLocation(Me, .SettingsFormFloating, .SettingsFormLeft, .SettingsFormTop)
+            End With
+        End If
+    End Sub
+
     Private Sub WindowFloat_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles WindowFloat.Click
         Dim LeerCode As Integer
 
