@@ -504,11 +504,15 @@ Namespace SolidEdgeFrameworkSupport_VALRETIA
             Return t
         End Function
 
+        Friend Sub Include(ByVal t As TextBox)
+            _list.Add(t)
+        End Sub
+
         ''' <summary>Deleting a box removes it from the sheet and from its group.</summary>
         Friend Sub Remove(ByVal t As TextBox)
-            _list.Remove(t)
+            Sheet.TextBoxes._list.Remove(t)
             For Each g As Group In Sheet.Groups
-                g.TextBoxes.Remove(t)
+                g.TextBoxes._list.Remove(t)
             Next
         End Sub
 
@@ -517,26 +521,23 @@ Namespace SolidEdgeFrameworkSupport_VALRETIA
         End Function
     End Class
 
-    ''' <summary>The text boxes of a group; deleting one deletes it from the sheet.</summary>
-    Public Class GroupTextBoxes
-        Inherits ItemList(Of TextBox)
-    End Class
-
     Public Class Group
         Private _owner As Groups
 
         Friend Sub New(ByVal Owner As Groups)
             _owner = Owner
+            TextBoxes = New TextBoxes(Owner.Sheet)
         End Sub
 
         Public Property UserDefinedName As String
         Public Property Locatable As Boolean = True
-        Public ReadOnly Property TextBoxes As New GroupTextBoxes
+        ''' <summary>The text boxes of the group; deleting one deletes it from the sheet.</summary>
+        Public ReadOnly Property TextBoxes As TextBoxes
         Public ReadOnly Property Lines2d As New Lines2d
 
         Public Sub AddToGroup(ByVal Count As Integer, ByVal Items As Array)
             For i As Integer = 0 To Count - 1
-                If TypeOf Items.GetValue(i) Is TextBox Then TextBoxes.Add(CType(Items.GetValue(i), TextBox))
+                If TypeOf Items.GetValue(i) Is TextBox Then TextBoxes.Include(CType(Items.GetValue(i), TextBox))
             Next
         End Sub
 
