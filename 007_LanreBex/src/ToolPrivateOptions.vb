@@ -3,7 +3,7 @@ Imports System.IO
 Imports System.Xml
 Imports System.Xml.Serialization
 
-Friend Class ToolPrivateOptions
+Public Class ToolPrivateOptions
     Private _SettingsFormFloating As Boolean
     Private _SettingsFormTop As Integer
     Private _SettingsFormLeft As Integer
