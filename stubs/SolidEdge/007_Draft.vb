@@ -1,25 +1,11 @@
 ' Stand-in: the members of Solid Edge's Draft, Framework and FrameworkSupport interop that the tolerance table
-' tool (007) calls: sheets with their sections, backgrounds, layers, groups, text boxes with borders, lines,
-' balloons, block occurrences, dimensions, attribute sets and units. In-memory: the collections hold what is
-' added. Not Solid Edge; no COM. Add*/New members let a host or a test build a drawing.
+' tool (007) calls beyond those of 009_*.vb: documents with sheets in sections, layers, named groups of text
+' boxes with borders, the sheet's dimensions, units, the window and global parameters. In-memory: the
+' collections hold what is added. Not Solid Edge; no COM. AddSheet/Add*/Set* let a host or a test build a drawing.
 Namespace SolidEdgeFramework_VALRETIA
 
     Public Enum ApplicationGlobalConstants
         appGlobalParameterClassTable = 215
-    End Enum
-
-    Public Enum KeyPointType
-        igKeyPointNone = 0
-        igKeyPointEnd = 1
-        igKeyPointMiddle = 2
-        igKeyPointCenter = 3
-        igArcCenter = 4
-    End Enum
-
-    Public Enum AttributeTypeConstants
-        igAttrTypeInteger = 3
-        igAttrTypeDouble = 5
-        igVariantStringAttribute = 8
     End Enum
 
     Partial Public Class Application
@@ -172,68 +158,6 @@ Namespace SolidEdgeFramework_VALRETIA
         End Function
     End Class
 
-    Public Class Attribute
-        Public Property Name As String
-        Public Property Value As Object
-        Public Property Type As Integer
-    End Class
-
-    Public Class AttributeSet
-        Implements IEnumerable
-        Private _list As New List(Of Attribute)
-
-        Public Property SetName As String
-
-        Public ReadOnly Property Count As Integer
-            Get
-                Return _list.Count
-            End Get
-        End Property
-
-        Public Function Add(ByVal Name As String, ByVal Type As AttributeTypeConstants) As Attribute
-            Dim a As New Attribute With {.Name = Name, .Type = Type}
-            _list.Add(a)
-            Return a
-        End Function
-
-        Public Sub Remove(ByVal Name As String)
-            _list.RemoveAll(Function(a) a.Name = Name)
-        End Sub
-
-        Public Function GetEnumerator() As IEnumerator Implements IEnumerable.GetEnumerator
-            Return _list.GetEnumerator()
-        End Function
-    End Class
-
-    Public Class AttributeSets
-        Implements IEnumerable
-        Private _list As New List(Of AttributeSet)
-
-        Public ReadOnly Property Count As Integer
-            Get
-                Return _list.Count
-            End Get
-        End Property
-
-        Public Function Add(ByVal Name As String) As AttributeSet
-            Dim s As New AttributeSet With {.SetName = Name}
-            _list.Add(s)
-            Return s
-        End Function
-
-        Public Sub Remove(ByVal Name As String)
-            _list.RemoveAll(Function(s) s.SetName = Name)
-        End Sub
-
-        Public Function Contains(ByVal Name As String) As Boolean
-            Return _list.Any(Function(s) s.SetName = Name)
-        End Function
-
-        Public Function GetEnumerator() As IEnumerator Implements IEnumerable.GetEnumerator
-            Return _list.GetEnumerator()
-        End Function
-    End Class
-
 End Namespace
 
 Namespace SolidEdgeConstants_VALRETIA
@@ -263,8 +187,8 @@ Namespace SolidEdgeDraft_VALRETIA
             End Get
         End Property
 
-        ''' <summary>Host side: adds a sheet of the given section (A3 landscape unless sized) and makes a working
-        ''' sheet the active one.</summary>
+        ''' <summary>Host side: adds a sheet of the given section (A3 landscape unless sized); a working sheet
+        ''' becomes the active one.</summary>
         Public Function AddSheet(ByVal Name As String, Optional ByVal Section As SheetSectionTypeConstants = SheetSectionTypeConstants.igWorkingSection) As Sheet
             Dim s As New Sheet(Me, Name, Section)
             _sheets.Add(s)
@@ -277,11 +201,6 @@ Namespace SolidEdgeDraft_VALRETIA
         Public Property Type As SheetSectionTypeConstants
     End Class
 
-    Public Class SheetSetup
-        Public Property SheetWidth As Double = 0.42
-        Public Property SheetHeight As Double = 0.297
-    End Class
-
     Public Class SheetWindow
         ''' <summary>Counts Update calls.</summary>
         Public ReadOnly Property UpdateCount As Integer
@@ -290,16 +209,16 @@ Namespace SolidEdgeDraft_VALRETIA
         End Sub
     End Class
 
-    Public Class Sheet
-        Private _attributeSets As New SolidEdgeFramework_VALRETIA.AttributeSets
+    ''' <summary>A sheet of a document, in a section, with its layers; new text boxes go on the active layer.</summary>
+    Partial Public Class Sheet
+        Private _layers As SolidEdgeFramework_VALRETIA.Layers
 
         Friend Sub New(ByVal Document As DraftDocument, ByVal Name As String, ByVal Section As SheetSectionTypeConstants)
             Me.Document = Document
             Me.Name = Name
             Me.Section = New Section With {.Type = Section}
-            Layers = New SolidEdgeFramework_VALRETIA.Layers(Me)
-            TextBoxes = New SolidEdgeFrameworkSupport_VALRETIA.TextBoxes(Me)
-            Groups = New SolidEdgeFrameworkSupport_VALRETIA.Groups(Me)
+            TextBoxes.Sheet = Me
+            Groups.Sheet = Me
         End Sub
 
         Public Property Name As String
@@ -310,27 +229,15 @@ Namespace SolidEdgeDraft_VALRETIA
             End Get
         End Property
         Public ReadOnly Property Section As Section
-        Public ReadOnly Property SheetSetup As New SheetSetup
-        Public Property Background As Sheet
-        Public Property BackgroundVisible As Boolean
-        Public ReadOnly Property Layers As SolidEdgeFramework_VALRETIA.Layers
-        Public ReadOnly Property TextBoxes As SolidEdgeFrameworkSupport_VALRETIA.TextBoxes
-        Public ReadOnly Property Groups As SolidEdgeFrameworkSupport_VALRETIA.Groups
         Public ReadOnly Property Dimensions As New SolidEdgeFrameworkSupport_VALRETIA.Dimensions
-        Public ReadOnly Property Lines2d As New SolidEdgeFrameworkSupport_VALRETIA.Lines2d
-        Public ReadOnly Property Balloons As New SolidEdgeFrameworkSupport_VALRETIA.Balloons
-        Public ReadOnly Property BlockOccurrences As New BlockOccurrences
         Public ReadOnly Property DrawingViews As New List(Of DrawingView)
 
-        Public ReadOnly Property AttributeSets As SolidEdgeFramework_VALRETIA.AttributeSets
+        Public ReadOnly Property Layers As SolidEdgeFramework_VALRETIA.Layers
             Get
-                Return _attributeSets
+                If _layers Is Nothing Then _layers = New SolidEdgeFramework_VALRETIA.Layers(Me)
+                Return _layers
             End Get
         End Property
-
-        Public Function IsAttributeSetPresent(ByVal Name As String) As Boolean
-            Return _attributeSets.Contains(Name)
-        End Function
 
         Public Sub Activate()
             Document.ActiveSheet = Me
@@ -341,57 +248,9 @@ Namespace SolidEdgeDraft_VALRETIA
         Public Property Sheet As Sheet
     End Class
 
-    Public Class BlockView
-        Public ReadOnly Property Lines2d As New SolidEdgeFrameworkSupport_VALRETIA.Lines2d
-    End Class
-
-    Public Class BlockOccurrence
-        Public Property XMin As Double
-        Public Property YMin As Double
-        Public Property XMax As Double
-        Public Property YMax As Double
-        Public ReadOnly Property BlockView As New BlockView
-
-        Public Sub Range(ByRef x1 As Double, ByRef y1 As Double, ByRef x2 As Double, ByRef y2 As Double)
-            x1 = XMin : y1 = YMin : x2 = XMax : y2 = YMax
-        End Sub
-    End Class
-
-    Public Class BlockOccurrences
-        Inherits SolidEdgeFrameworkSupport_VALRETIA.ItemList(Of BlockOccurrence)
-    End Class
-
 End Namespace
 
 Namespace SolidEdgeFrameworkSupport_VALRETIA
-
-    ''' <summary>A collection of the stand-in: Count, Item(1 to Count), For Each; Add/Remove for the host.</summary>
-    Public Class ItemList(Of T)
-        Implements IEnumerable
-        Protected _list As New List(Of T)
-
-        Public ReadOnly Property Count As Integer
-            Get
-                Return _list.Count
-            End Get
-        End Property
-
-        Public Function Item(ByVal Index As Integer) As T
-            Return _list(Index - 1)
-        End Function
-
-        Public Sub Add(ByVal Value As T)
-            _list.Add(Value)
-        End Sub
-
-        Public Sub Remove(ByVal Value As T)
-            _list.Remove(Value)
-        End Sub
-
-        Public Function GetEnumerator() As IEnumerator Implements IEnumerable.GetEnumerator
-            Return _list.ToList().GetEnumerator()
-        End Function
-    End Class
 
     Public Enum TextHorizontalAlignmentConstants
         igTextAlignLeft = 0
@@ -415,240 +274,115 @@ Namespace SolidEdgeFrameworkSupport_VALRETIA
         Public Property HorizontalAlignment As TextHorizontalAlignmentConstants
     End Class
 
-    ''' <summary>A text box: by two points it has that size, placed by one point it takes the size of its text
-    ''' (0.6 x text size a character, one text size a line).</summary>
-    Public Class TextBox
-        Private _owner As TextBoxes
-        Private _width As Double = -1
-        Private _height As Double = -1
+    ''' <summary>A text box: placed by two points it keeps that size; placed by one point it takes the size of its
+    ''' text (0.6 x text size a character, one text size a line).</summary>
+    Partial Public Class TextBox
+        Private _text As String = ""
+        Friend Owner As TextBoxes
+        Friend SizeFromText As Boolean
 
-        Friend Sub New(ByVal Owner As TextBoxes, ByVal X As Double, ByVal Y As Double)
-            _owner = Owner
-            Me.X = X
-            Me.Y = Y
-            Layer = Owner.Sheet.Layers.ActiveLayer.Name
-        End Sub
-
-        Public Property X As Double
-        Public Property Y As Double
-        Public Property Text As String = ""
+        Public Property Text As String
+            Get
+                Return _text
+            End Get
+            Set(value As String)
+                _text = value
+                If SizeFromText Then
+                    Width = _text.Split(ControlChars.Lf).Max(Function(l) l.Length) * Edit.TextSize * 0.6
+                    Height = _text.Split(ControlChars.Lf).Length * Edit.TextSize
+                End If
+            End Set
+        End Property
         Public ReadOnly Property Edit As New TextEdit
-        Public Property Layer As String
+        Public Property Layer As String = ""
         Public Property BorderOffset As Double
         Public Property BorderLineStyle As String
         Public Property BorderLineWidth As Double
         Public Property BorderType As TextBorderTypeConstants
         Public Property PlacementType As TextPlacementTypeConstants
 
-        Public Property Width As Double
-            Get
-                If _width >= 0 Then Return _width
-                Return Text.Split(ControlChars.Lf).Max(Function(l) l.Length) * Edit.TextSize * 0.6
-            End Get
-            Set(value As Double)
-                _width = value
-            End Set
-        End Property
-
-        Public Property Height As Double
-            Get
-                If _height >= 0 Then Return _height
-                Return Text.Split(ControlChars.Lf).Length * Edit.TextSize
-            End Get
-            Set(value As Double)
-                _height = value
-            End Set
-        End Property
-
         ''' <summary>Key points 0 to 7 run round the box from the lower left corner; 4 is the upper right.</summary>
         Public Sub GetKeyPoint(ByVal Index As Integer, ByRef x As Double, ByRef y As Double, ByRef z As Double, ByRef KeyPointType As SolidEdgeFramework_VALRETIA.KeyPointType, ByRef HandleType As Integer)
-            Dim xs As Double() = {X, X + Width / 2, X + Width, X + Width, X + Width, X + Width / 2, X, X}
-            Dim ys As Double() = {Y, Y, Y, Y + Height / 2, Y + Height, Y + Height, Y + Height, Y + Height / 2}
+            Dim xs As Double() = {Me.X, Me.X + Width / 2, Me.X + Width, Me.X + Width, Me.X + Width, Me.X + Width / 2, Me.X, Me.X}
+            Dim ys As Double() = {Me.Y - Height, Me.Y - Height, Me.Y - Height, Me.Y - Height / 2, Me.Y, Me.Y, Me.Y, Me.Y - Height / 2}
             x = xs(Index) : y = ys(Index) : z = 0
         End Sub
 
+        ''' <summary>Removes the box from its sheet and from the groups of the sheet.</summary>
         Public Sub Delete()
-            _owner.Remove(Me)
+            If Owner Is Nothing Then Return
+            Owner.Remove(Me)
+            If Owner.Sheet Is Nothing Then Return
+            For Each g As Group In Owner.Sheet.Groups
+                g.TextBoxes.Remove(Me)
+            Next
         End Sub
     End Class
 
-    Public Class TextBoxes
-        Implements IEnumerable
-        Private _list As New List(Of TextBox)
+    Partial Public Class TextBoxes
+        Friend Property Sheet As SolidEdgeDraft_VALRETIA.Sheet
 
-        Friend Sub New(ByVal Sheet As SolidEdgeDraft_VALRETIA.Sheet)
-            Me.Sheet = Sheet
-        End Sub
-
-        Friend ReadOnly Property Sheet As SolidEdgeDraft_VALRETIA.Sheet
-
-        Public ReadOnly Property Count As Integer
-            Get
-                Return _list.Count
-            End Get
-        End Property
-
-        Public Function Item(ByVal Index As Integer) As TextBox
-            Return _list(Index - 1)
-        End Function
-
-        Public Function Add(ByVal x As Double, ByVal y As Double, ByVal z As Double) As TextBox
-            Dim t As New TextBox(Me, x, y)
-            _list.Add(t)
-            Return t
+        Public Overloads Function Add(ByVal x As Double, ByVal y As Double, ByVal z As Double) As TextBox
+            Return Place(New TextBox With {.X = x, .Y = y, .SizeFromText = True})
         End Function
 
         Public Function AddByTwoPoints(ByVal x1 As Double, ByVal y1 As Double, ByVal z1 As Double, ByVal x2 As Double, ByVal y2 As Double, ByVal z2 As Double) As TextBox
-            Dim t As New TextBox(Me, Math.Min(x1, x2), Math.Min(y1, y2)) With {.Width = Math.Abs(x2 - x1), .Height = Math.Abs(y2 - y1), .PlacementType = TextPlacementTypeConstants.igTwoPoint}
-            _list.Add(t)
-            Return t
+            Return Place(New TextBox With {.X = Math.Min(x1, x2), .Y = Math.Max(y1, y2), .Width = Math.Abs(x2 - x1), .Height = Math.Abs(y2 - y1), .PlacementType = TextPlacementTypeConstants.igTwoPoint})
         End Function
 
-        Friend Sub Include(ByVal t As TextBox)
-            _list.Add(t)
-        End Sub
-
-        ''' <summary>Deleting a box removes it from the sheet and from its group.</summary>
-        Friend Sub Remove(ByVal t As TextBox)
-            Sheet.TextBoxes._list.Remove(t)
-            For Each g As Group In Sheet.Groups
-                g.TextBoxes._list.Remove(t)
-            Next
-        End Sub
-
-        Public Function GetEnumerator() As IEnumerator Implements IEnumerable.GetEnumerator
-            Return _list.ToList().GetEnumerator()
+        Private Function Place(ByVal t As TextBox) As TextBox
+            t.Owner = Me
+            If Sheet IsNot Nothing Then t.Layer = Sheet.Layers.ActiveLayer.Name
+            Add(t)
+            Return t
         End Function
     End Class
 
-    Public Class Group
-        Private _owner As Groups
+    Partial Public Class Group
+        Friend Owner As Groups
 
-        Friend Sub New(ByVal Owner As Groups)
-            _owner = Owner
-            TextBoxes = New TextBoxes(Owner.Sheet)
-        End Sub
-
-        Public Property UserDefinedName As String
+        Public Property UserDefinedName As String = ""
         Public Property Locatable As Boolean = True
         ''' <summary>The text boxes of the group; deleting one deletes it from the sheet.</summary>
-        Public ReadOnly Property TextBoxes As TextBoxes
-        Public ReadOnly Property Lines2d As New Lines2d
+        Public ReadOnly Property TextBoxes As New TextBoxes
 
         Public Sub AddToGroup(ByVal Count As Integer, ByVal Items As Array)
             For i As Integer = 0 To Count - 1
-                If TypeOf Items.GetValue(i) Is TextBox Then TextBoxes.Include(CType(Items.GetValue(i), TextBox))
+                If TypeOf Items.GetValue(i) Is TextBox Then TextBoxes.Add(CType(Items.GetValue(i), TextBox))
             Next
         End Sub
 
         Public Sub Delete()
-            _owner.Remove(Me)
+            If Owner IsNot Nothing Then Owner.Remove(Me)
         End Sub
     End Class
 
-    Public Class Groups
-        Implements IEnumerable
-        Private _list As New List(Of Group)
+    Partial Public Class Groups
+        Friend Property Sheet As SolidEdgeDraft_VALRETIA.Sheet
 
-        Friend Sub New(ByVal Sheet As SolidEdgeDraft_VALRETIA.Sheet)
-            Me.Sheet = Sheet
-        End Sub
-
-        Friend ReadOnly Property Sheet As SolidEdgeDraft_VALRETIA.Sheet
-
-        Public ReadOnly Property Count As Integer
-            Get
-                Return _list.Count
-            End Get
-        End Property
-
-        Public Function Item(ByVal Index As Integer) As Group
-            Return _list(Index - 1)
-        End Function
-
-        Public Function Add(Optional ByVal Name As String = "") As Group
-            Dim g As New Group(Me) With {.UserDefinedName = Name}
-            _list.Add(g)
+        Public Overloads Function Add(ByVal Name As String) As Group
+            Dim g As New Group With {.UserDefinedName = Name, .Owner = Me}
+            Add(g)
             Return g
         End Function
-
-        Friend Sub Remove(ByVal g As Group)
-            _list.Remove(g)
-        End Sub
-
-        Public Function GetEnumerator() As IEnumerator Implements IEnumerable.GetEnumerator
-            Return _list.ToList().GetEnumerator()
-        End Function
     End Class
 
-    Public Class Line2d
-        Public Sub New(ByVal x1 As Double, ByVal y1 As Double, ByVal x2 As Double, ByVal y2 As Double)
-            Me.X1 = x1 : Me.Y1 = y1 : Me.X2 = x2 : Me.Y2 = y2
-        End Sub
-
-        Public Property X1 As Double
-        Public Property Y1 As Double
-        Public Property X2 As Double
-        Public Property Y2 As Double
-
+    Partial Public Class Line2d
+        ''' <summary>Direction of the line from its start point, radians.</summary>
         Public ReadOnly Property Angle As Double
             Get
                 Return Math.Atan2(Y2 - Y1, X2 - X1)
             End Get
         End Property
+    End Class
 
-        Public ReadOnly Property Length As Double
-            Get
-                Return Math.Sqrt((X2 - X1) ^ 2 + (Y2 - Y1) ^ 2)
-            End Get
-        End Property
-
-        Public Sub GetStartPoint(ByRef x As Double, ByRef y As Double)
-            x = X1 : y = Y1
-        End Sub
-
-        Public Sub GetEndPoint(ByRef x As Double, ByRef y As Double)
-            x = X2 : y = Y2
-        End Sub
-
+    Partial Public Class Balloon
+        ''' <summary>The box of the callout: its text and the clearance around it.</summary>
         Public Sub Range(ByRef xMin As Double, ByRef yMin As Double, ByRef xMax As Double, ByRef yMax As Double)
-            xMin = Math.Min(X1, X2) : yMin = Math.Min(Y1, Y2) : xMax = Math.Max(X1, X2) : yMax = Math.Max(Y1, Y2)
+            Dim dx As Double = CalloutTextWidth / 2 + Style.TextClearanceGap * Style.Height
+            Dim dy As Double = Style.Height / 2 + Style.VerticalBoxGap * Style.Height
+            xMin = X - dx : yMin = Y - dy : xMax = X + dx : yMax = Y + dy
         End Sub
-    End Class
-
-    Public Class Lines2d
-        Inherits ItemList(Of Line2d)
-
-        Public Function AddBy2Points(ByVal x1 As Double, ByVal y1 As Double, ByVal x2 As Double, ByVal y2 As Double) As Line2d
-            Dim l As New Line2d(x1, y1, x2, y2)
-            Add(l)
-            Return l
-        End Function
-    End Class
-
-    Public Class Balloon
-        Public Property Callout As Integer = 1
-        Public Property Leader As Boolean
-        Public Property XMin As Double
-        Public Property YMin As Double
-        Public Property XMax As Double
-        Public Property YMax As Double
-
-        Public Sub Range(ByRef x1 As Double, ByRef y1 As Double, ByRef x2 As Double, ByRef y2 As Double)
-            x1 = XMin : y1 = YMin : x2 = XMax : y2 = YMax
-        End Sub
-    End Class
-
-    Public Class Balloons
-        Inherits ItemList(Of Balloon)
-    End Class
-
-    Public Class DimStyle
-        Public Property Name As String = "Normal"
-    End Class
-
-    Partial Public Class Dimension
-        Public Property Style As New DimStyle
     End Class
 
     Public Class Dimensions
