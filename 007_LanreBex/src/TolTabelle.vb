@@ -494,6 +494,7 @@ Module TolTabelle
                     R_Value.Add(DimInfo)
                     If Not DimInfo Is Nothing AndAlso DimInfo.HasHoleShaftClass Then
                         DimInfo = New SEDimTolInfoEx(Dim1, True, SEDimTolInfo.ToleranceClassReadMode.OnlyHoleShaftClasses)
+                        R_Value.Add(DimInfo)
                     End If
                 Case TolTablePreferences.DimFilterConstants.TolerancesAndClasses
                     If Not (DimInfo.HasTolerance Or DimInfo.HasClass) Then
@@ -502,6 +503,7 @@ Module TolTabelle
                     R_Value.Add(DimInfo)
                     If Not DimInfo Is Nothing AndAlso DimInfo.HasHoleShaftClass Then
                         DimInfo = New SEDimTolInfoEx(Dim1, True, SEDimTolInfo.ToleranceClassReadMode.OnlyHoleShaftClasses)
+                        R_Value.Add(DimInfo)
                     End If
                 Case TolTablePreferences.DimFilterConstants.OnlyTolerances
                     If Not DimInfo.HasTolerance Then
@@ -536,15 +538,14 @@ Module TolTabelle
                     StartY = TabAttributes.TablePreferences.BottomL
                 Case TolTablePreferences.TablePosition.TopLeft
                     StartX = TabAttributes.TablePreferences.LeftT
-                    ' Top positions measure down from the sheet height and subtract one cell
-                    ' height. For a sheet height of 297, TopL 10 and CellHeight 5, StartY is 297 -
-                    ' 10 - 5 = 282.
-                    StartY = SSetup.SheetHeight - TabAttributes.TablePreferences.TopL - TabAttributes.TablePreferences.CellHeight
+                    ' Top positions measure down from the sheet height to the top edge of the table.
+                    ' For a sheet height of 297 and TopL 10, StartY is 297 - 10 = 287.
+                    StartY = SSetup.SheetHeight - TabAttributes.TablePreferences.TopL
                 Case TolTablePreferences.TablePosition.TopRight
                     ' Right positions measure in from the sheet width. For a width of 420 and
                     ' RightT 10, StartX is 410.
                     StartX = SSetup.SheetWidth - TabAttributes.TablePreferences.RightT
-                    StartY = SSetup.SheetHeight - TabAttributes.TablePreferences.TopR - TabAttributes.TablePreferences.CellHeight
+                    StartY = SSetup.SheetHeight - TabAttributes.TablePreferences.TopR
                 Case TolTablePreferences.TablePosition.BottomRight
                     StartX = SSetup.SheetWidth - TabAttributes.TablePreferences.RightB
                     StartY = TabAttributes.TablePreferences.BottomR

@@ -258,6 +258,7 @@ Friend Class TolTableProperties
                 If bSecondLanguageFound = False Then
                     TablePreferences.SecondLanguageRow = ""
                 End If
+                UpdateSecondLanguage(TablePreferences.SecondLanguageRow)
 
             End If
 

@@ -65,9 +65,38 @@ Public Class ToleranceTableTests
         Return attrs.GetAttributeByName(s, "TolTableAttr")
     End Function
 
+    Private Function AddDim(ByVal Value As Double, Optional ByVal Upper As String = "", Optional ByVal Lower As String = "", Optional ByVal Symbol As String = "") As Dimension
+        Dim d As New Dimension With {.Value = Value, .PrimaryUpperTolerance = Upper, .PrimaryLowerTolerance = Lower, .PrimaryToleranceSymbol = Symbol}
+        _sheet.Dimensions.Add(d)
+        Return d
+    End Function
+
+    ''' <summary>A drawing frame on the background, the fit classes H7 and g6 in the class table of Solid Edge, and
+    ''' dimensions: a hole/shaft fit, a fit, one without tolerance, a toleranced one and the fit once more.</summary>
+    Private Sub Drawing()
+        _background.Lines2d.AddBy2Points(0.01, 0.01, 0.41, 0.01)
+        _background.Lines2d.AddBy2Points(0.41, 0.01, 0.41, 0.287)
+        _background.Lines2d.AddBy2Points(0.41, 0.287, 0.01, 0.287)
+        _background.Lines2d.AddBy2Points(0.01, 0.287, 0.01, 0.01)
+        Dim classes As String = Path.Combine(_global, "classes.txt")
+        File.WriteAllLines(classes, {"; class;over;up to;upper;lower (um)", "H7;30;50;25;0", "H7;50;80;30;0", "g6;50;80;-10;-29"})
+        _app.SetGlobalParameter(ApplicationGlobalConstants.appGlobalParameterClassTable, classes)
+        AddDim(0.06, Symbol:="H7/g6")
+        AddDim(0.04, Symbol:="H7")
+        AddDim(0.01)
+        AddDim(0.025, "+0.1", "-0.05")
+        AddDim(0.04, Symbol:="H7")
+    End Sub
+
+    Private Sub AssertTopLeft(ByVal t As TextBox, ByVal x As Double, ByVal y As Double)
+        Assert.Equal(x, t.X, 9)
+        Assert.Equal(y, t.Y, 9)
+    End Sub
+
     <Fact>
     Public Sub ToolInfoCommandTableAndActivationAsTheAddinReadsThem()
         Dim info As New VALRETIAToolInfo
+        info.SetLanguage("en-US")
         Assert.Equal("en-US", info.GetLanguage())
         Assert.Equal({"ClsTab", "Tolerance Table", "{E09F1CA6-8902-413e-A2F4-EEC3C46D4392}"}, {info.GetToolShortName(), info.GetToolName(), info.GetToolKey()})
         Assert.Equal({4, 110}, {info.GetToolIndex(), info.GetToolSEVersion()})
@@ -106,6 +135,89 @@ Public Class ToleranceTableTests
         ' The drawing unit is set back when Solid Edge ends the command.
         Assert.Equal(1, _doc.UnitsOfMeasure.Item(SolidEdgeConstants_VALRETIA.UnitTypeConstants.igUnitDistance).Units)
         Assert.Null(_app.ActiveCommand)
+    End Sub
+
+    <Fact>
+    Public Sub InsertsTheTableOfTolerancedAndFitDimensionsInsideTheFrame()
+        Drawing()
+        ' A note in the upper left corner of the frame: the table is placed right of it.
+        _background.TextBoxes.Add(New TextBox With {.X = 0.01, .Y = 0.287, .Width = 0.05, .Height = 0.02})
+        Assert.True(Init())
+        Run(0)
+        Dim g As Group = Table(_sheet)
+        Assert.Equal({"Passmaß", "Abmaß",
+                      "25", "+0.100" & vbLf & "-0.050",
+                      "40 H7", "+0.025" & vbLf & "0",
+                      "60 g6", "-0.010" & vbLf & "-0.029",
+                      "60 H7", "+0.030" & vbLf & "0"}, Texts(g).Select(Function(t) t.Trim()))
+        AssertTopLeft(g.TextBoxes.Item(1), 0.06, 0.287)
+        AssertTopLeft(g.TextBoxes.Item(2), 0.084, 0.287)
+        AssertTopLeft(g.TextBoxes.Item(3), 0.06, 0.287 - 0.00573)
+        Assert.Equal(0.00573, g.TextBoxes.Item(3).Height, 9)
+        Assert.Equal(TextBorderTypeConstants.igTextBorderTypeRectangular, g.TextBoxes.Item(3).BorderType)
+        Assert.Equal(0.0035 / 2, g.TextBoxes.Item(4).Edit.TextSize, 9)
+        Assert.Equal(10, _sheet.TextBoxes.Count)
+    End Sub
+
+    <Fact>
+    Public Sub RefreshRedrawsTheChangedValuesWhereTheTableWasMovedTo()
+        Drawing()
+        Dim d As Dimension = AddDim(0.03, "+0.2", "0")
+        Assert.True(Init())
+        Run(0)
+        For Each t As TextBox In Table(_sheet).TextBoxes
+            t.X += 0.1
+        Next
+        d.PrimaryUpperTolerance = "+0.3"
+        _sheet.Dimensions.Remove(_sheet.Dimensions.Item(1))
+        Run(0)
+        Dim g As Group = Table(_sheet)
+        Assert.Equal({"Passmaß", "Abmaß", "25", "+0.100" & vbLf & "-0.050", "30", "+0.300" & vbLf & "0", "40 H7", "+0.025" & vbLf & "0"},
+                     Texts(g).Select(Function(t) t.Trim()))
+        AssertTopLeft(g.TextBoxes.Item(1), 0.11, 0.287)
+        Assert.Equal(8, _sheet.TextBoxes.Count)
+    End Sub
+
+    <Fact>
+    Public Sub SettingsOfTheBackgroundSheetAreUsedAndStoredOnTheSheet()
+        Drawing()
+        Dim prefs As New TolTablePreferences With {.TabellenForm = TolTablePreferences.TableForm.Limits, .AutoAlign = False,
+            .SelectPos = TolTablePreferences.TablePosition.TopRight, .RightT = 0.02, .TopR = 0.03, .PrimaryLanguage = "",
+            .Filter = TolTablePreferences.DimFilterConstants.OnlyTolerances}
+        TolTablePreferences.SavePasTabAttributes(_background, prefs)
+        Assert.True(Init())
+        Run(0)
+        Dim g As Group = Table(_sheet)
+        ' Right to left from the chosen corner: the limits, then the value; the headers come from the tool's texts.
+        Assert.Equal({"Limits", "Dimension", "25.100" & vbLf & "24.950", "25"}, Texts(g).Select(Function(t) t.Trim()))
+        AssertTopLeft(g.TextBoxes.Item(1), 0.42 - 0.02 - 0.025, 0.297 - 0.03)
+        AssertTopLeft(g.TextBoxes.Item(2), 0.42 - 0.02 - 0.025 - 0.024, 0.297 - 0.03)
+        Assert.Contains("<TabellenForm>Limits</TabellenForm>", Stored(_sheet))
+    End Sub
+
+    <Fact>
+    Public Sub TheSecondHeaderLineIsInTheChosenLanguage()
+        TolTablePreferences.SavePasTabAttributes(_sheet, New TolTablePreferences With {.SecondLanguageRow = "en-US"})
+        Assert.True(Init())
+        Run(0)
+        Assert.Equal({"Passmaß", "Dimension", "", "Abmaß", "Deviation", ""}, Texts(Table(_sheet)))
+    End Sub
+
+    <Fact>
+    Public Sub SettingsInTheOldFormatAreUpgraded()
+        AddDim(0.025, "+0.1", "-0.05")
+        Dim attrs As New VALRETIA.SolidEdge.Model.SEAttributes With {.AttributeListName = "PBUSETools"}
+        attrs.SetAttributeByName(_sheet, "TolTableAttr", "<TolTableProperties><TabellenForm>TolerancesLimits</TabellenForm><LineHeight>0.008</LineHeight>" &
+                                 "<AutoAlign>false</AutoAlign><SelectPos>BottomLeft</SelectPos><LeftB>0.02</LeftB><BottomL>0.03</BottomL></TolTableProperties>")
+        Assert.True(Init())
+        Run(0)
+        Dim g As Group = Table(_sheet)
+        ' Bottom left: the row first, the header above it, each 8 mm high.
+        Assert.Equal({"25", "+0.100" & vbLf & "-0.050", "25.100" & vbLf & "24.950", "Passmaß", "Abmaß", "Grenzmaß"}, Texts(g).Select(Function(t) t.Trim()))
+        AssertTopLeft(g.TextBoxes.Item(1), 0.02, 0.03 + 0.008)
+        Assert.Equal(0.008, g.TextBoxes.Item(1).Height, 9)
+        Assert.Contains("<TolTableProperties1", Stored(_sheet))
+        Assert.Contains("<CellHeight>0.008</CellHeight>", Stored(_sheet))
     End Sub
 
     <Fact>
