@@ -221,6 +221,56 @@ Public Class ToleranceTableTests
     End Sub
 
     <Fact>
+    Public Sub TheDialogsJobsThroughTheTableLogic()
+        ' frmMain hosts WPF, which does not run here; its buttons call these.
+        Drawing()
+        Assert.True(Init())
+        Dim handler As New CommandHandler(VALRETIATool.MyCommands) With {.SETable = New SE_Table}
+        TolTabelle.InitObjects(handler)
+        Dim props As New TolTableProperties(VALRETIATool.ToolOptions.GlobalConfig) With {.TabellenFormWPF = TolTablePreferences.TableForm.TolerancesLimits}
+        ' Redraw: widths and row height fitted to the texts, the table at its calculated place.
+        TolTabelle.CorrectColWidthAndHeight(props, handler.SETable.HeaderTexts)
+        TolTabelle.PositionOption = TolTableProperties.TablePositionOption.CalculatedPosition
+        TolTabelle.PasTab_Zeichnen(handler, props, Nothing)
+        Assert.Equal({"Passmaß", "Abmaß", "Grenzmaß"}, Texts(Table(_sheet)).Take(3))
+        Assert.Equal(0.0035, Table(_sheet).TextBoxes.Item(4).Height, 9)
+        ' Save to the background sheet, then delete the table with its settings on the sheet.
+        TolTabelle.SavePassTabAttributes(props.TablePreferences, True)
+        TolTabelle.SavePassTabAttributes(props.TablePreferences, False)
+        TolTabelle.Delete_PasTab(handler)
+        TolTabelle.ClearWorkingPassTabAttributes()
+        Assert.Null(Table(_sheet))
+        Assert.Equal("", Stored(_sheet))
+        Assert.Contains("<TabellenForm>TolerancesLimits</TabellenForm>", Stored(_background))
+        ' The user's own copy of the preferences.
+        VALRETIATool.ToolOptions.SaveToUserUpgradePath(props.TablePreferences, props.TablePreferences.FilePrefsVersion)
+        Dim userCopy As String = Path.Combine(VALRETIATool.ToolOptions.GlobalPrefsUserPath, VALRETIATool.ToolOptions.GlobalConfigFilename)
+        Assert.Contains("<TabellenForm>TolerancesLimits</TabellenForm>", File.ReadAllText(userCopy))
+        TolTabelle.ReleaseObjects()
+    End Sub
+
+    <Fact>
+    Public Sub WrongVersionMissingPreferencesAndNoDocumentAreRefused()
+        ' Another major version of Solid Edge: the commands stay locked.
+        Assert.False(Init(New Application(109)))
+        Assert.Equal(0, _tool.GetUpdatedUICommand(0))
+        _tool.StartCommand(0, CObj(_doc))
+        Assert.Null(_app.ActiveCommand)
+        ' No global preferences: a message names the file and the commands stay locked.
+        File.Delete(Path.Combine(_global, "ClsTab.xml"))
+        Assert.False(Init())
+        Assert.StartsWith("ClsTab: The global preferences of the tolerance table cannot be read:", _closer.Shown.Single())
+        Assert.Contains(Path.Combine(_global, "ClsTab.xml"), _closer.Shown.Single())
+        Assert.Equal(0, _tool.GetUpdatedUICommand(2))
+        ' With preferences but without a document.
+        File.Copy(Path.Combine(SETools, "Preferences", "ClsTab.xml"), Path.Combine(_global, "ClsTab.xml"))
+        Assert.True(Init())
+        _tool.StartCommand(0, Nothing)
+        Assert.Equal("Tolerance Table: Keine Referenz auf SE Dokument", _closer.Shown.Last().Replace("LanreBex: ", "Tolerance Table: "))
+        Assert.Null(_app.ActiveCommand)
+    End Sub
+
+    <Fact>
     Public Sub EraseRemovesTheTableAndItsSettings()
         Assert.True(Init())
         Run(0)
