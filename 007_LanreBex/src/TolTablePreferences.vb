@@ -529,7 +529,7 @@ Public Class TolTablePreferences
         SeAttr.AttributeListName = ATTR_LIST_NAME
 
         ' AndAlso skips the presence check when the list is empty.
-        Return SeAttr.AttributesCount(DftSheet) > 0 AndAlso SeAttr.IsAttributePresent(DftSheet, ATTR_NAME_TOL_TAB, 0)
+        Return SeAttr.AttributesCount(DftSheet) > 0 AndAlso SeAttr.IsAttributePresent(DftSheet, ATTR_NAME_TOL_TAB)
     End Function
 
 #End Region
