@@ -278,7 +278,7 @@ Public Class ToleranceTableTests
         Assert.Null(Table(_sheet))
         Assert.Equal(0, _sheet.TextBoxes.Count)
         Assert.Equal("", Stored(_sheet))
-        Assert.Equal(1, CType(_app.ActiveWindow, SheetWindow).UpdateCount)
+        Assert.Equal(1, CType(_app.ActiveWindow, Window).UpdateCount)
     End Sub
 
     <Fact>

@@ -238,6 +238,7 @@ Namespace SolidEdgeDraft_VALRETIA
     End Class
 
     Partial Public Class DrawingViews
+        Implements IEnumerable
         Private _list As New List(Of DrawingView)
 
         Public ReadOnly Property Count As Integer
@@ -256,6 +257,10 @@ Namespace SolidEdgeDraft_VALRETIA
             Dim dv As New DrawingView With {.ModelLink = ModelLink}
             _list.Add(dv)
             Return dv
+        End Function
+
+        Public Function GetEnumerator() As IEnumerator Implements IEnumerable.GetEnumerator
+            Return _list.GetEnumerator()
         End Function
     End Class
 

@@ -53,8 +53,6 @@ End Namespace
 Namespace SolidEdgeDraft_VALRETIA
 
     Partial Public Class DraftDocument
-        ''' <summary>A new drawing has one sheet; the host may set another.</summary>
-        Public Property ActiveSheet As New Sheet
         ''' <summary>The models the drawing's views show; the host adds them with ModelLinks.Add.</summary>
         Public ReadOnly Property ModelLinks As New ModelLinks
     End Class
@@ -89,50 +87,16 @@ End Namespace
 Namespace SolidEdgeFrameworkSupport_VALRETIA
 
     Partial Public Class Group
-        Public Property UserDefinedName As String = ""
-        Public ReadOnly Property TextBoxes As New ItemList(Of TextBox)
         Public ReadOnly Property SurfaceFinishSymbols As New ItemList(Of SurfaceFinishSymbol)
-
-        Public Sub AddToGroup(ByVal Count As Integer, ByVal Items As Array)
-            For i As Integer = 0 To Count - 1
-                If TypeOf Items.GetValue(i) Is TextBox Then TextBoxes.Add(CType(Items.GetValue(i), TextBox))
-                If TypeOf Items.GetValue(i) Is SurfaceFinishSymbol Then SurfaceFinishSymbols.Add(CType(Items.GetValue(i), SurfaceFinishSymbol))
-            Next
-        End Sub
-    End Class
-
-    Partial Public Class Groups
-        Public Overloads Function Add(ByVal Name As String) As Group
-            Dim g As New Group With {.UserDefinedName = Name}
-            MyBase.Add(g)
-            Return g
-        End Function
-    End Class
-
-    Public Class TextEdit
-        Public Property Font As String = "Arial"
-        Public Property TextSize As Double = 0.0035
     End Class
 
     Partial Public Class TextBox
-        Public Property Text As String = ""
-        Public ReadOnly Property Edit As New TextEdit
-
         Public Sub Range(ByRef XMin As Double, ByRef YMin As Double, ByRef XMax As Double, ByRef YMax As Double)
             XMin = X
             YMin = Y
             XMax = X + Text.Length * Edit.TextSize * 0.6
             YMax = Y + Edit.TextSize
         End Sub
-    End Class
-
-    Partial Public Class TextBoxes
-        ''' <summary>A new, empty text box with its origin at (x, y).</summary>
-        Public Overloads Function Add(ByVal x As Double, ByVal y As Double, ByVal z As Double) As TextBox
-            Dim t As New TextBox With {.X = x, .Y = y}
-            MyBase.Add(t)
-            Return t
-        End Function
     End Class
 
     ''' <summary>Font and text size of a surface texture symbol.</summary>

@@ -55,7 +55,7 @@ Namespace SolidEdgeFramework_VALRETIA
         End Function
     End Class
 
-    Public Class Window
+    Partial Public Class Window
         Public ReadOnly Property View As New View
     End Class
 
@@ -68,13 +68,14 @@ Namespace SolidEdgeFramework_VALRETIA
         End Sub
     End Class
 
-    Public Class UnitsOfMeasure
+    Partial Public Class UnitsOfMeasure
         ''' <summary>Distances (metres) as millimetres, angles (radians) as degrees, with two decimals and the unit.</summary>
         Public Function FormatUnit(ByVal UnitType As Integer, ByVal Value As Double, Optional ByVal PrecisionConstant As Object = Nothing) As Object
             Dim decimals As Integer = If(PrecisionConstant Is Nothing, 2, CInt(PrecisionConstant))
             If UnitType = SolidEdgeConstants_VALRETIA.UnitTypeConstants.igUnitAngle Then
                 Return (Value * 180.0 / Math.PI).ToString("F" & decimals) & " °"
             End If
+            If PrecisionConstant Is Nothing AndAlso Item(UnitType).Units = 17 Then Return (Value * 1000).ToString("0.##", CultureInfo.InvariantCulture) & " mm"
             Return (Value * 1000.0).ToString("F" & decimals) & " mm"
         End Function
     End Class

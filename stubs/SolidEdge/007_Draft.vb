@@ -4,57 +4,34 @@
 ' collections hold what is added. Not Solid Edge; no COM. AddSheet/Add*/Set* let a host or a test build a drawing.
 Namespace SolidEdgeFramework_VALRETIA
 
-    Public Enum ApplicationGlobalConstants
-        appGlobalParameterClassTable = 215
-    End Enum
-
     Partial Public Class Application
-        Private _globals As New Dictionary(Of ApplicationGlobalConstants, Object)
-        Private _window As New SolidEdgeDraft_VALRETIA.SheetWindow
 
-        Public Property hWnd As Integer
-        Public Property StatusBar As String = ""
-        Public Property WindowState As Integer
         Public Property ScreenUpdating As Boolean = True
         Public ReadOnly Property ActiveSelectSet As New SelectSet
         ''' <summary>Counts DoIdle calls.</summary>
         Public ReadOnly Property IdleCount As Integer
 
-        Public ReadOnly Property ActiveDocumentType As DocumentTypeConstants
-            Get
-                If ActiveDocument Is Nothing Then Return DocumentTypeConstants.igUnknownDocument
-                Return CType(ActiveDocument, SolidEdgeDocument).Type
-            End Get
-        End Property
-
-        Public ReadOnly Property ActiveWindow As Object
-            Get
-                Return _window
-            End Get
-        End Property
-
         Public Sub DoIdle()
             _IdleCount += 1
         End Sub
 
-        Public Sub GetGlobalParameter(ByVal Parameter As ApplicationGlobalConstants, ByRef Value As Object)
-            Value = If(_globals.ContainsKey(Parameter), _globals(Parameter), "")
-        End Sub
-
         ''' <summary>Host side: the value Solid Edge keeps for a global parameter (a file path, ...).</summary>
         Public Sub SetGlobalParameter(ByVal Parameter As ApplicationGlobalConstants, ByVal Value As Object)
-            _globals(Parameter) = Value
+            GlobalParameters(Parameter) = Value
         End Sub
     End Class
 
-    Partial Public Class Command
-        Public Event KeyPress(ByRef KeyAscii As Short)
+    Partial Public Class SelectSet
+        Public Sub RemoveAll()
+            _list.Clear()
+        End Sub
     End Class
 
-    Public Class SelectSet
-        Public ReadOnly Property Items As New List(Of Object)
-        Public Sub RemoveAll()
-            Items.Clear()
+    Partial Public Class Window
+        ''' <summary>Counts Update calls.</summary>
+        Public ReadOnly Property UpdateCount As Integer
+        Public Sub Update()
+            _UpdateCount += 1
         End Sub
     End Class
 
@@ -139,17 +116,12 @@ Namespace SolidEdgeFramework_VALRETIA
     End Class
 
     ''' <summary>Distance readout: unit 17 (the one the tool sets) is millimetres, values are metres.</summary>
-    Public Class UnitsOfMeasure
+    Partial Public Class UnitsOfMeasure
         Private _items As New Dictionary(Of SolidEdgeConstants_VALRETIA.UnitTypeConstants, UnitOfMeasure)
 
         Public Function Item(ByVal UnitType As SolidEdgeConstants_VALRETIA.UnitTypeConstants) As UnitOfMeasure
             If Not _items.ContainsKey(UnitType) Then _items(UnitType) = New UnitOfMeasure With {.Units = 1}
             Return _items(UnitType)
-        End Function
-
-        Public Function FormatUnit(ByVal UnitType As SolidEdgeConstants_VALRETIA.UnitTypeConstants, ByVal Value As Double) As Object
-            If Item(UnitType).Units = 17 Then Return (Value * 1000).ToString("0.##", Globalization.CultureInfo.InvariantCulture) & " mm"
-            Return Value.ToString(Globalization.CultureInfo.InvariantCulture) & " m"
         End Function
 
         Public Function ParseUnit(ByVal UnitType As SolidEdgeConstants_VALRETIA.UnitTypeConstants, ByVal Text As String) As Object
@@ -158,13 +130,6 @@ Namespace SolidEdgeFramework_VALRETIA
         End Function
     End Class
 
-End Namespace
-
-Namespace SolidEdgeConstants_VALRETIA
-    Public Enum UnitTypeConstants
-        igUnitDistance = 1
-        igUnitAngle = 2
-    End Enum
 End Namespace
 
 Namespace SolidEdgeDraft_VALRETIA
@@ -177,7 +142,8 @@ Namespace SolidEdgeDraft_VALRETIA
     Partial Public Class DraftDocument
         Private _sheets As New List(Of Sheet)
 
-        Public Property ActiveSheet As Sheet
+        ''' <summary>A new drawing has one sheet; AddSheet adds more.</summary>
+        Public Property ActiveSheet As New Sheet
         Public ReadOnly Property UnitsOfMeasure As New SolidEdgeFramework_VALRETIA.UnitsOfMeasure
         Public ReadOnly Property SelectSet As New SolidEdgeFramework_VALRETIA.SelectSet
 
@@ -201,12 +167,9 @@ Namespace SolidEdgeDraft_VALRETIA
         Public Property Type As SheetSectionTypeConstants
     End Class
 
+    ''' <summary>The window of a drawing (the stand-in application has one window).</summary>
     Public Class SheetWindow
-        ''' <summary>Counts Update calls.</summary>
-        Public ReadOnly Property UpdateCount As Integer
-        Public Sub Update()
-            _UpdateCount += 1
-        End Sub
+        Inherits SolidEdgeFramework_VALRETIA.Window
     End Class
 
     ''' <summary>A sheet of a document, in a section, with its layers; new text boxes go on the active layer.</summary>
@@ -230,7 +193,6 @@ Namespace SolidEdgeDraft_VALRETIA
         End Property
         Public ReadOnly Property Section As Section
         Public ReadOnly Property Dimensions As New SolidEdgeFrameworkSupport_VALRETIA.Dimensions
-        Public ReadOnly Property DrawingViews As New List(Of DrawingView)
 
         Public ReadOnly Property Layers As SolidEdgeFramework_VALRETIA.Layers
             Get
@@ -244,7 +206,7 @@ Namespace SolidEdgeDraft_VALRETIA
         End Sub
     End Class
 
-    Public Class DrawingView
+    Partial Public Class DrawingView
         Public Property Sheet As Sheet
     End Class
 
@@ -349,6 +311,7 @@ Namespace SolidEdgeFrameworkSupport_VALRETIA
         Public Sub AddToGroup(ByVal Count As Integer, ByVal Items As Array)
             For i As Integer = 0 To Count - 1
                 If TypeOf Items.GetValue(i) Is TextBox Then TextBoxes.Add(CType(Items.GetValue(i), TextBox))
+                If TypeOf Items.GetValue(i) Is SurfaceFinishSymbol Then SurfaceFinishSymbols.Add(CType(Items.GetValue(i), SurfaceFinishSymbol))
             Next
         End Sub
 

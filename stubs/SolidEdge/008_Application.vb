@@ -7,7 +7,7 @@ Namespace SolidEdgeFramework_VALRETIA
     End Enum
 
     Partial Public Class Application
-        Private _window As New Window
+        Private _window As New SolidEdgeDraft_VALRETIA.SheetWindow
 
         Public ReadOnly Property ActiveWindow As Object
             Get
