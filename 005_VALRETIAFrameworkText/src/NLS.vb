@@ -220,7 +220,7 @@ Public Class NLS
     End Function
 
     Private Function LangSearchFileString(ByVal App As String, ByVal Culture As String) As String
-        Return App & "_lan_" & Culture.Substring(0, 2) & "-??.txt"
+        Return App & "_lan_" & Culture.Substring(0, 2).ToLower() & "-??.txt"
     End Function
 
     Private Function GetLangFilename(ByVal Appl As String, ByVal Culture As String, ByVal Path As String, ByRef ResultCulture As String) As String

@@ -842,6 +842,9 @@ Friend Class SEAddinToolInfo
         Dim types() As Type
         Try
             types = thisAsm.GetExportedTypes
+        Catch ex As ReflectionTypeLoadException
+            ' Types that need an assembly this system lacks (WPF under Mono) are left out.
+            types = ex.Types.Where(Function(ty) ty IsNot Nothing).ToArray()
         Catch ex As Exception
             logger.Fatal(ex.Message)
             MsgBox("Error loading DLL:" & vbCrLf & thisFile & vbCrLf & ex.Message)

@@ -23,7 +23,7 @@ Namespace SolidEdgeFramework_VALRETIA
             {ApplicationGlobalConstants.msoColNotDrvDim, 4294967295L}}
 
         Public Sub GetGlobalParameter(ByVal Parameter As ApplicationGlobalConstants, ByRef Value As Object)
-            Value = If(GlobalParameters.ContainsKey(Parameter), GlobalParameters(Parameter), Nothing)
+            Value = If(GlobalParameters.ContainsKey(Parameter), GlobalParameters(Parameter), "")
         End Sub
     End Class
 
