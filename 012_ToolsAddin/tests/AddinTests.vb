@@ -32,6 +32,7 @@ Public Class AddinTests
     <Fact>
     Public Sub ConnectLoadsTheToolsFolderAndTheLicences()
         Assert.Equal(vbLf & "VALRETIA Werkzeuge", _addinObject.Description)
+        Assert.Equal("https://www.cad-partner.example", Microsoft.Win32.Registry.GetValue("HKEY_CURRENT_USER\Software\Unigraphics Solutions\Solid Edge\Version 110\StartupPage\CurrentLinks", "Sample CAD Partner", Nothing))
         Assert.Equal(1, _addinObject.Sinks.Count)
         Assert.Contains("init de-DE Application", VALRETIATool.Calls)
         Dim tools = mod_Commands.m_AddinTools.Tools

@@ -29,6 +29,8 @@ Public Module SEHost
     ''' <summary>Starts Solid Edge's part: application, add-in connection, every environment, the active one.</summary>
     Public Function Connect(ByVal MajorVersion As Integer, ByRef Addin As ISolidEdgeAddIn) As AddIn
         SolidEdgeInstallData_VALRETIA.SEInstallData.MajorVersion = MajorVersion
+        ' Solid Edge keeps its user settings under this key; add-ins write below it.
+        Microsoft.Win32.Registry.CurrentUser.CreateSubKey("Software\Unigraphics Solutions\Solid Edge\Version " & MajorVersion).Close()
         Dim app As New Application(MajorVersion)
         Dim addinObject As New AddIn(app, "{535F00BD-BC62-472E-9ED2-0F8D397947EF}")
         Addin = CType(CreateObject(ADDIN_PROGID), ISolidEdgeAddIn)
@@ -56,6 +58,12 @@ Public Module SEHost
             Dim line As String = Console.ReadLine()
             If line Is Nothing Then Exit Do
             Dim parts As String() = line.Trim().Split({" "c}, 2)
+            ' Solid Edge calls the add-in only for the command ids it registered.
+            Dim registered As Boolean = parts.Length > 1 AndAlso app.Environments.Cast(Of Environment).Any(Function(e) e.AddInCommandIDs.Contains(CInt(Val(parts(1)))))
+            If (parts(0) = "ui" OrElse parts(0) = "run") AndAlso Not registered Then
+                Console.WriteLine("no command with id " & parts(1))
+                Continue Do
+            End If
             Try
                 Select Case parts(0).ToLower()
                     Case "list"
