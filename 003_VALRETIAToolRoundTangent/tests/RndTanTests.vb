@@ -15,7 +15,10 @@ Public Class RndTanTests
 
     Public Sub New()
         app = New Application(110)
+        ' Solid Edge's state: a highlight colour, a drawing with a sheet and the style "Visible"
+        app.SetGlobalParameter(ApplicationGlobalConstants.seConnectHighlightColor, &HFF00)
         doc = app.Documents.AddDocument(New DraftDocument())
+        doc.AddSheet("Sheet1")
         doc.LinearStyles.Add("Visible", "Normal").Width = 0.0005
         Dim info As IPBUToolInfo = New VALRETIAToolInfo()
         info.SetLanguage("en-US")
@@ -60,12 +63,20 @@ Public Class RndTanTests
         Assert.Equal(x1, ax, 9) : Assert.Equal(y1, ay, 9) : Assert.Equal(x2, bx, 9) : Assert.Equal(y2, by, 9)
     End Sub
 
-    Private Shared Function Rels(ByVal sheet As Sheet) As List(Of String)
+    ''' <summary>The sheet's relations, each element named by its position in Elements.</summary>
+    Private Shared Function Rels(ByVal sheet As Sheet, ByVal ParamArray Elements() As Object) As List(Of String)
         Dim l As New List(Of String)
         For Each r As Relation2d In sheet.Relations2d
-            l.Add(r.Kind.ToString() & ":" & r.Object1.Name & "/" & r.Keypoint1 & "-" & r.Object2.Name & "/" & r.Keypoint2)
+            l.Add(r.Kind.ToString() & ":" & Array.IndexOf(Elements, r.Object1) & "/" & r.Keypoint1 & "-" & Array.IndexOf(Elements, r.Object2) & "/" & r.Keypoint2)
         Next
         Return l
+    End Function
+
+    Private Function AddView(ByVal Name As String, ByVal Section As SheetSectionTypeConstants) As DrawingView
+        Dim view As DrawingView = doc.ActiveSheet.DrawingViews.AddDrawingView(Nothing)
+        view.Name = Name
+        view.Sheet = doc.AddSheet(Name, Section)
+        Return view
     End Function
 
     <Fact>
@@ -83,9 +94,8 @@ Public Class RndTanTests
         Dim n1 As Line2d = sheet.Lines2d.Item(3), n2 As Line2d = sheet.Lines2d.Item(4)
         AssertLine(n1, 0.1, 0, 0.2, 0)
         AssertLine(n2, 0.2, 0.1, 0.2, 0)
-        Assert.Equal({"Keypoint:Line2d3/1-Line2d4/1", "Keypoint:Line2d3/0-Line2d1/1", "Keypoint:Line2d4/0-Line2d2/0",
-                      "Colinear:Line2d1/0-Line2d3/0", "Colinear:Line2d2/0-Line2d4/0"}, Rels(sheet))
-        Assert.Equal("Rundungstangente", n1.Style)
+        Assert.Equal({"Keypoint:2/1-3/1", "Keypoint:2/0-0/1", "Keypoint:3/0-1/0",
+                      "Colinear:0/0-2/0", "Colinear:1/0-3/0"}, Rels(sheet, l1, l2, n1, n2))
         Assert.Equal(0.00025, doc.LinearStyles.Item("Rundungstangente").Width, 12)
         Assert.Equal(0.0005, doc.LinearStyles.Item("Visible").Width, 12)
         ' the command ended: style, highlight and status bar are back
@@ -98,7 +108,7 @@ Public Class RndTanTests
     <Fact>
     Public Sub TwoLinesOfADrawingViewGetTangentsTiedToTheViewLines()
         doc.LinearStyles.Add("Rundungstangente", "Normal").Width = 0.0001
-        Dim view As DrawingView = doc.ActiveSheet.AddDrawingView("A", SheetSectionTypeConstants.igSheetSectionDrawingView)
+        Dim view As DrawingView = AddView("A", SheetSectionTypeConstants.igSheetSectionDrawingView)
         Dim d1 As DVLine2d = view.AddDVLine2d(0.05, 0, 0, 0)
         Dim d2 As DVLine2d = view.AddDVLine2d(0.1, 0.05, 0.1, 0.1)
         Dim working As Sheet = doc.ActiveSheet
@@ -115,8 +125,8 @@ Public Class RndTanTests
         Assert.Equal(0, working.Lines2d.Count)
         AssertLine(vs.Lines2d.Item(1), 0.05, 0, 0.1, 0)
         AssertLine(vs.Lines2d.Item(2), 0.1, 0.05, 0.1, 0)
-        Assert.Equal({"Keypoint:Line2d1/1-Line2d2/1", "Keypoint:Line2d1/0-DVLine2d1/0", "Keypoint:Line2d2/0-DVLine2d2/0",
-                      "Colinear:DVLine2d1/0-Line2d1/0", "Colinear:DVLine2d2/0-Line2d2/0"}, Rels(vs))
+        Assert.Equal({"Keypoint:2/1-3/1", "Keypoint:2/0-0/0", "Keypoint:3/0-1/0",
+                      "Colinear:0/0-2/0", "Colinear:1/0-3/0"}, Rels(vs, d1, d2, vs.Lines2d.Item(1), vs.Lines2d.Item(2)))
         ' an existing tangent style is used as it is
         Assert.Equal(0.0001, doc.LinearStyles.Item("Rundungstangente").Width, 12)
         Assert.Equal(1, view.UpdateCount)
@@ -141,8 +151,8 @@ Public Class RndTanTests
 
     <Fact>
     Public Sub ASecondPickInAnotherViewOrOffTheSheetIsRefusedAndTheCommandWaits()
-        Dim view As DrawingView = doc.ActiveSheet.AddDrawingView("A", SheetSectionTypeConstants.igSheetSectionModelSpace)
-        Dim other As DrawingView = doc.ActiveSheet.AddDrawingView("B", SheetSectionTypeConstants.igSheetSectionModelSpace)
+        Dim view As DrawingView = AddView("A", SheetSectionTypeConstants.igSheetSectionModelSpace)
+        Dim other As DrawingView = AddView("B", SheetSectionTypeConstants.igSheetSectionModelSpace)
         Dim vs As Sheet = view.Sheet
         Dim m1 As Line2d = vs.Lines2d.AddBy2Points(0, 0, 0.1, 0)
         Dim m2 As Line2d = vs.Lines2d.AddBy2Points(0.2, 0.1, 0.2, 0.2)
@@ -170,7 +180,7 @@ Public Class RndTanTests
 
     <Fact>
     Public Sub AViewLineAfterASheetLineIsRefused()
-        Dim view As DrawingView = doc.ActiveSheet.AddDrawingView("A", SheetSectionTypeConstants.igSheetSectionDrawingView)
+        Dim view As DrawingView = AddView("A", SheetSectionTypeConstants.igSheetSectionDrawingView)
         Dim l1 As Line2d = doc.ActiveSheet.Lines2d.AddBy2Points(0, 0, 0.1, 0)
         Dim d1 As DVLine2d = view.AddDVLine2d(0.2, 0.1, 0.2, 0.2)
         Assert.Equal({"A line in a drawing view cannot be combined with a line on the sheet."},

@@ -137,6 +137,8 @@ Namespace SolidEdgeDraft_VALRETIA
     Public Enum SheetSectionTypeConstants
         igWorkingSection = 0
         igBackgroundSection = 1
+        igSheetSectionModelSpace = 2
+        igSheetSectionDrawingView = 3
     End Enum
 
     Partial Public Class DraftDocument

@@ -4,6 +4,9 @@ Namespace SolidEdgeFramework_VALRETIA
 
     Public Enum ObjectType
         igDimension = 488188096
+        igLine2d = 1252379340
+        igReference3d = -1594685440
+        igDrawingView = -1614236216
     End Enum
 
     Partial Public Class Application
