@@ -20,7 +20,8 @@ Namespace SolidEdgeFramework_VALRETIA
         Public ReadOnly Property GlobalParameters As New Dictionary(Of ApplicationGlobalConstants, Object) From {
             {ApplicationGlobalConstants.seDimColor, CLng(&HC00000)},
             {ApplicationGlobalConstants.seDrivenDimColor, CLng(&H8000)},
-            {ApplicationGlobalConstants.msoColNotDrvDim, 4294967295L}}
+            {ApplicationGlobalConstants.msoColNotDrvDim, 4294967295L},
+            {ApplicationGlobalConstants.seConnectHighlightColor, CLng(&HFFFF)}}
 
         Public Sub GetGlobalParameter(ByVal Parameter As ApplicationGlobalConstants, ByRef Value As Object)
             Value = If(GlobalParameters.ContainsKey(Parameter), GlobalParameters(Parameter), "")
