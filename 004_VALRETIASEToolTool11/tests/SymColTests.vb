@@ -14,7 +14,7 @@ Imports Xunit
 Public Class SymColTests
     Implements IDisposable
     Private Const DRAFT_CATID As String = "{08244193-B78D-11D2-9216-00C04F79BE98}"
-    Private ReadOnly _closer As New DialogCloser()
+    Private ReadOnly _closer As New SEHost.DialogCloser()
     Private ReadOnly _app As New Application(109)
     Private ReadOnly _tool As New VALRETIATool
     Private ReadOnly _doc As New DraftDocument
@@ -228,7 +228,7 @@ Public Class SymColTests
 
         Assert.Equal(0, _sheet.SurfaceFinishSymbols.Count)
         Assert.Equal(0, _sheet.Groups.Count)
-        Assert.Equal({"No start position is set for the paper size igIsoB4Wide."}, _closer.Shown)
+        Assert.EndsWith(": No start position is set for the paper size igIsoB4Wide.", _closer.Shown.Single())
     End Sub
 
     ''' <summary>The file the licence manager writes for a tool's preferences (ProgramOptions named after the tool).</summary>

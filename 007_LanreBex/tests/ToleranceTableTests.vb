@@ -16,7 +16,7 @@ Public Class ToleranceTableTests
     Private Const DETAIL_ENV As String = "{08244193-b78d-11d2-9216-00c04f79be98}"
     Private Shared ReadOnly SETools As String = Path.GetDirectoryName(Reflection.Assembly.GetEntryAssembly().Location)
     Private ReadOnly _global As String = Path.Combine(Path.GetTempPath(), "clstab_" & Guid.NewGuid().ToString("N"))
-    Private ReadOnly _closer As New DialogCloser()
+    Private ReadOnly _closer As New SEHost.DialogCloser()
     Private ReadOnly _app As New Application(110)
     Private ReadOnly _doc As New DraftDocument
     Private ReadOnly _background As Sheet
