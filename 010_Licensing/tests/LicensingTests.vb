@@ -80,6 +80,30 @@ Public Class LicensingTests
     End Sub
 
     <Fact>
+    Public Sub ToolPreferencesAreEditedAndSavedInTheGlobalFolder()
+        Dim dir As String = Directory.CreateDirectory(Path.Combine(Path.GetTempPath(), "globprefs_" & Guid.NewGuid().ToString("N"))).FullName
+        File.Copy(Path.Combine(Tools().DefaultGlobalPreferencesPath, "SymCol.xml"), Path.Combine(dir, "SymCol.xml"))
+        Try
+            _form.txtGlobalPref.Text = dir
+            CallPrivate("txtGlobalPref_Leave", _form, EventArgs.Empty)
+            Dim prefs As New Licensing.Preferences With {.Tools = Tools(), .ToolKey = 11, .EditMode = True,
+                .ProgramOptions = CType(GetType(Licensing.frmMain).GetField("ProgOptions", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(_form), Licensing.MyProgramOptions),
+                .MsgNLS = CType(GetType(Licensing.frmMain).GetField("MyNLS", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(_form), VALRETIA.Framework.Text.NLS)}
+            prefs.InitForm()
+            Assert.True(prefs.IsInitialized)
+            Dim page As Object = CType(prefs.TabControl1.TabPages(0).Controls(0), PropertyGrid).SelectedObject
+            page.GroupName = "SymbolSummary2"
+            _closer.Answer = DialogResult.Yes
+            prefs.Show()
+            prefs.BtnSave.PerformClick()
+            prefs.Close()
+            Assert.Contains("<GroupName>SymbolSummary2</GroupName>", File.ReadAllText(Path.Combine(dir, "SymCol.xml")))
+        Finally
+            _form.BtnPrefReset.PerformClick()
+        End Try
+    End Sub
+
+    <Fact>
     Public Sub ToolInfoShowsTheTableOfAllTools()
         Dim rows As Integer = -1, title As String = ""
         _closer.Inspect = Sub(f)

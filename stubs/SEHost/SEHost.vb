@@ -112,6 +112,8 @@ Public Class DialogCloser
     Public ReadOnly Property Shown As New List(Of String)
     ''' <summary>Called with each dialog before it is closed, e.g. to read what it shows.</summary>
     Public Property Inspect As Action(Of System.Windows.Forms.Form)
+    ''' <summary>The button a message box is answered with; None closes it.</summary>
+    Public Property Answer As System.Windows.Forms.DialogResult
 
     Public Sub New(Optional ByVal Report As Action(Of String) = Nothing)
         _report = Report
@@ -126,7 +128,7 @@ Public Class DialogCloser
                 Dim text As String = f.Text & ": " & If(fi IsNot Nothing, CStr(fi.GetValue(f)), f.GetType().Name)
                 Shown.Add(text)
                 If _report IsNot Nothing Then _report("[message] " & text.Replace(vbCrLf, " ").Replace(vbLf, " "))
-                f.Close()
+                If Answer = System.Windows.Forms.DialogResult.None Then f.Close() Else f.DialogResult = Answer
                 Exit For
             End If
         Next
