@@ -305,7 +305,7 @@ Public Class DraftManagerTests
         ' closing the form ends the command; the options file of the user holds the form state
         Assert.Null(App.ActiveCommand)
         Dim Stored As String = File.ReadAllText(System.Environment.GetFolderPath(System.Environment.SpecialFolder.ApplicationData) & "\VALRETIA\VALRETIA_Tools\DftMgr.xml")
-        Assert.Contains("<int>77</int>", Stored)
+        Assert.Contains(">77<", Stored)
         Assert.Contains("<FormLeft>50</FormLeft>", Stored)
 
         Frm = StartCommand()

@@ -17,7 +17,7 @@ Public Module SEHost
             Try
                 asm = Assembly.LoadFrom(dll)
                 For Each t As Type In asm.GetExportedTypes()
-                    Dim p As ProgIdAttribute = CType(Attribute.GetCustomAttribute(t, GetType(ProgIdAttribute)), ProgIdAttribute)
+                    Dim p As ProgIdAttribute = CType(System.Attribute.GetCustomAttribute(t, GetType(ProgIdAttribute)), ProgIdAttribute)
                     If (p IsNot Nothing AndAlso p.Value = ProgId) OrElse t.FullName = ProgId Then Return Activator.CreateInstance(t)
                 Next
             Catch ex As BadImageFormatException
@@ -29,6 +29,8 @@ Public Module SEHost
     ''' <summary>Starts Solid Edge's part: application, add-in connection, every environment, the active one.</summary>
     Public Function Connect(ByVal MajorVersion As Integer, ByRef Addin As ISolidEdgeAddIn) As AddIn
         SolidEdgeInstallData_VALRETIA.SEInstallData.MajorVersion = MajorVersion
+        ' Solid Edge keeps its user settings under this key; add-ins write below it.
+        Microsoft.Win32.Registry.CurrentUser.CreateSubKey("Software\Unigraphics Solutions\Solid Edge\Version " & MajorVersion).Close()
         Dim app As New Application(MajorVersion)
         Dim addinObject As New AddIn(app, "{535F00BD-BC62-472E-9ED2-0F8D397947EF}")
         Addin = CType(CreateObject(ADDIN_PROGID), ISolidEdgeAddIn)
@@ -56,6 +58,12 @@ Public Module SEHost
             Dim line As String = Console.ReadLine()
             If line Is Nothing Then Exit Do
             Dim parts As String() = line.Trim().Split({" "c}, 2)
+            ' Solid Edge calls the add-in only for the command ids it registered.
+            Dim registered As Boolean = parts.Length > 1 AndAlso app.Environments.Cast(Of Environment).Any(Function(e) e.AddInCommandIDs.Contains(CInt(Val(parts(1)))))
+            If (parts(0) = "ui" OrElse parts(0) = "run") AndAlso Not registered Then
+                Console.WriteLine("no command with id " & parts(1))
+                Continue Do
+            End If
             Try
                 Select Case parts(0).ToLower()
                     Case "list"
@@ -102,6 +110,10 @@ Public Class DialogCloser
     Private WithEvents _timer As New System.Windows.Forms.Timer With {.Interval = 50}
     Private _report As Action(Of String)
     Public ReadOnly Property Shown As New List(Of String)
+    ''' <summary>Called with each dialog before it is closed, e.g. to read what it shows.</summary>
+    Public Property Inspect As Action(Of System.Windows.Forms.Form)
+    ''' <summary>The button a message box is answered with; None closes it.</summary>
+    Public Property Answer As System.Windows.Forms.DialogResult
 
     Public Sub New(Optional ByVal Report As Action(Of String) = Nothing)
         _report = Report
@@ -111,11 +123,12 @@ Public Class DialogCloser
     Private Sub Tick() Handles _timer.Tick
         For Each f As System.Windows.Forms.Form In System.Windows.Forms.Application.OpenForms
             If f.Modal Then
+                If Inspect IsNot Nothing Then Inspect.Invoke(f)
                 Dim fi As FieldInfo = f.GetType().GetField("msgbox_text", BindingFlags.NonPublic Or BindingFlags.Instance)
                 Dim text As String = f.Text & ": " & If(fi IsNot Nothing, CStr(fi.GetValue(f)), f.GetType().Name)
                 Shown.Add(text)
                 If _report IsNot Nothing Then _report("[message] " & text.Replace(vbCrLf, " ").Replace(vbLf, " "))
-                f.Close()
+                If Answer = System.Windows.Forms.DialogResult.None Then f.Close() Else f.DialogResult = Answer
                 Exit For
             End If
         Next
