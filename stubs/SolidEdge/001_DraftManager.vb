@@ -64,12 +64,14 @@ Namespace SolidEdgeFramework_VALRETIA
 
 End Namespace
 
-Namespace SolidEdgeConstants_VALRETIA
-    ''' <summary>The same values as SolidEdgeFramework_VALRETIA.DocumentTypeConstants.</summary>
-    Public Enum DocumentTypeConstants
-        igDraftDocument = 2
-        igAssemblyDocument = 3
-    End Enum
+' SolidEdgeConstants_VALRETIA.DocumentTypeConstants.igDraftDocument ... as 001 writes them, with the values of
+' SolidEdgeFramework_VALRETIA.DocumentTypeConstants (both are compared with a document's Type). Constants of a
+' module in a namespace, not an enum, so that C# code importing both namespaces (006) still sees one enum.
+Namespace SolidEdgeConstants_VALRETIA.DocumentTypeConstants
+    Public Module DocumentTypes
+        Public Const igDraftDocument As Integer = SolidEdgeFramework_VALRETIA.DocumentTypeConstants.igDraftDocument
+        Public Const igAssemblyDocument As Integer = SolidEdgeFramework_VALRETIA.DocumentTypeConstants.igAssemblyDocument
+    End Module
 End Namespace
 
 Namespace SolidEdgeAssembly_VALRETIA
