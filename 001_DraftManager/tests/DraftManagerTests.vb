@@ -25,6 +25,7 @@ Public Class DraftManagerTests
     Private ReadOnly Top As AssemblyDocument
     Private ReadOnly Occ As New Dictionary(Of String, Occurrence)
     Private Tool As VALRETIATool
+    Private ReadOnly Closer As New SEHost.DialogCloser()
 
     Public Sub New()
         Directory.CreateDirectory(Store)
@@ -57,6 +58,7 @@ Public Class DraftManagerTests
             f.Close()
         Next
         If Tool IsNot Nothing Then Tool.TerminateTool()
+        Closer.Dispose()
         Directory.Delete(Root, True)
     End Sub
 
@@ -122,25 +124,6 @@ Public Class DraftManagerTests
         Next
     End Sub
 
-    ''' <summary>Runs the action and closes the message box it shows; returns the message.</summary>
-    Private Shared Function DismissMsgBox(ByVal Action As Action) As String
-        Dim Text As String = Nothing
-        Dim Tmr As New Timer With {.Interval = 200}
-        AddHandler Tmr.Tick, Sub()
-                                 For Each f As Form In System.Windows.Forms.Application.OpenForms.Cast(Of Form)().ToList()
-                                     If f.GetType().Name = "MessageBoxForm" Then
-                                         Text = CStr(f.GetType().GetField("msgbox_text", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(f))
-                                         Tmr.Stop()
-                                         f.Close()
-                                     End If
-                                 Next
-                             End Sub
-        Tmr.Start()
-        Action()
-        Tmr.Stop()
-        Return Text
-    End Function
-
     <Fact>
     Public Sub OffersOneCommandInPartAndAssemblyEnvironments()
         Dim Info As New VALRETIAToolInfo
@@ -189,6 +172,7 @@ Public Class DraftManagerTests
         Assert.True(Button(Frm, "TSBOpenDraft").Enabled)
         Assert.True(Button(Frm, "TSBShowMarked").Enabled)
         Assert.Equal("Teamcenter ON", CType(Ctl(Frm, "StatusInfo"), ToolStripItem).Text)
+        Assert.Empty(Closer.Shown)
     End Sub
 
     <Fact>
@@ -352,8 +336,8 @@ Public Class DraftManagerTests
     <Fact>
     Public Sub StartWithoutADocumentIsRefused()
         Assert.True(InitTool())
-        Dim Msg As String = DismissMsgBox(Sub() Tool.StartCommand(0, Nothing))
-        Assert.Equal("Keine Referenz auf SE Document", Msg)
+        Tool.StartCommand(0, Nothing)
+        Assert.EndsWith(": Keine Referenz auf SE Document", Closer.Shown.Single())
         Assert.Null(App.ActiveCommand)
     End Sub
 
