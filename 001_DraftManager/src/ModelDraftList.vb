@@ -188,7 +188,7 @@ Module ModelDraftList
             TopIsAssembly = False
             Count = 0
         Else
-            If oModel.Type = SolidEdgeConstants_VALRETIA.DocumentTypeConstants.igAssemblyDocument Then TopIsAssembly = True
+            TopIsAssembly = (oModel.Type = SolidEdgeConstants_VALRETIA.DocumentTypeConstants.igAssemblyDocument)
             Count = TraverseOccurrenceTree(TraverseFunction.FillLists, False, 0, ReadAsmLevels, oModel, Nothing, oTC, ListV, Progress, CalledBysystem)
             CurrentDisplayedAsmLevels = ReadAsmLevels
         End If

@@ -325,6 +325,19 @@ Public Class DraftManagerTests
     End Sub
 
     <Fact>
+    Public Sub APartAfterAnAssemblyListsItselfWithoutTheAssemblyFunctions()
+        Assert.True(InitTool())
+        StartCommand().Close()
+        App.Documents.AddDocument(Model(New SolidEdgePart_VALRETIA.PartDocument, "2000.par"))
+
+        Dim Frm As Form = StartCommand()
+        Assert.Equal({"2000/A 2000.par 2000-2.dft", "2000/A 2000.par 2000.dft"}, Rows(Frm))
+        Assert.True(Button(Frm, "TSBOpenDraft").Enabled)
+        Assert.False(Button(Frm, "TSBShowMarked").Enabled)
+        Assert.False(Button(Frm, "TSBFilter").Enabled)
+    End Sub
+
+    <Fact>
     Public Sub ADraftAsActiveDocumentListsNothing()
         Assert.True(InitTool())
         App.Documents.AddDocument(New SolidEdgeDraft_VALRETIA.DraftDocument)
