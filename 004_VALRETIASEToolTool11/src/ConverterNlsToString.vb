@@ -5,7 +5,7 @@ Imports System.Windows.Data
 ''' <summary>
 ''' For WPF bindings: the bound value is the NLS object and ConverterParameter is the text key.
 ''' </summary>
-Friend Class ConverterNlsToString
+Public Class ConverterNlsToString
     Implements IValueConverter
 
     Public Function Convert(ByVal value As Object, ByVal targetType As Type, ByVal parameter As Object, ByVal culture As CultureInfo) As Object Implements IValueConverter.Convert

@@ -3,7 +3,7 @@ Imports System.Windows.Input
 ''' <summary>
 ''' ICommand built from delegates, for buttons in the WPF dialogs.
 ''' </summary>
-Friend Class DelegateCommand
+Public Class DelegateCommand
     Implements ICommand
 
     Private ReadOnly _canExecute As Predicate(Of Object)

@@ -1,6 +1,6 @@
 Imports System.Windows
 
-Partial Friend Class UCSurface
+Partial Public Class UCSurface
     ''' <summary>
     ''' The item order in comboSymbol must match the index mapping in GetStartSymbol.
     ''' </summary>
