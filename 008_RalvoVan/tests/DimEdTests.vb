@@ -15,7 +15,7 @@ Imports Xunit
 Public Class DimEdTests
     Implements IDisposable
     Private Const DRAFT_ENV As String = "{08244193-b78d-11d2-9216-00c04f79be98}"
-    Private ReadOnly _closer As New ModalCloser()
+    Private ReadOnly _closer As New SEHost.DialogCloser()
     Private ReadOnly _configHome As String = Path.Combine(Path.GetTempPath(), "dimed_" & Guid.NewGuid().ToString("N"))
     Private ReadOnly _oldConfigHome As String = System.Environment.GetEnvironmentVariable("XDG_CONFIG_HOME")
     Private _app As Application
@@ -272,7 +272,8 @@ Public Class DimEdTests
     Public Sub CountDialogSetsTheRepeatCount()
         Dim f As Form = StartPalette()
         Dim count As String = "5"
-        _closer.OnModal = Sub(dlg)
+        _closer.Inspect = Sub(dlg)
+                              If dlg.GetType().Name <> "frmDimCount" Then Return
                               Find(Of System.Windows.Forms.TextBox)(dlg, "Text1").Text = count
                               Find(Of Button)(dlg, "CommandOK").PerformClick()
                           End Sub
@@ -334,34 +335,4 @@ End Class
 ''' <summary>A picked object that is no dimension, e.g. a line.</summary>
 Public Class OtherObject
     Public ReadOnly Property Type As Integer = 1
-End Class
-
-''' <summary>
-''' Closes each modal dialog the moment it opens (a WinForms timer ticks inside its modal loop) and keeps its
-''' title and text; OnModal, when set, handles a dialog other than a message box instead.
-''' </summary>
-Public Class ModalCloser
-    Implements IDisposable
-    Private WithEvents _timer As New Timer With {.Interval = 50}
-    Public ReadOnly Property Shown As New List(Of String)
-    Public Property OnModal As Action(Of Form)
-
-    Public Sub New()
-        _timer.Start()
-    End Sub
-
-    Private Sub Tick() Handles _timer.Tick
-        For Each f As Form In System.Windows.Forms.Application.OpenForms
-            If f.Modal Then
-                Dim fi As FieldInfo = f.GetType().GetField("msgbox_text", BindingFlags.NonPublic Or BindingFlags.Instance)
-                Shown.Add(f.Text & ": " & If(fi IsNot Nothing, CStr(fi.GetValue(f)), f.GetType().Name))
-                If OnModal IsNot Nothing AndAlso fi Is Nothing Then OnModal.Invoke(f) Else f.Close()
-                Exit For
-            End If
-        Next
-    End Sub
-
-    Public Sub Dispose() Implements IDisposable.Dispose
-        _timer.Dispose()
-    End Sub
 End Class

@@ -110,7 +110,8 @@ Public Class DialogCloser
     Private WithEvents _timer As New System.Windows.Forms.Timer With {.Interval = 50}
     Private _report As Action(Of String)
     Public ReadOnly Property Shown As New List(Of String)
-    ''' <summary>Called with each dialog before it is closed, e.g. to read what it shows.</summary>
+    ''' <summary>Called with each dialog before it is closed, e.g. to read what it shows; a dialog it answers
+    ''' (DialogResult set, e.g. by clicking its OK button) is left to close itself.</summary>
     Public Property Inspect As Action(Of System.Windows.Forms.Form)
     ''' <summary>The button a message box is answered with; None closes it.</summary>
     Public Property Answer As System.Windows.Forms.DialogResult
@@ -128,7 +129,11 @@ Public Class DialogCloser
                 Dim text As String = f.Text & ": " & If(fi IsNot Nothing, CStr(fi.GetValue(f)), f.GetType().Name)
                 Shown.Add(text)
                 If _report IsNot Nothing Then _report("[message] " & text.Replace(vbCrLf, " ").Replace(vbLf, " "))
-                If Answer = System.Windows.Forms.DialogResult.None Then f.Close() Else f.DialogResult = Answer
+                If Answer <> System.Windows.Forms.DialogResult.None Then
+                    f.DialogResult = Answer
+                ElseIf f.DialogResult = System.Windows.Forms.DialogResult.None Then
+                    f.Close()
+                End If
                 Exit For
             End If
         Next
