@@ -237,30 +237,15 @@ Namespace SolidEdgeDraft_VALRETIA
         Public ReadOnly Property DrawingViews As New DrawingViews
     End Class
 
+    ''' <summary>The views of a sheet, 1-based as in Solid Edge.</summary>
     Partial Public Class DrawingViews
-        Implements IEnumerable
-        Private _list As New List(Of DrawingView)
-
-        Public ReadOnly Property Count As Integer
-            Get
-                Return _list.Count
-            End Get
-        End Property
-
-        ''' <summary>1-based, as in Solid Edge.</summary>
-        Public Function Item(ByVal Index As Integer) As DrawingView
-            Return _list(Index - 1)
-        End Function
+        Inherits SolidEdgeFrameworkSupport_VALRETIA.ItemList(Of DrawingView)
 
         ''' <summary>Host side: places a view of the model the link points to.</summary>
         Public Function AddDrawingView(ByVal ModelLink As ModelLink) As DrawingView
             Dim dv As New DrawingView With {.ModelLink = ModelLink}
-            _list.Add(dv)
+            Add(dv)
             Return dv
-        End Function
-
-        Public Function GetEnumerator() As IEnumerator Implements IEnumerable.GetEnumerator
-            Return _list.GetEnumerator()
         End Function
     End Class
 

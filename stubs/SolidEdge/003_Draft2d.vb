@@ -22,28 +22,13 @@ Namespace SolidEdgeFramework_VALRETIA
     End Class
 
     Public Class HighlightSets
-        Private _list As New List(Of HighlightSet)
+        Inherits SolidEdgeFrameworkSupport_VALRETIA.ItemList(Of HighlightSet)
 
-        Public ReadOnly Property Count As Integer
-            Get
-                Return _list.Count
-            End Get
-        End Property
-
-        Public Function Add() As HighlightSet
+        Public Overloads Function Add() As HighlightSet
             Dim hs As New HighlightSet(Me)
-            _list.Add(hs)
+            Add(hs)
             Return hs
         End Function
-
-        ''' <summary>1-based.</summary>
-        Public Function Item(ByVal Index As Integer) As HighlightSet
-            Return _list(Index - 1)
-        End Function
-
-        Friend Sub Remove(ByVal hs As HighlightSet)
-            _list.Remove(hs)
-        End Sub
     End Class
 
     ''' <summary>Items are what is highlighted; Drawn is what the last Draw showed.</summary>

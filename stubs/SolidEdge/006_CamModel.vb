@@ -44,17 +44,11 @@ Namespace SolidEdgeFramework_VALRETIA
     End Class
 
     Public Class Windows
-        Private _list As New List(Of Window) From {New Window}
+        Inherits SolidEdgeFrameworkSupport_VALRETIA.ItemList(Of Window)
 
-        Public ReadOnly Property Count As Integer
-            Get
-                Return _list.Count
-            End Get
-        End Property
-
-        Public Function Item(ByVal Index As Integer) As Object
-            Return _list(Index - 1)
-        End Function
+        Public Sub New()
+            Add(New Window)
+        End Sub
     End Class
 
     Partial Public Class Window

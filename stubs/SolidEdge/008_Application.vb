@@ -24,24 +24,9 @@ Namespace SolidEdgeFramework_VALRETIA
         Public ReadOnly Property SelectSet As New SelectSet
     End Class
 
+    ''' <summary>What is selected; Add selects an object, as a click in Solid Edge would.</summary>
     Partial Public Class SelectSet
-        Private _list As New List(Of Object)
-
-        Public ReadOnly Property Count As Integer
-            Get
-                Return _list.Count
-            End Get
-        End Property
-
-        ''' <summary>1-based, as in Solid Edge.</summary>
-        Public Function Item(ByVal Index As Object) As Object
-            Return _list(CInt(Index) - 1)
-        End Function
-
-        ''' <summary>Selects an object, as a click in Solid Edge would.</summary>
-        Public Sub Add(ByVal Dispatch As Object)
-            _list.Add(Dispatch)
-        End Sub
+        Inherits SolidEdgeFrameworkSupport_VALRETIA.ItemList(Of Object)
     End Class
 
 End Namespace
