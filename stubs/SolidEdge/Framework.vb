@@ -223,7 +223,6 @@ Namespace SolidEdgeFramework_VALRETIA
         Public ReadOnly Property GUID As String
         Public Property Description As String
         Public Property GuiVersion As Integer
-        Public Property Connect As Boolean = True
 
         ''' <summary>The advised event sinks (the add-in itself once it has hooked its events).</summary>
         Public ReadOnly Property Sinks As ICollection(Of ISEAddInEventsEx)
@@ -348,11 +347,9 @@ Namespace SolidEdgeFramework_VALRETIA
 
         Public ReadOnly Property Flags As Integer
         Public ReadOnly Property Mouse As Mouse
-        Public ReadOnly Property Started As Boolean
         Public ReadOnly Property UndoTransactions As New List(Of String)
 
         Public Sub Start() Implements DISECommand.Start
-            _Started = True
             RaiseEvent Activate()
         End Sub
 
@@ -397,8 +394,6 @@ Namespace SolidEdgeFramework_VALRETIA
         Public Property LocateMode As Integer
         Public Property WindowTypes As Integer
         Public Property ScaleMode As Integer
-        Public Property EnabledMove As Boolean
-        Public Property EnabledDrag As Boolean
         Public ReadOnly Property LocateFilters As New List(Of Integer)
 
         Public Sub AddToLocateFilter(ByVal Filter As Integer)
@@ -414,10 +409,6 @@ Namespace SolidEdgeFramework_VALRETIA
             RaiseEvent MouseDown(Button, Shift, dX, dY, dZ, Window, 0, Picked)
             RaiseEvent MouseUp(Button, Shift, dX, dY, dZ, Window, 0, Picked)
             RaiseEvent MouseClick(Button, Shift, dX, dY, dZ, Window, 0, Picked)
-        End Sub
-
-        Public Sub FireMove(ByVal dX As Double, ByVal dY As Double, ByVal dZ As Double, Optional ByVal Picked As Object = Nothing, Optional ByVal Window As Object = Nothing)
-            RaiseEvent MouseMove(0, 0, dX, dY, dZ, Window, 0, Picked)
         End Sub
     End Class
 
