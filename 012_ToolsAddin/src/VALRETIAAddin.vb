@@ -180,13 +180,13 @@ Public Class VALRETIAAddin
                         m_Environment.Buttons(i) = _addinEx.AddCommandBarButton(environment.CATID, strTabCaption, m_Environment.CommandIds(i))
                         m_Environment.Buttons(i).LoadFace(m_Environment.CommandIcons(i))
                         m_Environment.Buttons(i).Style = m_Environment.CommandStyles(i)
-                        If m_CommandHelpFile(i) = "" Then
+                        If m_Environment.CommandHelpFiles(i) = "" Then
                             ' Integer division rounds down to the hundred: command ID 1234 gives
                             ' help context 1200. Commands in the same hundred therefore share one
                             ' help topic.
-                            m_Environment.Buttons(i).HelpContextId = m_Environment.CommandIds(i) \ 100 * 100
+                            m_Environment.Buttons(i).HelpContextId = (m_Environment.CommandIds(i) \ 100) * 100
                         Else
-                            m_Environment.Buttons(i).HelpContextId = m_CommandHelpIndex(i)
+                            m_Environment.Buttons(i).HelpContextId = m_Environment.CommandHelpIndexes(i)
                         End If
                     Catch ex As Exception
                         logger.Error("Failed to set CommandBarButton")
@@ -281,10 +281,10 @@ Public Class VALRETIAAddin
                     _DoInitButtons = False
                     mButton.LoadFace(m_Environment.CommandIcons(i))
                     mButton.Style = m_Environment.CommandStyles(i)
-                    If m_CommandHelpFile(i) = "" Then
-                        mButton.HelpContextId = m_Environment.CommandIds(i) \ 100 * 100
+                    If m_Environment.CommandHelpFiles(i) = "" Then
+                        mButton.HelpContextId = (m_Environment.CommandIds(i) \ 100) * 100
                     Else
-                        mButton.HelpContextId = m_CommandHelpIndex(i)
+                        mButton.HelpContextId = m_Environment.CommandHelpIndexes(i)
                     End If
 
                 End If
@@ -295,16 +295,15 @@ Public Class VALRETIAAddin
             ReleaseCOM(env)
         End If
 
-        ' Takes the state from the tools library. It is replaced below when the command supplies
-        ' its own text.
+        ' Takes the state from the tools library. The text flag is added below when the command
+        ' supplies its own text.
         nCmdFlags = UpdateToolCommand(CommandID)
 
         ' you also can set the text of the command:
         ToolCmdText = GetCommandUpdateText(CommandID)
         If Not String.IsNullOrEmpty(ToolCmdText) Then
-            ' The active flag logged here is the library's state, before it is overwritten.
             logger.DebugFormat("Command active={0}, {1}={2}", nCmdFlags <> 0, CommandID, ToolCmdText)
-            nCmdFlags = 1024
+            nCmdFlags = nCmdFlags Or 1024
             MenuItemText = ToolCmdText
         End If
     End Sub

@@ -129,6 +129,8 @@ Friend Class cEnvironmentInfo
     Friend SECommandIds() As Integer
     Friend CommandIcons() As String
     Friend CommandStyles() As Integer
+    Friend CommandHelpFiles() As String
+    Friend CommandHelpIndexes() As Integer
     Public Property Name As String
         Get
             Name = _Name
@@ -295,8 +297,6 @@ Module mod_Commands
     Friend m_Environments As cEnvironmentInfos
 
     Friend m_CommandText() As String
-    Friend m_CommandHelpFile() As String
-    Friend m_CommandHelpIndex() As Integer
     Private logger As log4net.ILog
 
     ''' <summary>
@@ -389,12 +389,12 @@ Module mod_Commands
 
             With m_Environments.Item(EnvironmentKey)
                 MaxCommandPosInEnvironment = .CommandCount - 1
-                ' These module arrays are rebuilt on every call, so they only hold the environment
+                ' The module array m_CommandText is rebuilt on every call, so it only holds the environment
                 ' generated last. With no commands the upper bound is -1 and each array comes out
                 ' empty.
                 ReDim m_CommandText(MaxCommandPosInEnvironment)
-                ReDim m_CommandHelpFile(MaxCommandPosInEnvironment)
-                ReDim m_CommandHelpIndex(MaxCommandPosInEnvironment)
+                ReDim .CommandHelpFiles(MaxCommandPosInEnvironment)
+                ReDim .CommandHelpIndexes(MaxCommandPosInEnvironment)
 
                 ReDim .CommandIcons(MaxCommandPosInEnvironment)
                 ReDim .CommandStyles(MaxCommandPosInEnvironment)
@@ -440,8 +440,8 @@ Module mod_Commands
 
                         ' Every command of a tool shares the tool's help file, and only the
                         ' context differs per command.
-                        m_CommandHelpFile(CurrentCommandPosInEnvironment) = m_AddinTools.Item(ToolIndex).ToolHelpFile
-                        m_CommandHelpIndex(CurrentCommandPosInEnvironment) = m_AddinTools.Item(ToolIndex).HelpContexts(ToolCommndIndex)
+                        .CommandHelpFiles(CurrentCommandPosInEnvironment) = m_AddinTools.Item(ToolIndex).ToolHelpFile
+                        .CommandHelpIndexes(CurrentCommandPosInEnvironment) = m_AddinTools.Item(ToolIndex).HelpContexts(ToolCommndIndex)
 
                         CurrentCommandPosInEnvironment += 1
                     Next

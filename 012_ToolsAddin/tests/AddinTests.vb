@@ -49,6 +49,7 @@ Public Class AddinTests
         Dim button As CommandBarButton = part.CommandBars.Buttons.Single()
         Assert.Equal("VALRETIA Werkzeuge" & vbLf & "Tests", button.Caption)
         Assert.Equal(3, button.Style)
+        Assert.Equal(FREE_ID, button.HelpContextId) ' the id rounded down to the hundred
         Assert.EndsWith("Wolke.png", button.FaceFile)
         Assert.Empty(_app.Environments.Item("Detail").AddInCommandIDs)
     End Sub
@@ -61,13 +62,29 @@ Public Class AddinTests
         Assert.Equal(1, flags)
         VALRETIATool.Caption = "Run again"
         sink.OnCommandUpdateUI(FREE_ID, flags, text, bmp)
-        Assert.Equal(1024, flags)
+        Assert.Equal(1025, flags) ' enabled, with a changed text
         Assert.Equal("caption=Run again", text)
         ' An id that no tool owns is disabled.
         text = Nothing
         sink.OnCommandUpdateUI(4200, flags, text, bmp)
         Assert.Equal(0, flags)
         Assert.Null(text)
+    End Sub
+
+    <Fact>
+    Public Sub ReconnectedEnvironmentsSetUpTheirButtonsOnTheNextUIPoll()
+        Dim button As CommandBarButton = _app.Environments.Item("Part").CommandBars.Buttons.Single()
+        button.Style = 0
+        button.HelpContextId = 0
+        ' Solid Edge connects again with the buttons it kept; each environment's own commands style them.
+        For Each env As Environment In _app.Environments
+            _addin.OnConnectToEnvironment(env.CATID, env, False)
+        Next
+        _app.ActivateEnvironment("Part")
+        Dim flags As Integer, text As String = Nothing, bmp As Integer
+        _addinObject.Sinks.Single().OnCommandUpdateUI(FREE_ID, flags, text, bmp)
+        Assert.Equal(3, button.Style)
+        Assert.Equal(FREE_ID, button.HelpContextId)
     End Sub
 
     <Fact>
