@@ -409,7 +409,7 @@ Public Class SETransferElement
     Private _ValueType As String = "string"
 
     Friend Sub AddValue(ByVal value As Double)
-      _Sum += value
+      _Sum = _Sum.GetValueOrDefault + value
     End Sub
 
     Friend Sub AddValue(ByVal value As String)
@@ -421,7 +421,7 @@ Public Class SETransferElement
         Case "double"
           ' Text that does not parse with FormatProvider is skipped rather than counted as zero.
           If (Double.TryParse(value, NumberStyles.Float, FormatProvider, myDoubleValue)) Then
-            _Sum += myDoubleValue
+            _Sum = _Sum.GetValueOrDefault + myDoubleValue
           End If
         Case "bool"
           ' The bool type starts from the default. A default of "true" combines the lines with
@@ -470,7 +470,7 @@ Public Class SETransferElement
       End Set
     End Property
     Private _UniqueValueList As New SortedList(Of String, String)
-    Private _Sum As Double? = 0
+    Private _Sum As Double?
     Private _DoubleDefault As Double = 0
     Private _Logical As Boolean?
     Private _LogicalDefault As Boolean = False
@@ -496,7 +496,7 @@ Public Class SETransferElement
             If _Sum.HasValue Then
               Return _Sum.Value.ToString(NumberFormat, FormatProvider)
             Else
-              Return _DoubleDefault
+              Return _DoubleDefault.ToString(NumberFormat, FormatProvider)
             End If
           Case "bool"
             If _Logical.HasValue Then
@@ -518,9 +518,7 @@ Public Class SETransferElement
       Select Case VType.ToLower
         Case "string"
           _ValueType = VType
-          If String.IsNullOrEmpty(DefaultV) Then
-            _DefaultValue = ""
-          End If
+          _DefaultValue = If(DefaultV, "")
         Case "double"
           Dim myDoubleValue As Double = 0.0
           _ValueType = VType
@@ -543,9 +541,7 @@ Public Class SETransferElement
           End If
         Case Else
           _ValueType = "String"
-          If String.IsNullOrEmpty(DefaultV) Then
-            _DefaultValue = ""
-          End If
+          _DefaultValue = If(DefaultV, "")
       End Select
     End Sub
   End Class

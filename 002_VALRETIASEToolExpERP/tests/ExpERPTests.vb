@@ -291,6 +291,30 @@ Public Class ExpERPTests
     End Sub
 
     <Fact>
+    Public Sub UserFieldsWithoutValueGiveTheirDefault()
+        Dim Doc As XDocument = WritePrefs()
+        For Each F As String() In {New String() {"Pos", "STRING", "0", ""}, New String() {"Cut", "DOUBLE", "1.5", "0.0"}}
+            Doc.Root.Element("TransferOptions").Element("StructureFields").Add(New XElement("TransferField", New XElement("SourceElement", "BL.USER"),
+                New XElement("SourceName", F(0)), New XElement("SourceType", F(1)), New XElement("SourceDefault", F(2)), New XElement("TargetFormat", F(3)), New XElement("Name", F(0))))
+        Next
+        Doc.Save(Path.Combine(_Global, "ExpERP.xml"))
+        StartTool()
+        Dim P1 As PartDocument = Add(New PartDocument, "Part1.par", "P1")
+        Dim S1 As SheetMetalDocument = Add(New SheetMetalDocument, "Sheet1.psm", "S1")
+        Dim Top As AssemblyDocument = Add(New AssemblyDocument, "Top.asm", "A100")
+        Top.AssemblyProperties.DefaultCustomOccurrenceProperties.AddProperty("Pos", "", "GLOBAL")
+        Top.AssemblyProperties.DefaultCustomOccurrenceProperties.AddProperty("Cut", "", "GLOBAL")
+        Top.Occurrences.Add(P1)
+        For Each Cut As String In {"2", "0.5"}
+            Dim Occ As Occurrence = Top.Occurrences.Add(S1)
+            Occ.CustomProperties("Pos") = "7"
+            Occ.CustomProperties("Cut") = Cut
+        Next
+        RunExport()
+        Assert.Equal({"A100|P1|A|1|PCS||0|1.5", "A100|S1|A|2|PCS||7|2.5"}, File.ReadAllLines(Path.Combine(_Target, "BOM_A100.txt")).Skip(1))
+    End Sub
+
+    <Fact>
     Public Sub QuantitiesAreWrittenInvariantInTheFormatAsked()
         Dim Doc As XDocument = WritePrefs()
         Dim Quantity As XElement = Doc.Root.Element("TransferOptions").Element("StructureFields").Elements().First(Function(f) f.Element("Name").Value = "Quantity")
