@@ -260,7 +260,7 @@ Module ModelDraftList
                         If DftList.Values(ndx).InCache Then
                             LvItem.BackColor = Color.LightGreen
                             If (.IsCheckedOutOther) Or (DftList.Values(ndx).IsCheckedOutOther) Then
-                                LvItem.ForeColor = Color.FromArgb(&HFF8B1B)
+                                LvItem.ForeColor = Color.FromArgb(&HFFFF8B1B)
                                 LvItem.BackColor = Color.WhiteSmoke
                             ElseIf (.IsCheckedOut) Or (DftList.Values(ndx).IsCheckedOut) Then
                                 LvItem.ForeColor = Color.Green

@@ -176,6 +176,15 @@ Public Class DraftManagerTests
     End Sub
 
     <Fact>
+    Public Sub ACachedDraftCheckedOutByAnotherUserHasAnOpaqueTextColour()
+        File.AppendAllText(Path.Combine(Store, "1000", "A", "Revision.txt"), vbLf & "CheckedOutBy=bob")
+        Assert.True(InitTool())
+        Dim Frm As Form = StartCommand()
+        Dim Other As ListViewItem = List(Frm).Items.Cast(Of ListViewItem)().Single(Function(r) Row(r) = "1000/A 1000.asm 1000.dft")
+        Assert.Equal(Drawing.Color.FromArgb(255, &HFF, &H8B, &H1B), Other.ForeColor)
+    End Sub
+
+    <Fact>
     Public Sub OpensTheCheckedDraftsWhenTheCommandHasEnded()
         Assert.True(InitTool())
         Dim Frm As Form = StartCommand()

@@ -225,6 +225,16 @@ namespace GarteRel.Tests
     }
 
     [Fact]
+    public void RowsShowTheSolidEdgeDimensionColoursOpaque()
+    {
+      _part.AddDimension("Ref", 0.012, "+0.1", "-0.1", "", DimStatusConstants.igNotDriving);
+      frmMain form = OpenAndRead();
+      // the stand-in's driving colour is BGR 0xC00000; "not driving" has no colour set there
+      Assert.Equal(System.Drawing.Color.FromArgb(255, 0, 0, 0xC0), Row(form, "Length").ForeColor);
+      Assert.Equal(System.Drawing.Color.FromArgb(255, 86, 0, 101), Row(form, "Ref").ForeColor);
+    }
+
+    [Fact]
     public void ExportFiltersChooseTheDimensions()
     {
       frmMain form = OpenAndRead();

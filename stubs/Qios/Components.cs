@@ -179,7 +179,7 @@ namespace Qios.DevSuite.Components
             {
                 HostControl.Controls.Clear();
                 _control = value;
-                if (value != null) { value.Location = Point.Empty; HostControl.Controls.Add(value); }
+                if (value != null) { value.Dock = DockStyle.Fill; HostControl.Controls.Add(value); }
             }
         }
         public Size ControlSize

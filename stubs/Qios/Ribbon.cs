@@ -124,7 +124,7 @@ namespace Qios.DevSuite.Components.Ribbon
 
         public QRibbonPanel() : base(new GroupBox { AutoSize = true, AutoSizeMode = AutoSizeMode.GrowAndShrink })
         {
-            _area.HostControl.Dock = DockStyle.Fill;
+            _area.HostControl.Location = HostControl.DisplayRectangle.Location;
             HostControl.Controls.Add(_area.HostControl);
             Configuration = new QRibbonPanelConfiguration(_area.Configuration);
         }

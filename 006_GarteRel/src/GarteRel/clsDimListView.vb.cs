@@ -116,7 +116,7 @@ namespace GarteRel
                 SEAppl.GetGlobalParameter(InteropSolidEdgeFramework.ApplicationGlobalConstants.msoColNotDrvDim, ref objLongValue);
                 if (Convert.ToInt64(objLongValue) == 4294967295)
                 {
-                    PMINotDriving = Color.FromArgb(0, 86, 0, 101);
+                    PMINotDriving = Color.FromArgb(86, 0, 101);
                 }
                 else
                 {
@@ -430,7 +430,7 @@ namespace GarteRel
             byte[] colorOrdered = BitConverter.GetBytes(ColorIn);
             // Return a color
             
-            return Color.FromArgb(0, colorOrdered[0], colorOrdered[1], colorOrdered[2]);
+            return Color.FromArgb(colorOrdered[0], colorOrdered[1], colorOrdered[2]);
       
         } // // end ToDrawing Color
     } // end SEColor
