@@ -1,18 +1,22 @@
 Imports System.IO
-Imports System.Xml.Serialization
+Imports System.Xml.Linq
+Imports VALRETIA.Framework.Config
 
 ''' <summary>
-''' Settings of the tool: the global preferences GlobalPath\ClsTab.xml (TolTablePreferences, an old
-''' TolTablePreferences0 file is upgraded on read) and the private options of the user (form position),
+''' Settings of the tool: the global preferences GlobalPath\ClsTab.xml (TolTablePreferences in the program's
+''' ProgramOptions file, which the licence manager edits; an old TolTablePreferences0 is upgraded on read) and
+''' the private options of the user (form position),
 ''' kept with the per-user copy of the preferences under %APPDATA%\VALRETIA\VALRETIA_Tools.
 ''' </summary>
 Friend Class MyProgramOptions
 
+    Private Const MY_NAME As String = "ClsTab"
     Friend Const GLOBAL_CONFIG_FILE_NAME As String = "ClsTab.xml"
     Private Const PRIVATE_CONFIG_FILE_SUB_PATH As String = "VALRETIA\VALRETIA_Tools"
     Private Const PRIVATE_CONFIG_FILE_NAME As String = "ClsTab_Private.xml"
 
     Private _GlobalPath As String
+    Private _Options As New ProgramOptions(MY_NAME)
     Private _GlobalConfig As New TolTablePreferences
     Private _PrivateConfig As New ToolPrivateOptions
     Private _GlobalPrefFound As Boolean = False
@@ -20,25 +24,20 @@ Friend Class MyProgramOptions
 
     Public Sub New(ByVal GlobalPath As String)
         _GlobalPath = GlobalPath
-        Dim FileName As String = Path.Combine(GlobalPath, GLOBAL_CONFIG_FILE_NAME)
-        If Not File.Exists(FileName) Then
-            _GlobalPrefsError = FileName
-            Return
+        _Options.GlobalFileName = Path.Combine(GlobalPath, GLOBAL_CONFIG_FILE_NAME)
+        _Options.AddGlobalOption(_GlobalConfig)
+        _GlobalPrefFound = _Options.InitializeGlobal(False)
+        _GlobalPrefsError = _Options.GlobalError
+        Dim Root As XElement = If(_GlobalPrefFound, XDocument.Load(_Options.GlobalFileName).Root, Nothing)
+        If Root IsNot Nothing AndAlso Root.Element(GetType(TolTablePreferences).Name) Is Nothing AndAlso Root.Element(GetType(TolTablePreferences0).Name) IsNot Nothing Then
+            ' a file of the previous version: read it as such and take its values over
+            Dim OldOptions As New ProgramOptions(MY_NAME) With {.GlobalFileName = _Options.GlobalFileName}
+            Dim OldCon As New TolTablePreferences0
+            OldOptions.AddGlobalOption(OldCon)
+            _GlobalPrefFound = OldOptions.InitializeGlobal(False)
+            _GlobalPrefsError = OldOptions.GlobalError
+            If _GlobalPrefFound Then _GlobalConfig.UpgradeFromPreviousVersion(OldCon)
         End If
-        Dim Xml As String = File.ReadAllText(FileName)
-        Try
-            _GlobalConfig = TolTablePreferences.FromXmlString(Xml)
-            _GlobalPrefFound = True
-        Catch ex As Exception
-            Try
-                _GlobalConfig = New TolTablePreferences
-                _GlobalConfig.UpgradeFromPreviousVersion(TolTablePreferences0.FromXmlString(Xml))
-                _GlobalPrefFound = True
-            Catch ex2 As Exception
-                _GlobalConfig = New TolTablePreferences
-                _GlobalPrefsError = FileName & ": " & ex.Message
-            End Try
-        End Try
     End Sub
 
     Friend ReadOnly Property GlobalPath As String
@@ -106,11 +105,10 @@ Friend Class MyProgramOptions
     Public Sub SaveToUserUpgradePath(ByVal Prefs As TolTablePreferences, ByVal Version As Integer)
         Dim Copy As TolTablePreferences = Prefs.ShallowCopy()
         Copy.FilePrefsVersion = Version
-        Directory.CreateDirectory(GlobalPrefsUserPath)
-        Using writer As New StreamWriter(Path.Combine(GlobalPrefsUserPath, GLOBAL_CONFIG_FILE_NAME))
-            Dim serializer As New XmlSerializer(GetType(TolTablePreferences))
-            serializer.Serialize(writer, Copy)
-        End Using
+        ' in the format of the global file: GlobalPrefsUserPath\ClsTab.xml
+        Dim UserOptions As New ProgramOptions(MY_NAME) With {.PrivatePath = GlobalPrefsUserPath}
+        UserOptions.AddPrivateOption(Copy)
+        UserOptions.SaveUserChanges()
     End Sub
 
 End Class

@@ -252,9 +252,9 @@ Friend NotInheritable Class Preferences
                 ' path.
                 _ToolOptions.PrivatePath = Tools.GlobalPreferencesPath
             Else
-                ' In read-only mode the defaults file is ToolShortName plus ".XML" in the default
-                ' path. Example: short name "Abc" gives "<default path>\Abc.XML".
-                _ToolOptions.GlobalFileName = Path.Combine(Tools.DefaultGlobalPreferencesPath, Tools.Item(ToolKey).ToolShortName + ".XML")
+                ' In read-only mode the defaults file is the tool's own file in the default path.
+                ' Example: short name "Abc" gives "<default path>\Abc.xml".
+                _ToolOptions.GlobalFileName = Path.Combine(Tools.DefaultGlobalPreferencesPath, .ToolGlobalPrefsFile)
             End If
             '-- ---------------------------------------------------------------------------------------------------------
             initError = ""

@@ -79,28 +79,60 @@ Public Class LicensingTests
         Assert.Equal("(Standard)", _form.txtGlobalPref.Text)
     End Sub
 
-    <Fact>
-    Public Sub ToolPreferencesAreEditedAndSavedInTheGlobalFolder()
-        Dim dir As String = Directory.CreateDirectory(Path.Combine(Path.GetTempPath(), "globprefs_" & Guid.NewGuid().ToString("N"))).FullName
-        File.Copy(Path.Combine(Tools().DefaultGlobalPreferencesPath, "SymCol.xml"), Path.Combine(dir, "SymCol.xml"))
+    ''' <summary>The preferences dialog of a tool (a key of the tool list), initialised as BtnPreferences does.</summary>
+    Private Function PrefsDialog(ByVal ToolKey As Integer) As Licensing.Preferences
+        Dim prefs As New Licensing.Preferences With {.Tools = Tools(), .ToolKey = ToolKey, .EditMode = True,
+            .ProgramOptions = CType(GetType(Licensing.frmMain).GetField("ProgOptions", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(_form), Licensing.MyProgramOptions),
+            .MsgNLS = CType(GetType(Licensing.frmMain).GetField("MyNLS", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(_form), VALRETIA.Framework.Text.NLS)}
+        prefs.InitForm()
+        Return prefs
+    End Function
+
+    ''' <summary>Sets a value in the dialog's first page, saves it in the global folder and returns the saved file.</summary>
+    Private Function EditAndSave(ByVal ToolKey As Integer, ByVal Edit As Action(Of Object)) As String
+        Dim file As String = Path.Combine(Directory.CreateDirectory(Path.Combine(Path.GetTempPath(), "globprefs_" & Guid.NewGuid().ToString("N"))).FullName,
+                                          Tools().Item(ToolKey).ToolGlobalPrefsFile)
+        IO.File.Copy(Path.Combine(Tools().DefaultGlobalPreferencesPath, Path.GetFileName(file)), file)
         Try
-            _form.txtGlobalPref.Text = dir
+            _form.txtGlobalPref.Text = Path.GetDirectoryName(file)
             CallPrivate("txtGlobalPref_Leave", _form, EventArgs.Empty)
-            Dim prefs As New Licensing.Preferences With {.Tools = Tools(), .ToolKey = 11, .EditMode = True,
-                .ProgramOptions = CType(GetType(Licensing.frmMain).GetField("ProgOptions", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(_form), Licensing.MyProgramOptions),
-                .MsgNLS = CType(GetType(Licensing.frmMain).GetField("MyNLS", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(_form), VALRETIA.Framework.Text.NLS)}
-            prefs.InitForm()
+            Dim prefs As Licensing.Preferences = PrefsDialog(ToolKey)
             Assert.True(prefs.IsInitialized)
-            Dim page As Object = CType(prefs.TabControl1.TabPages(0).Controls(0), PropertyGrid).SelectedObject
-            page.GroupName = "SymbolSummary2"
+            Edit(CType(prefs.TabControl1.TabPages(0).Controls(0), PropertyGrid).SelectedObject)
             _closer.Answer = DialogResult.Yes
             prefs.Show()
             prefs.BtnSave.PerformClick()
             prefs.Close()
-            Assert.Contains("<GroupName>SymbolSummary2</GroupName>", File.ReadAllText(Path.Combine(dir, "SymCol.xml")))
         Finally
             _form.BtnPrefReset.PerformClick()
         End Try
+        Return file
+    End Function
+
+    <Fact>
+    Public Sub ToolPreferencesAreEditedAndSavedInTheGlobalFolder()
+        Dim file As String = EditAndSave(11, Sub(page) page.GroupName = "SymbolSummary2")
+        Assert.Contains("<GroupName>SymbolSummary2</GroupName>", IO.File.ReadAllText(file))
+    End Sub
+
+    <Fact>
+    Public Sub TheToleranceTableReadsThePreferencesSavedHere()
+        Dim file As String = EditAndSave(4, Sub(page) page.Schriftart = "Arial")
+        ' The tool (ClsTab) started with this global folder, as the add-in starts it.
+        Dim info As SEAddinToolInfo = Tools().Item(4)
+        info.DoInitialize(Nothing, Nothing, Path.GetDirectoryName(file), "")
+        Assert.True(info.IsInitalised)
+        Dim options As Object = info.Tool.GetType().GetProperty("ToolOptions", BindingFlags.NonPublic Or BindingFlags.Static).GetValue(Nothing)
+        Assert.Equal("Arial", options.GetType().GetProperty("GlobalConfig", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(options).Schriftart)
+    End Sub
+
+    <Fact>
+    Public Sub WithoutAGlobalFolderTheDefaultFileIsShown()
+        Dim prefs As Licensing.Preferences = PrefsDialog(4)
+        Assert.True(prefs.IsInitialized)
+        Assert.Empty(_closer.Shown)
+        Assert.False(prefs.BtnSave.Enabled)
+        Assert.Equal(1, CType(prefs.TabControl1.TabPages(0).Controls(0), PropertyGrid).SelectedObject.FilePrefsVersion)
     End Sub
 
     <Fact>
