@@ -296,6 +296,13 @@ namespace GarteRel
               }
               else
               {
+                try
+                {
+                  seClonedDocument.Close(false);
+                }
+                catch (Exception)
+                {
+                }
                 SEAppl.DisplayAlerts = true;
                 return false;
               }
@@ -518,6 +525,8 @@ namespace GarteRel
       VariableList DimList = null;
 			Variables SEVars = null;
 			
+      try
+      {
       SEVars = (Variables)oNewDoc.Variables;
       DimList = (VariableList)SEVars.Query("*", null, (int)SolidEdgeConstants_VALRETIA.VariableVarType.igCVariableType, false);
 			IEnumerable<Dimension> queryValues = DimList.OfType<Dimension>();
@@ -561,6 +570,11 @@ namespace GarteRel
             MessageBox.Show(MyNLS.GetNLString("Messages.DimensionNotFound",ref lcid, oAction.DimName), "CAM Modeler", MessageBoxButtons.OK, MessageBoxIcon.Warning);
           }
         }
+      }
+      }
+      catch (Exception)
+      {
+        return false;
       }
       return true;
     }
