@@ -292,6 +292,7 @@ namespace GarteRel
                 }
                 else
                 {
+                    Result = false;
                     switch (DimInfo.DimStatus)
                     {
                         case Constants.DimStatusConstants.igDriving:
