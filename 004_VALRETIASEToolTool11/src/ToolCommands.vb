@@ -3,470 +3,107 @@ Imports SolidEdgeFrameworkSupport_VALRETIA
 Imports System.Runtime.InteropServices
 
 ''' <summary>
-''' Entry point the host calls through IPBUTool. The application, NLS texts, options and
-''' commands sit in Shared fields so that other classes of the tool can reach them through the
-''' Friend properties. A second instance would overwrite them.
+''' Klasse, welche für die Verwaltung der im Tool vorhandenen Kommandos verantwortlich ist.
 ''' </summary>
-Public Class VALRETIATool
-    Implements Global.VALRETIATool.VALRETIAToolInterfaces1.IPBUTool
-
-    Public Const VALRETIA_TOOL_INTERFACE As Integer = 1
-
-    ' Interne Variablen
-    Private _IsInitialized As Boolean = False
-    ''' <summary>
-    ''' Gates StartCommand and GetUpdatedUICommand. While False, commands are ignored or
-    ''' reported as disabled.
-    ''' </summary>
-    Private _CommandsUnlocked As Boolean = False
-
-
-    'Kompakte Schreibweise: wenn über InitializeTool Application-Objekt übergeben wird, 
-    'dann ist dieses Application-Objekt auch für alles andere zuständig.
-    Private Shared _SEApplication As SolidEdgeFramework_VALRETIA.Application
-    ''' <summary>
-    ''' Shared because ToolCommands and the dialogs read the NLS texts and the application
-    ''' statically through VALRETIATool, not through an instance.
-    ''' </summary>
-    Private Shared _ToolCommands As ToolCommands
-    Private Shared _SolidEdgeMPack As Integer
-    Private Shared _Nls As VALRETIA.Framework.Text.NLS
-    Private Shared _ToolOptions As MyProgramOptions
-    Private _culture As String
+''' <remarks>
+''' Die enthaltenen Kommandos in der Klasse "ToolCommands" werden über einen Index identifiziert und abgerufen.
+''' CmdIDs können in der Tool_Lap.laps erfasst werden (für Menüpunkte) oder aber extra generiert werden, sodass 
+''' etwa unterschiedliche Kontextmenus je nach Dokumenttyp erzielt werden können
+''' </remarks>
+Friend Class ToolCommands
 
     ''' <summary>
-    ''' Stays empty until SetHelpFile is called. It is passed on to ToolCommands at init and at
-    ''' every command start.
+    ''' The list index is the CmdID the host passes to StartCommand and the Get* methods.
     ''' </summary>
-    Private _HelpFile As String = "" 'i.e. "D:\Program Files (x86)\VALRETIA\Tools\SymCol\SymCol.chm"
+    Private _CommandDefinitions As List(Of CommandDefinition)
+    Private _Environments As List(Of EnvCommands)
+    ''' <summary>
+    ''' The handler of the command that is currently running. _PreviousCommand holds a handler
+    ''' only while it is being terminated.
+    ''' </summary>
+    Private _RunningCommand As CommandHandler = Nothing
+    Private _PreviousCommand As CommandHandler = Nothing
+    Private _HelpFile As String
 
-    Friend Shared ReadOnly Property SEApplication() As SolidEdgeFramework_VALRETIA.Application
-        Get
-            Return _SEApplication
-        End Get
-    End Property
-
-    Friend Shared ReadOnly Property SolidEdgeMPack() As Integer
-        Get
-            Return _SolidEdgeMPack
-        End Get
-    End Property
-
-    Friend Shared ReadOnly Property ToolNls() As VALRETIA.Framework.Text.NLS
-        Get
-            Return _Nls
-        End Get
-    End Property
-
-    Friend Shared ReadOnly Property ToolOptions() As MyProgramOptions
-        Get
-            Return _ToolOptions
-        End Get
-    End Property
-
-    Friend Shared ReadOnly Property MyCommands() As ToolCommands
-        Get
-            Return _ToolCommands
-        End Get
-    End Property
+    Private _TestActivation As Boolean
 
     ''' <summary>
-    ''' Führt die eigentliche Initialisierung durch.
+    ''' Builds one definition per index from the language file. Keys are "Cmd{Idx+1}.{name}",
+    ''' for example Idx 0 gives "Cmd1.CmdToolTip".
     ''' </summary>
-    ''' <param name="Language">gewünschte Sprache, z.B. "de-DE"</param>
-    ''' <param name="SEApplication">Solid Edge Application Objekt.</param>
-    ''' <returns>
-    ''' Ist die Initialisierung erfolgreich, wird TRUE zurückgegeben, ansonsten FALSE.
-    ''' </returns>
-    ''' <remarks>
-    ''' Die Funktion wird vom LAP-File direkt nach Klick auf das Icon aufgerufen.
-    ''' </remarks>
-    Public Function InitializeTool(ByVal Language As String, ByRef SEApplication As Object) As Boolean Implements Global.VALRETIATool.VALRETIAToolInterfaces1.IPBUTool.InitializeTool
-        ' Same as InitializeToolEx with an empty GlobalPath, so MyProgramOptions gets no
-        ' global preferences path.
-        Return InitializeToolEx(Language, SEApplication, "")
-    End Function
+    Private Function InitCommandList() As List(Of CommandDefinition)
+        Dim ToolCommand As CommandDefinition
+        Dim FoundError As Boolean = False
+        Dim Ret As New List(Of CommandDefinition)
 
-    ''' <summary>
-    ''' Führt die Initialisierung durch (Erweiterung).
-    ''' </summary>
-    ''' <param name="Language">gewünschte Sprache, z.B. "de-DE"</param>
-    ''' <param name="SEAppl">Solid Edge Application Objekt.</param>
-    ''' <param name="GlobalPath">der von der Lizenzauflistung (Literature_List) festgelegte globale Pfad.</param>
-    ''' <returns>
-    ''' Bei erfolgreicher Initialisierung wird TRUE zurückgegeben, ansonsten FALSE.
-    ''' </returns>
-    Public Function InitializeToolEx(ByVal Language As String, ByRef SEAppl As Object, ByVal GlobalPath As String) As Boolean Implements Global.VALRETIATool.VALRETIAToolInterfaces1.IPBUTool.InitializeToolEx
-        Dim Err As Boolean = False
-        Dim ErrNum As Integer
+        ' Makes GetUpdatedUICommand consult GetActivation instead of always reporting enabled.
+        TestActivation = True
 
-        'SolidEdge Application übergeben (zurzeit eventuell noch ohne Version)
-        Try
-            ' The Object is converted implicitly to the typed Application. If the conversion
-            ' throws, the exception is swallowed and the field keeps its previous value.
-            _SEApplication = SEAppl
-        Catch ex As Exception
-        End Try
+        For Idx As Integer = 0 To 0
+            ToolCommand = New CommandDefinition(Idx)
+            With ToolCommand
+                .CommandText = GetLangText(Idx, "cmdText", FoundError)
+                .CommandToolTip = GetLangText(Idx, "CmdToolTip", FoundError)
+                .CommandGroup = GetLangText(Idx, "CmdGroup", FoundError)
+                .CommandIcon = GetLangText(Idx, "CmdIcon", FoundError)
+                .CommandStyle = GetLangInt(Idx, "CmdStyle", FoundError)
+                .CommandStatusText = GetLangText(Idx, "CmdStatusText", FoundError)
+            End With
 
-        'aus sicherheitstechnischen Grunden (z.B. Kopierschutz, SE Version...) muss hier ggf. überprüft werden, ob das Tool als ausführbar deklariert wird.
-        If _SEApplication Is Nothing Then
-            ' Without an application object no version check is possible, so commands are not
-            ' locked on that ground.
-            _CommandsUnlocked = True
-        Else
-            _CommandsUnlocked = CheckSEVersion(_SEApplication, 109)
-        End If
+            Ret.Add(ToolCommand)
+        Next Idx
 
-        'Sprache setzen
-        If _Nls Is Nothing Then _Nls = New VALRETIA.Framework.Text.NLS
-        ' An empty language falls back to en-US. A language unknown to the NLS files is
-        ' handled inside SetMyLanguage.
-        If Language = "" Then
-            'Default-Sprache setzen
-            _culture = "en-US"
-        Else
-            _culture = Language
-        End If
-        ' An empty result only marks Err. Initialization still goes on, but InitializeToolEx
-        ' then returns False.
-        If SetMyLanguage(_culture) = "" Then Err = True
-
-        'ToolOptions initialisieren
-        _ToolOptions = New MyProgramOptions(GlobalPath)
-        If _ToolOptions.HasGlobalPrefs = False And 0 Then 'HasGlobalPrefs braucht das Tool nicht!
-            'Es wurde eine Globale Preferences-Datei gefunden, das Einlesen 
-            'ist aber gescheitert. => Fehlermeldung geben und nicht starten.
-            _CommandsUnlocked = False
-            MsgBox(_Nls.GetNLString("MessageText.ErrorPreferenceFile", ErrNum, _ToolOptions.GlobalPrefsError), MsgBoxStyle.OkOnly Or MsgBoxStyle.Exclamation, "SymCol")
-        Else 'OK, assume that my VALRETIA file exists
-            _CommandsUnlocked = True
-        End If
-
-        ' Return early only when a host application exists. Without one the method runs on and
-        ' returns the combined result below.
-        If Not _CommandsUnlocked And (SEApplication IsNot Nothing) Then
-            Return False
-        End If
-
-        'Kommandos initialisieren
-        If _CommandsUnlocked Then
-            _ToolCommands = New ToolCommands
-            _ToolCommands.HelpFile = _HelpFile
-        End If
-
-        ' True only when a language could be set and the commands are unlocked.
-        _IsInitialized = Not Err And _CommandsUnlocked
-
-        'Rückgabe der Initialisierungsergebnisse
-        Return _IsInitialized
-    End Function
-
-    ''' <summary>
-    ''' Wird unmittelbar vor dem Entladen der dll ausgeführt.
-    ''' </summary>
-    ''' <returns>Booleanwert, für möglichen Gebrauch</returns>
-    ''' <remarks>
-    ''' Die Funktion dient dem "Aufräumen" der Tool-Variablen.
-    ''' </remarks>
-    Public Function TerminateTool() As Boolean Implements Global.VALRETIATool.VALRETIAToolInterfaces1.IPBUTool.TerminateTool
-
-        'Einstellungen sichern
-        _ToolOptions.SaveMyUserChanges()
-
-        'Tool Variablen auf Null setzen zwecks "Aufräumen"
-        _Nls = Nothing
-        _SEApplication = Nothing
-        _ToolCommands = Nothing
-        ' From here on SetHelpFile no longer passes the help file to ToolCommands.
-        _IsInitialized = False
-
-        'Rückgabe des Wertes
-        Return True
-    End Function
-    ''' <summary>
-    ''' Gibt die Anzahl der im Tool vorhandenen Kommandos zurück.
-    ''' Wird im Ribbonbar benötigt, damit das Tool korrekt geladen wird. 
-    ''' </summary>
-    ''' <returns>
-    ''' Gibt die Anzahl der im Tool vorhandenen Kommandos als Integerwert zurück.
-    ''' </returns>
-    ''' <remarks>
-    ''' Die Kommandos werden über System.Collections.Generic.List&lt;CommandDefinition&gt; _CommandDefinitions definiert und in der 
-    ''' Klasse "ToolCommands" initialisiert. In der Prozedur InitCommandList() wird die eigentliche
-    ''' Definition und Initialisierung der Kommandos vorgenommen.
-    ''' </remarks>
-    Public Function GetCommandCount() As Integer Implements Global.VALRETIATool.VALRETIAToolInterfaces1.IPBUTool.GetCommandCount
-        ' Before initialization, or while locked, the host sees no commands.
-        If _ToolCommands Is Nothing Then
-            Return 0
-        Else
-            Return MyCommands.CommandDefinitions.Count
-        End If
-    End Function
-
-    ''' <summary>
-    ''' Gibt als String den Namen des entsprechenden Kommandos zurück.
-    ''' Wird im Ribbonbar benötigt. Wird explizit vor dem Anzeigen einer Liste
-    ''' der im Tool vorhandenen Kommandos aufgerufen, um die Kommandonamen als Menüpunkte
-    ''' anzuzeigen.
-    ''' </summary>
-    ''' <param name="i">
-    ''' Index (CmdID) des Kommandos (von 0 bis Anzahl Kommandos).
-    ''' </param>
-    ''' <returns>
-    ''' Gibt als String den Namen des entsprechenden Kommandos zurück.
-    ''' </returns>
-    ''' <remarks>
-    ''' Der Namen eines Kommandos wird als Eigenschaft der Klasse "CommandDefinitions" festgelegt.
-    ''' </remarks>
-    Public Function GetCommandText(ByVal i As Short) As String Implements Global.VALRETIATool.VALRETIAToolInterfaces1.IPBUTool.GetCommandText
-        ' Requires a successful initialization and 0 <= i < GetCommandCount. The list index is
-        ' the CmdID.
-        Return MyCommands.CommandDefinitions.Item(i).CommandText
-    End Function
-
-    ''' <summary>
-    ''' Gibt als String die Beschreibung eines Kommandos zurück.
-    ''' Wird von SE etwa als ToolTipp- oder als Menütext verwendet.
-    ''' </summary>
-    ''' <param name="i">
-    ''' Index (CmdID) des Kommandos (von 0 bis Anzahl Kommandos).
-    ''' </param>
-    ''' <returns>
-    ''' String der die Beschreibung des angegebenen Kommandos enthält.
-    ''' </returns>
-    ''' <remarks>
-    ''' Die Beschreibung des Kommandos wird als Eigenschaft der Klasse "CommandDefinitions" festgelegt.
-    ''' </remarks>
-    Public Function GetCommandDescription(ByVal i As Short) As String Implements Global.VALRETIATool.VALRETIAToolInterfaces1.IPBUTool.GetCommandDescription
-        Return MyCommands.CommandDefinitions.Item(i).CommandToolTip
-    End Function
-
-    ''' <summary>
-    ''' Gibt als String den Statusbartext eines Kommandos zurück.
-    ''' Wird von SE als Hinweis in der Statusbar verwendet. Wird ähnlich wie ToolTipps angezeigt.
-    ''' </summary>
-    ''' <param name="i">
-    ''' Index (CmdID) des Kommandos (von 0 bis Anzahl Kommandos).
-    ''' </param>
-    ''' <returns>
-    ''' String der den Statusbartext des angegebenen Kommandos enthält.
-    ''' </returns>
-    ''' <remarks>
-    ''' Der Statusbartext des Kommandos wird als Eigenschaft der Klasse "CommandDefinitions" festgelegt.
-    ''' </remarks>
-    Public Function GetCommandStatusBar(ByVal i As Short) As String Implements Global.VALRETIATool.VALRETIAToolInterfaces1.IPBUTool.GetCommandStatusBar
-        Return MyCommands.CommandDefinitions.Item(i).CommandStatusText
-    End Function
-
-    ''' <summary>
-    ''' Gibt als String den Namen der Kommandogruppe eines Kommandos zurück.
-    ''' Wird von SE in der Symbolleiste dazu verwendet die Gruppen abzutrennen.
-    ''' </summary>
-    ''' <param name="i">
-    ''' Index (CmdID) des Kommandos (von 0 bis Anzahl Kommandos).
-    ''' </param>
-    ''' <returns>
-    ''' String der den Namen der Kommandogruppe des angegebenen Kommandos enthält.
-    ''' </returns>
-    ''' <remarks>
-    ''' Der Name der Kommandogruppe des Kommando wird als Eigenschaft der Klasse "CommandDefinitions" festgelegt.
-    ''' </remarks>
-    Public Function GetCommandGroup(ByVal i As Short) As String Implements Global.VALRETIATool.VALRETIAToolInterfaces1.IPBUTool.GetCommandGroup
-        Return MyCommands.CommandDefinitions.Item(i).CommandGroup
-    End Function
-
-    ''' <summary>
-    ''' The icon file name comes from the language file key "Cmd{n}.CmdIcon", not from a fixed
-    ''' path.
-    ''' </summary>
-    Public Function GetCommandIconFile(ByVal i As Short) As String Implements Global.VALRETIATool.VALRETIAToolInterfaces1.IPBUTool.GetCommandIconFile
-        Return MyCommands.CommandDefinitions.Item(i).CommandIcon
-    End Function
-
-    ''' <summary>
-    ''' Gibt als Long die Darstellungsoption eines Kommandos zurück.
-    ''' </summary>
-    ''' <param name="i">Index (CmdID) des Kommandos (von 0 bis Anzahl Kommandos).</param>
-    ''' <returns>
-    ''' Wert der die Dartsellungsoption des angegebenen Kommandos enthält 
-    ''' (signifikant im Moment ist Wert 4 für "Text anzeigen")
-    ''' </returns>
-    ''' <remarks>
-    ''' Der Wert der Dartsellungsoption des Kommando wird als Eigenschaft der Klasse "CommandDefinitions" festgelegt.
-    ''' </remarks>
-    Public Function GetCommandStyle(ByVal i As Short) As Integer Implements Global.VALRETIATool.VALRETIAToolInterfaces1.IPBUTool.GetCommandStyle
-        ' Read with GetLangInt from "Cmd{n}.CmdStyle". A missing key is reported through a
-        ' message box.
-        Return MyCommands.CommandDefinitions.Item(i).CommandStyle
-    End Function
-
-    ''' <summary>
-    ''' Gibt als Long den HelpContext eines Kommandos zurück.
-    ''' </summary>
-    ''' <param name="i">
-    ''' Index (CmdID) des Kommandos (von 0 bis Anzahl Kommandos).
-    ''' </param>
-    ''' <returns>
-    ''' Wert der den HelpContext des angegebenen Kommandos enthält.
-    ''' </returns>
-    Public Function GetHelpContext(ByVal i As Short) As Integer Implements Global.VALRETIATool.VALRETIAToolInterfaces1.IPBUTool.GetHelpContext
-        ' Help contexts are 1-based: command 0 maps to context 1, matching the "Cmd1" key
-        ' prefix.
-        Return i + 1
-    End Function
-
-    ''' <summary>
-    ''' Gibt als String den Namen der Hilfedatei zurück.
-    ''' </summary>
-    ''' <param name="i">
-    ''' Index (CmdID) des Kommandos (von 0 bis Anzahl Kommandos).
-    ''' </param>
-    ''' <returns>
-    ''' String der den Name der Hilfedatei enthält.
-    ''' </returns>
-    ''' <remarks>
-    ''' Derzeit bietet das Tool eine eigene Hilfedatei. Dessen Name bzw. Pfad wird als Eigenschaft 
-    ''' der Klasse "ToolCommands" festgelegt.
-    ''' </remarks>
-    Public Function GetHelpFile(ByVal i As Short) As String Implements Global.VALRETIATool.VALRETIAToolInterfaces1.IPBUTool.GetHelpFile
-        ' Every command shares the one help file, so i is not used.
-        Return _HelpFile
-    End Function
-
-    ''' <summary>
-    ''' Setzt die entsprechende Eigenschaft "_HelpFile" auf den an die Methode übergebenen Wert.
-    ''' </summary>
-    ''' <param name="HelpFile">
-    ''' String der den Pfad und Name vom HelpFile enthält.
-    ''' </param>
-    ''' <remarks>
-    ''' Diese Methode dient vorwiegend dazu, HelpFile von der Toolkonfiguration (Literature_List) 
-    ''' zu fernsteuern.
-    ''' </remarks>
-    Public Sub SetHelpFile(ByVal HelpFile As String) Implements Global.VALRETIATool.VALRETIAToolInterfaces1.IPBUTool.SetHelpFile
-        ' The value is always stored. It is passed on only once initialized; otherwise
-        ' InitializeToolEx hands it over when it creates ToolCommands.
-        _HelpFile = HelpFile
-        If _IsInitialized Then
-            _ToolCommands.HelpFile = _HelpFile
-        End If
-    End Sub
-
-    ''' <summary>
-    ''' Startet das per Index an die Methode übergebene Kommando.
-    ''' </summary>
-    ''' <param name="CmdIndex">Index (CmdID) des auszuführenden Kommandos (von 0 bis Anzahl Kommandos).</param>
-    ''' <param name="SEDocument">Referenz auf das aktuell offene und fokussierte Dokument in Solid Edge.</param>
-    ''' <remarks>
-    ''' Diese Funktion wird vom LAP-File direkt nach Klick auf ein Icon im Ribbonbar aufgerufen.
-    ''' </remarks>
-    Public Sub StartCommand(ByVal CmdIndex As Short, ByRef SEDocument As Object) Implements Global.VALRETIATool.VALRETIAToolInterfaces1.IPBUTool.StartCommand
-        ' While locked, a click does nothing and shows no message.
-        If _CommandsUnlocked = True Then
-            ' Only command 0 exists. Higher indices are dropped here and never reach
-            ' ToolCommands.StartCommand.
-            If CmdIndex >= 1 Then Exit Sub
-            If SEDocument Is Nothing Then
-                MsgBox("Keine Referenz auf SE Dokument")
-            Else
-                'Kommandos initialisieren
-                If _ToolCommands Is Nothing Then _ToolCommands = New ToolCommands
-                ' The help file is passed again on every start, in case SetHelpFile was called
-                ' after initialization.
-                _ToolCommands.HelpFile = _HelpFile
-                ' ToolCommands.StartCommand ends a command that is still running before it
-                ' starts the new one.
-                _ToolCommands.StartCommand(CmdIndex)
-            End If
-        End If
-    End Sub
-
-    Public Function GetUpdatedUICommand(ByVal i As Short) As Integer Implements Global.VALRETIATool.VALRETIAToolInterfaces1.IPBUTool.GetUpdatedUICommand
-        Dim Ret As Integer
-
-        If _CommandsUnlocked Then
-            Ret = 1 'Enabled
-            ' InitCommandList sets TestActivation to True, so GetActivation decides whenever
-            ' commands are unlocked.
-            If _ToolCommands.TestActivation Then
-                Ret = _ToolCommands.GetActivation(i, _SEApplication)
-            End If
-        Else
-            Ret = 0 'Disabled
-        End If
-
-        Return Ret
-    End Function
-
-    Public Function GetEnvironmentCommands(ByVal EnvCatid As String) As System.Collections.ObjectModel.Collection(Of Integer) Implements Global.VALRETIATool.VALRETIAToolInterfaces1.IPBUTool.GetEnvironmentCommands
-        Dim Ret As Collections.ObjectModel.Collection(Of Integer)
-
-        Ret = Nothing
-
-        ' Returns Nothing when no environment matches the catid.
-        For Each env As EnvCommands In _ToolCommands.Environments
-            ' The argument is lowercased because InitEnvironmentList stores the catids in
-            ' lowercase. Together this makes the match case-insensitive.
-            If EnvCatid.ToLower = env.Catid Then
-                Ret = env.CommandIDs
-                Exit For
-            End If
-        Next
+        ' Behaviour is set per index after the loop. A wider loop range needs matching
+        ' settings here for each new index.
+        Ret(0).RunAndTerminate = False
+        Ret(0).Behavior = New ToolBehavior_GenSymbList
+        Ret(0).DoDialog = True
+        Ret(0).DialogTypes.Add(GetType(SurfaceDialog))
 
         Return Ret
     End Function
 
     ''' <summary>
-    ''' A TestVersion of 0 turns the check off and returns True. A missing application returns
-    ''' False.
+    ''' Command 0 is offered only in the environment whose catid appears as Part in the list
+    ''' above. Catids are lowercased to match GetEnvironmentCommands.
     ''' </summary>
-    Private Function CheckSEVersion(ByVal Application As SolidEdgeFramework_VALRETIA.Application, ByVal TestVersion As Integer) As Boolean
-        Dim Version As String()
-        Dim Ret As Boolean
+    Private Function InitEnvironmentList() As List(Of EnvCommands)
+        Dim Ret As New List(Of EnvCommands)
 
-        Ret = False
-        If TestVersion Then
-            If Application Is Nothing Then
-                Ret = False
-            Else
-                Version = Application.Version.Split(".")
-                ' CInt throws if the major part of the version string is not numeric.
-                Ret = (CInt(Version(0)) = TestVersion)
-            End If
-        Else
-            Ret = True
-        End If
+        'Catids of Environments
+        'Drawing: "{08244191-B78D-11D2-9216-00C04F79BE98}"
+        'Assembly: "{08244192-B78D-11D2-9216-00C04F79BE98}"
+        'Part: "{08244193-B78D-11D2-9216-00C04F79BE98}"
+        'Sheetmetal: "{08244194-B78D-11D2-9216-00C04F79BE98}"
+        'Model (inkl. Dr, Pa, Sm) - i.e. for Paint Environment: "{08244195-B78D-11D2-9216-00C04F79BE98}"
+
+        Ret.Add(New EnvCommands With {.Catid = "{08244193-B78D-11D2-9216-00C04F79BE98}".ToLower,
+                                            .CommandIDs = New Collections.ObjectModel.Collection(Of Integer) From {0}})
 
         Return Ret
     End Function
 
-    ''' <summary>
-    ''' Returns the language the NLS object ends up with. On any load error it switches to en-US
-    ''' without checking again.
-    ''' </summary>
-    Private Function SetMyLanguage(ByVal Culture As String) As String
+    Private Function GetLangText(ByVal index As Integer, ByVal name As String, ByRef FoundError As Boolean) As String
+        Dim Ret As String
+        Dim Tip As String
+        Dim RC As Integer
 
-        'Quelle für de.restext ermitteln
-        _Nls.LangFilePath = ""
-        _Nls.AppName = "SymCol"
-        ' The language files are looked up relative to the directory of this add-in assembly.
-        _Nls.LangFilePath = ToolBase.GetLanguageSource(My.Application.Info.DirectoryPath)
-        _Nls.Language = Culture
-        If _Nls.LastError <> "" Then _Nls.Language = "en-US"
-
-        'Rückgabe
-        Return _Nls.Language
+        ' Keys are 1-based: index 0 with "cmdText" gives "Cmd1.cmdText".
+        Tip = String.Format("Cmd{0}.{1}", (index + 1).ToString, name)
+        Ret = VALRETIATool.ToolNls.GetNLString(Tip, RC)
+        ' Or accumulates the flag, so once an error is found it stays True for the whole list.
+        FoundError = FoundError Or ShowLangFileError(RC, Tip)
+        Return Ret
     End Function
 
     ''' <summary>
-    ''' RC 0 means no error and nothing is shown. Codes 1 to 3 get a message. Any other non-zero
-    ''' code shows an empty message box but still sets FoundError.
+    ''' Returns a boxed Boolean: False for RC 0, True for any other code.
     ''' </summary>
-    Private Sub ShowLangFileError(ByVal RC As Integer, ByVal Tip As String, ByRef FoundError As Boolean)
+    Private Function ShowLangFileError(ByVal RC As Integer, ByVal Tip As String) As Object
         Dim Tmp As String
 
         Tmp = ""
+        ShowLangFileError = False
         If RC Then
             Select Case RC
                 Case 1
@@ -477,139 +114,167 @@ Public Class VALRETIATool
                     Tmp = "Value error: " & Tip
             End Select
             MsgBox(Tmp, MsgBoxStyle.OkOnly Or MsgBoxStyle.Exclamation, "SymCol")
-            FoundError = True
+            ShowLangFileError = True
         End If
-    End Sub
-End Class
+    End Function
 
-''' <summary>
-''' Klasse die als "InterfaceProvider" für die Tool-Info-Dll verwendet wird.
-''' </summary>
-''' <remarks>
-''' Die Tool-Info-Dll ist eine zentrale Steuerstelle. 
-''' Sie stellt Funktionen, Eigenschaften und Metoden für Kopierschutz/Versionsprüfungen bereit.
-''' Diese Dll wird aus den Tool-Dlls nur aufgerufen und kann auch themengerecht gebündelt mit 
-''' anderen Tool-relevanten Funktionen stehen.
-''' </remarks>
-Public Class VALRETIAToolInfo
-    Implements Global.VALRETIATool.VALRETIAToolInterfaces1.IPBUToolInfo
+    Private Function GetLangInt(ByVal index As Integer, ByVal name As String, ByRef FoundError As Boolean) As Integer
+        Dim Ret As Integer
+        Dim Tip As String
+        Dim RC As Integer
 
-    ''' <summary>
-    ''' Default used when no language is loaded or the key lookup fails. Each SetMyLanguage call
-    ''' overwrites it.
-    ''' </summary>
-    Private _ToolName As String = "Surface Texture Summary" 'Dieser Wert dient als Default, wenn beim Einlesen des Namens ein Fehler auftritt.
-    Private _ToolDescription As String = "Generates a summary of surface texture symbols on the drawing"
-    Private _NLS As VALRETIA.Framework.Text.NLS
-    Private _culture As String
-
-    ''' <summary>
-    ''' If SetLanguage was never called, the first call loads en-US.
-    ''' </summary>
-    Public Function GetLanguage() As String Implements Global.VALRETIATool.VALRETIAToolInterfaces1.IPBUToolInfo.GetLanguage
-        If _NLS Is Nothing Then
-            _NLS = New VALRETIA.Framework.Text.NLS
-            _culture = SetMyLanguage("en-US")
-        End If
-        Return _culture
+        Tip = String.Format("Cmd{0}.{1}", (index + 1).ToString, name)
+        Ret = VALRETIATool.ToolNls.GetNLInt(Tip, RC)
+        FoundError = FoundError Or ShowLangFileError(RC, Tip)
+        Return Ret
     End Function
 
     ''' <summary>
-    ''' Creates the NLS object on demand, so SetLanguage may come before GetLanguage.
+    ''' Both lists are built once per instance. InitCommandList needs VALRETIATool.ToolNls to be
+    ''' set before construction.
     ''' </summary>
-    Public Sub SetLanguage(ByVal Language As String) Implements Global.VALRETIATool.VALRETIAToolInterfaces1.IPBUToolInfo.SetLanguage
-        If _NLS Is Nothing Then
-            _NLS = New VALRETIA.Framework.Text.NLS
-        End If
-        _culture = SetMyLanguage(Language)
+    Public Sub New()
+        _CommandDefinitions = InitCommandList()
+        _Environments = InitEnvironmentList()
     End Sub
 
-    Public Function GetToolShortName() As String Implements Global.VALRETIATool.VALRETIAToolInterfaces1.IPBUToolInfo.GetToolShortName
-        Return "SymCol"
-    End Function
+    Friend ReadOnly Property CommandDefinitions() As List(Of CommandDefinition)
+        Get
+            Return _CommandDefinitions
+        End Get
+    End Property
 
-    Public Function GetToolName() As String Implements Global.VALRETIATool.VALRETIAToolInterfaces1.IPBUToolInfo.GetToolName
-        Return _ToolName
-    End Function
-
-    Public Function GetToolDescription() As String Implements Global.VALRETIATool.VALRETIAToolInterfaces1.IPBUToolInfo.GetToolDescription
-        Return _ToolDescription
-    End Function
-
-    Public Function GetToolIndex() As Integer Implements Global.VALRETIATool.VALRETIAToolInterfaces1.IPBUToolInfo.GetToolIndex
-        Return 11
-    End Function
-
-    Public Function GetToolKey() As String Implements Global.VALRETIATool.VALRETIAToolInterfaces1.IPBUToolInfo.GetToolKey
-        Return "{14B64356-B85F-475F-AE9E-7BE8FDFF6E1B}"
-    End Function
-
-    Public Function GetToolSEVersion() As Integer Implements Global.VALRETIATool.VALRETIAToolInterfaces1.IPBUToolInfo.GetToolSEVersion
-        ' Has to match the TestVersion that InitializeToolEx passes to CheckSEVersion.
-        Return 109
-    End Function
+    Friend ReadOnly Property Environments() As List(Of EnvCommands)
+        Get
+            Return _Environments
+        End Get
+    End Property
 
     ''' <summary>
-    ''' On an error the message is shown and en-US is tried, unless en-US was asked for already.
-    ''' Returns "" only when the en-US retry also fails. If en-US itself was asked for and
-    ''' fails, the return value is whatever the NLS object reports.
+    ''' A handler that exists but has not started yet, or has already stopped, counts as no
+    ''' current command.
     ''' </summary>
-    Private Function SetMyLanguage(ByVal Culture As String) As String
-        Dim nls As Integer
-        Dim tmp As String
-
-        'Quelle für de.restext ermitteln
-        _NLS.LangFilePath = ""
-        _NLS.AppName = "SymCol"
-        _NLS.LangFilePath = ToolBase.GetLanguageSource(My.Application.Info.DirectoryPath)
-        _NLS.Language = Culture
-        ' Captured before the error check, so a successful load returns the NLS language as
-        ' set.
-        tmp = _NLS.Language
-        If _NLS.LastError <> "" Then
-            MsgBox("Language file error: " & _NLS.LastError, MsgBoxStyle.OkOnly Or MsgBoxStyle.Exclamation, "Surface Texture Summary")
-            If Culture <> "en-US" Then
-                'Versuch die englische Version
-                _NLS.Language = "en-US"
-                If _NLS.LastError <> "" Then
-                    MsgBox("Language file error: " & _NLS.LastError, MsgBoxStyle.OkOnly Or MsgBoxStyle.Exclamation, "Surface Texture Summary")
-                    tmp = ""
+    Friend ReadOnly Property CurrentCommand() As CommandHandler
+        Get
+            If _RunningCommand IsNot Nothing Then
+                If _RunningCommand.IsStarted Then
+                    Return _RunningCommand
                 Else
-                    tmp = "en-US"
+                    Return Nothing
                 End If
+            End If
+            Return Nothing
+        End Get
+    End Property
+
+    Public ReadOnly Property SolidEdgeVersion() As Integer
+        Get
+            Return ToolBase.GetSEVersion(VALRETIATool.SEApplication)
+        End Get
+    End Property
+    Public ReadOnly Property SolidEdgeMaintenancePack() As Integer
+        Get
+            Return ToolBase.GetSEMPVersion(VALRETIATool.SEApplication)
+        End Get
+    End Property
+
+    Public Property HelpFile() As String
+        Get
+            Return _HelpFile
+        End Get
+        Set(ByVal value As String)
+            _HelpFile = value
+        End Set
+    End Property
+
+    Public Property TestActivation() As Boolean
+        Get
+            Return _TestActivation
+        End Get
+        Set(ByVal value As Boolean)
+            _TestActivation = value
+        End Set
+    End Property
+
+    Public Sub StartCommand(ByVal CmdID As Integer)
+
+        'check for correct index
+        If (CmdID < 0) Or (CmdID > _CommandDefinitions.Count - 1) Then
+            MsgBox("command not implemented " & CmdID.ToString)
+            Exit Sub
+        End If
+
+        'if another command is running then terminate it now
+        If (_RunningCommand IsNot Nothing) Then
+            ' Only a started command is terminated. A handler that never started is simply
+            ' replaced.
+            If _RunningCommand.IsStarted Then
+                If _RunningCommand.CmdDefinition.DoDialog Then
+                    Try
+                        ' Exceptions are ignored, since there may be no dialog to close.
+                        _RunningCommand.RemoveAllDialogs()
+                    Catch ex As Exception 'not relevant if there are no dialog to close
+                    End Try
+                End If
+                ' _RunningCommand is cleared before TerminateCommand runs. During termination
+                ' CurrentCommand therefore returns Nothing, and the handler stays reachable
+                ' through _PreviousCommand.
+                _PreviousCommand = _RunningCommand
+                _RunningCommand = Nothing
+                _PreviousCommand.TerminateCommand()
             End If
         End If
 
-        'Dinge einlesen
-        _ToolName = _NLS.GetNLString("VALRETIATool.ToolName", nls)
-        ' nls > 0 means the lookup failed, so the built-in English text is kept.
-        If nls > 0 Then _ToolName = "Surface Texture Summary"
-        _ToolDescription = _NLS.GetNLString("VALRETIATool.ToolDesc", nls)
-        If nls > 0 Then _ToolDescription = "Generates a summary of surface texture symbols on the drawing"
+        'starting a new command
+        _RunningCommand = New CommandHandler(Me)
+        _RunningCommand.StartCommand(_CommandDefinitions(CmdID))
 
-        'Rückgabe
-        Return tmp
-    End Function
+    End Sub
 
-    ''' <summary>
-    ''' Same codes as the VALRETIATool copy. Only the message box title differs.
-    ''' </summary>
-    Private Sub ShowLangFileError(ByVal RC As Integer, ByVal Tip As String, ByRef FoundError As Boolean)
-        Dim Tmp As String
-
-        Tmp = ""
-        If RC Then
-            Select Case RC
-                Case 1
-                    Tmp = "Key: " & Tip & " not found"
-                Case 2
-                    Tmp = "Substitute error: " & Tip
-                Case 3
-                    Tmp = "Value error: " & Tip
-            End Select
-            MsgBox(Tmp, MsgBoxStyle.OkOnly Or MsgBoxStyle.Exclamation, "Surface Texture Summary")
-            FoundError = True
+    Public Sub TerminateCommand()
+        If (_RunningCommand IsNot Nothing) Then
+            If _RunningCommand.IsStarted Then
+                If (_PreviousCommand IsNot Nothing) Then
+                    ' The warning does not stop the termination below.
+                    If _PreviousCommand.IsStarted Then
+                        'already terminating command is still running
+                        MsgBox("Error command is still running")
+                    End If
+                End If
+                'Terminate command
+                _PreviousCommand = _RunningCommand
+                _RunningCommand.TerminateCommand()
+                _RunningCommand = Nothing
+                _PreviousCommand = Nothing
+            End If
         End If
     End Sub
+
+    ''' <summary>
+    ''' Diese Funktion (comsolete) ist implementiert um die Aktivierung der Commands in der Toolbar zu steuern und wird nur verwendet wenn in der  _CommandDefinitions eine IsEnabled Funktion angegeben wurde.
+    ''' </summary>
+    ''' <param name="CmdId">Index (CmdID) des Kommandos (von 0 bis Anzahl Kommandos).</param>
+    ''' <param name="SEAppl">solid edge application objekt. wird benötigt um die aktivierung vom Zustand des Solid Edge dokumentes oder einer markierung abhängig zu machen.</param>
+    ''' <returns>1 = command wird aktiviert, 0 = command wird deaktiviert</returns>
+    Public Function GetActivation(ByVal CmdId As Integer, ByVal SEAppl As SolidEdgeFramework_VALRETIA.Application) As Integer
+
+        'Tool activation can be dynamically done
+        'This function is only processed if in the _CommandDefinitions collection the property .IsEnabled has been assigned with a function
+        'else _CommandDefinitions[i].IsEnabled overrules this function
+
+        Dim Ret As Integer
+
+        ' With TestActivation off, every command is enabled.
+        If Not TestActivation Then Return 1
+
+        Select Case CmdId
+            Case 0
+                ' Command 0 is always enabled. Any other id falls through and returns 0,
+                ' disabled.
+                Return 1
+        End Select
+
+        Return Ret
+    End Function
 
 End Class
