@@ -167,7 +167,7 @@ Module ModelDraftList
     End Sub
 
     Function ReadAllInfosAndList(ByVal SEAppl As SolidEdgeFramework_VALRETIA.Application, ByVal oTC As SolidEdgeFramework_VALRETIA.SolidEdgeTCE, ByVal ListV As ListView, ByVal Progress As ToolStripProgressBar, ByRef EnableFunctions As Boolean) As Integer
-        Dim CalledBysystem As Boolean
+        Dim VisibilityChanged As Boolean
         Dim Count As Integer
         Dim oModel As Object = Nothing
 
@@ -189,7 +189,7 @@ Module ModelDraftList
             Count = 0
         Else
             TopIsAssembly = (oModel.Type = SolidEdgeConstants_VALRETIA.DocumentTypeConstants.igAssemblyDocument)
-            Count = TraverseOccurrenceTree(TraverseFunction.FillLists, False, 0, ReadAsmLevels, oModel, Nothing, oTC, ListV, Progress, CalledBysystem)
+            Count = TraverseOccurrenceTree(TraverseFunction.FillLists, False, 0, ReadAsmLevels, oModel, Nothing, oTC, ListV, Progress, VisibilityChanged)
             CurrentDisplayedAsmLevels = ReadAsmLevels
         End If
 
@@ -351,14 +351,14 @@ Module ModelDraftList
     Sub ShowAllMarkedParts(ByVal SEAppl As SolidEdgeFramework_VALRETIA.Application, ByVal ListV As ListView, ByVal Progress As ToolStripProgressBar)
 
         Dim oAsmModel As SolidEdgeAssembly_VALRETIA.AssemblyDocument = Nothing
-        Dim IsCheckedOut As Boolean
+        Dim VisibilityChanged As Boolean
 
         Try
             oAsmModel = SEAppl.ActiveDocument
             If (oAsmModel.Type = SolidEdgeFramework_VALRETIA.DocumentTypeConstants.igAssemblyDocument) Then
                 ' VisitEachNode is True so every instance is set, including repeated parts. Any
                 ' failure, including a non-assembly document, is swallowed.
-                TraverseOccurrenceTree(TraverseFunction.ShowParts, True, 0, CurrentDisplayedAsmLevels, oAsmModel, Nothing, Nothing, ListV, Progress, IsCheckedOut)
+                TraverseOccurrenceTree(TraverseFunction.ShowParts, True, 0, CurrentDisplayedAsmLevels, oAsmModel, Nothing, Nothing, ListV, Progress, VisibilityChanged)
             End If
         Catch ex As Exception
         End Try
@@ -435,7 +435,7 @@ Module ModelDraftList
         Dim SubOccs As SolidEdgeAssembly_VALRETIA.SubOccurrences = Nothing
         Dim SubOcc As SolidEdgeAssembly_VALRETIA.SubOccurrence = Nothing
         Dim VisibilityChanged As Boolean = False
-        Dim DbgTimeFilename As String = ""
+        Dim OccFileName As String = ""
 
         Try
             Try
@@ -452,13 +452,13 @@ Module ModelDraftList
 
             If ExcecuteFunction = TraverseFunction.FillLists Then
                 If oAssemblyDocument IsNot Nothing Then
-                    DbgTimeFilename = oAssemblyDocument.FullName
+                    OccFileName = oAssemblyDocument.FullName
                 Else
-                    DbgTimeFilename = oModelDoc.FullName
+                    OccFileName = oModelDoc.FullName
                 End If
 
-                If Not OccList.ContainsKey(DbgTimeFilename.ToLower) Then
-                    FileToLists(Level, DbgTimeFilename, DocIsValid, oTC, sCachePath)
+                If Not OccList.ContainsKey(OccFileName.ToLower) Then
+                    FileToLists(Level, OccFileName, DocIsValid, oTC, sCachePath)
                 End If
             End If
 
@@ -472,13 +472,13 @@ Module ModelDraftList
                     For Each AsmOcc In SubAsmOccs
                         Dim bDoThis As Boolean
                         VisibilityChanged = False
-                        DbgTimeFilename = AsmOcc.OccurrenceFileName
+                        OccFileName = AsmOcc.OccurrenceFileName
                         bDoThis = VisitEachNode
                         ' FillLists passes VisitEachNode False, so a file already in OccList is
                         ' skipped. A part used many times is listed once, and a repeated
                         ' subassembly is walked once. Show and hide pass True to reach every
                         ' instance.
-                        If Not bDoThis Then bDoThis = Not OccList.ContainsKey(DbgTimeFilename.ToLower)
+                        If Not bDoThis Then bDoThis = Not OccList.ContainsKey(OccFileName.ToLower)
                         If bDoThis Then
                             If (AsmOcc.Subassembly) Then
                                 Select Case ExcecuteFunction
@@ -504,7 +504,7 @@ Module ModelDraftList
                             Else
                                 Select Case ExcecuteFunction
                                     Case TraverseFunction.FillLists
-                                        FileToLists(Level, DbgTimeFilename, False, oTC, sCachePath)
+                                        FileToLists(Level, OccFileName, False, oTC, sCachePath)
                                     Case TraverseFunction.ShowParts, TraverseFunction.HideParts
                                         ShowHide(ListV, AsmOcc, ExcecuteFunction = TraverseFunction.ShowParts, OccList, VisibilityChanged)
                                         RetVisibilityChanged = RetVisibilityChanged Or VisibilityChanged
@@ -524,9 +524,9 @@ Module ModelDraftList
                     For Each SubOcc In SubOccs
                         Dim bDoThis As Boolean
                         VisibilityChanged = False
-                        DbgTimeFilename = SubOcc.SubOccurrenceFileName
+                        OccFileName = SubOcc.SubOccurrenceFileName
                         bDoThis = VisitEachNode
-                        If Not bDoThis Then bDoThis = Not OccList.ContainsKey(DbgTimeFilename.ToLower)
+                        If Not bDoThis Then bDoThis = Not OccList.ContainsKey(OccFileName.ToLower)
                         If bDoThis Then
                             If (SubOcc.Subassembly) Then
                                 Select Case ExcecuteFunction

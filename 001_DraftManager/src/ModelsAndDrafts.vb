@@ -51,13 +51,13 @@ Public Class ModelsAndDrafts
 
         Init()
 
-        Dim AsmDraftCount As Boolean
+        Dim EnableFunctions As Boolean
         ' The list is read only with a Teamcenter login; otherwise the buttons stay disabled as
         ' Init left them.
         If _IsUserLoggedIn Then
-            Dim FileCount As Integer = ModelDraftList.ReadAllInfosAndList(_SEAppl, _oTc, Me.ListView1, Me.ProcessProgress, AsmDraftCount)
+            Dim FileCount As Integer = ModelDraftList.ReadAllInfosAndList(_SEAppl, _oTc, Me.ListView1, Me.ProcessProgress, EnableFunctions)
             If FileCount > 0 Then
-                ButtonsEnable(AsmDraftCount, ModelDraftList.TopIsAssembly)
+                ButtonsEnable(EnableFunctions, ModelDraftList.TopIsAssembly)
 
                 ModelDraftList.InitFilterDropDown(TSBFilter, Me.MainNLS)
 
@@ -186,9 +186,9 @@ Public Class ModelsAndDrafts
         ' After caching, the whole list is read again so it shows the new cache state.
         ModelDraftList.LoadAllCheckedFilesToCache(Me.ListView1, Me.ProcessProgress, _oTc)
 
-        Dim AsmDraftCount As Boolean
-        Dim FileCount As Integer = ModelDraftList.ReadAllInfosAndList(_SEAppl, _oTc, Me.ListView1, Me.ProcessProgress, AsmDraftCount)
-        ButtonsEnable(AsmDraftCount, ModelDraftList.TopIsAssembly)
+        Dim EnableFunctions As Boolean
+        Dim FileCount As Integer = ModelDraftList.ReadAllInfosAndList(_SEAppl, _oTc, Me.ListView1, Me.ProcessProgress, EnableFunctions)
+        ButtonsEnable(EnableFunctions, ModelDraftList.TopIsAssembly)
     End Sub
 
     Private Sub TSBShowMarked_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles TSBShowMarked.Click
@@ -273,10 +273,10 @@ Public Class ModelsAndDrafts
     End Sub
 
     Private Sub TSBReread_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles TSBReread.Click
-        Dim AsmDraftCount As Boolean
-        Dim FileCount As Integer = ModelDraftList.ReadAllInfosAndList(_SEAppl, _oTc, Me.ListView1, Me.ProcessProgress, AsmDraftCount)
+        Dim EnableFunctions As Boolean
+        Dim FileCount As Integer = ModelDraftList.ReadAllInfosAndList(_SEAppl, _oTc, Me.ListView1, Me.ProcessProgress, EnableFunctions)
         If FileCount > 0 Then
-            ButtonsEnable(AsmDraftCount, ModelDraftList.TopIsAssembly)
+            ButtonsEnable(EnableFunctions, ModelDraftList.TopIsAssembly)
 
             ModelDraftList.InitFilterDropDown(TSBFilter, Me.MainNLS)
 
