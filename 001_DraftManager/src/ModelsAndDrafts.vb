@@ -145,7 +145,7 @@ Public Class ModelsAndDrafts
         For i = 0 To ListView1.Items.Count - 1
             ' An entry counts as having a drawing when this column is not empty; entries without
             ' one are unchecked.
-            If ListView1.Items(i).SubItems(ModelDraftList.ListColIndex(4)).Text <> "" Then
+            If ListView1.Items(i).SubItems(ModelDraftList.ListColIndex(ModelDraftList.LIST_COL_DRAFT_FILENAME)).Text <> "" Then
                 ListView1.Items(i).Checked = True
             Else
                 ListView1.Items(i).Checked = False

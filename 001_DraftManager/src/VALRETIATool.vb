@@ -94,12 +94,12 @@ Public Class VALRETIAToolInfo
     Private Sub ShowLangFileError(ByVal RC As Integer, ByVal Tip As String, ByRef FoundError As Boolean)
         Dim s As String = ""
 
-        If Not RC = 0 Then
-            If RC = 1 Then
+        If Not RC = Text.NLS.NLERR_NO_ERROR Then
+            If RC = Text.NLS.NLERR_NO_STRING Then
                 s = "Key: " + Tip + " not found"
-            ElseIf RC = 2 Then
+            ElseIf RC = Text.NLS.NLERR_NO_INSERT_VALUE Then
                 s = "Substitute error: " + Tip
-            ElseIf RC = 3 Then
+            ElseIf RC = Text.NLS.NLERR_NO_VALID_NUMBER Then
                 s = "Value error: " + Tip
             End If
             MsgBox(s, MsgBoxStyle.Exclamation, MY_NAME)
@@ -465,12 +465,12 @@ Public Class VALRETIATool
 
         ' Codes other than 1 to 3 show an empty message but still flag an error. FoundError is
         ' only ever set, never cleared.
-        If Not RC = 0 Then
-            If RC = 1 Then
+        If Not RC = Text.NLS.NLERR_NO_ERROR Then
+            If RC = Text.NLS.NLERR_NO_STRING Then
                 s = "Key: " + Tip + " not found"
-            ElseIf RC = 2 Then
+            ElseIf RC = Text.NLS.NLERR_NO_INSERT_VALUE Then
                 s = "Substitute error: " + Tip
-            ElseIf RC = 3 Then
+            ElseIf RC = Text.NLS.NLERR_NO_VALID_NUMBER Then
                 s = "Value error: " + Tip
             End If
             MsgBox(s, MsgBoxStyle.Exclamation, MY_SHORT_NAME)
