@@ -813,12 +813,10 @@ Module ModelDraftList
 
         Dim Dir As String = ""
         Dim File As String = ""
-        Dim RetVal As String
 
         SplitFullPath(FullPath, Dir, File)
-        RetVal = File
 
-        Return RetVal
+        Return File
 
     End Function
 

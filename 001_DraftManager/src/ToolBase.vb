@@ -174,13 +174,11 @@ Module ToolBase
     ''' </returns>
     ''' <remarks></remarks>
     Public Function GetWindowRectangle(WinHandle As Integer) As Rectangle
-        Dim r As Rectangle
         Dim rct As New RECT
         If GetWindowRect(WinHandle, rct) = 0 Then Return New Rectangle
         ' RECT holds the right and bottom edges, while Rectangle needs width and height. Left 100
         ' and Right 900 give a width of 800.
-        r = New Rectangle(rct.Left, rct.Top, rct.Right - rct.Left, rct.Bottom - rct.Top)
-        Return r
+        Return New Rectangle(rct.Left, rct.Top, rct.Right - rct.Left, rct.Bottom - rct.Top)
     End Function
 
     ''' <summary>
@@ -245,8 +243,7 @@ Module ToolBase
     End Function
 
     Friend Function RegistryPath() As String
-        Dim Root As String = "VALRETIA\SE Tools\Version " & MY_SE_VERSION & "\Tools\" & MY_SHORT_NAME
-        Return Root
+        Return "VALRETIA\SE Tools\Version " & MY_SE_VERSION & "\Tools\" & MY_SHORT_NAME
     End Function
 
     ''' <summary>
