@@ -237,7 +237,7 @@ Module SE_Draw
         Dim oLns As Lines2d
         Dim oRels As Relations2d
         Dim oNewLn As Line2d = Nothing
-        Dim oOldLn As Line2d = Nothing
+        Dim oNewLn2 As Line2d = Nothing
         oLns = Nothing
         oRels = Nothing
         DrawTangents = False
@@ -261,14 +261,14 @@ Module SE_Draw
                     oNewLn = oLns.AddBy2Points(pEnd1.x, pEnd1.y, IntersectionPoint.x, IntersectionPoint.y)
                 End If
                 If Par_2 = -1.0 Then
-                    oOldLn = oLns.AddBy2Points(pStart2.x, pStart2.y, IntersectionPoint.x, IntersectionPoint.y)
+                    oNewLn2 = oLns.AddBy2Points(pStart2.x, pStart2.y, IntersectionPoint.x, IntersectionPoint.y)
                 Else
-                    oOldLn = oLns.AddBy2Points(pEnd2.x, pEnd2.y, IntersectionPoint.x, IntersectionPoint.y)
+                    oNewLn2 = oLns.AddBy2Points(pEnd2.x, pEnd2.y, IntersectionPoint.x, IntersectionPoint.y)
                 End If
                 oRels = oSheet.Relations2d
                 ' Keypoint 1 is the second point given to AddBy2Points, so this ties both new
                 ' lines together at the intersection.
-                oRels.AddKeypoint(oNewLn, 1, oOldLn, 1)
+                oRels.AddKeypoint(oNewLn, 1, oNewLn2, 1)
                 DrawTangents = True
                 'Colinearität NICHT Prüfen!
                 If Not SelectedLineMode = LineMode.LineOnSheet Then
@@ -292,13 +292,13 @@ Module SE_Draw
                         oRels.AddKeypoint(oNewLn, 0, oLine1, 1)
                     End If
                     If Par_2 = -1.0 Then
-                        oRels.AddKeypoint(oOldLn, 0, oLine2, 0)
+                        oRels.AddKeypoint(oNewLn2, 0, oLine2, 0)
                     Else
-                        oRels.AddKeypoint(oOldLn, 0, oLine2, 1)
+                        oRels.AddKeypoint(oNewLn2, 0, oLine2, 1)
                     End If
                     'Kolinearität NICHT prüfen, sonst kommt Dialog!
                     oRels.AddColinear(oLine1, oNewLn)
-                    oRels.AddColinear(oLine2, oOldLn)
+                    oRels.AddColinear(oLine2, oNewLn2)
                     oLine1 = Nothing
                     oLine2 = Nothing
                     oSelectedView.Update() 'Nötig, sonst bleiben DVs markiert!
@@ -309,13 +309,13 @@ Module SE_Draw
                         oRels.AddKeypoint(oNewLn, 0, oSelectedLine1, 1)
                     End If
                     If Par_2 = -1.0 Then
-                        oRels.AddKeypoint(oOldLn, 0, oSelectedLine2, 0)
+                        oRels.AddKeypoint(oNewLn2, 0, oSelectedLine2, 0)
                     Else
-                        oRels.AddKeypoint(oOldLn, 0, oSelectedLine2, 1)
+                        oRels.AddKeypoint(oNewLn2, 0, oSelectedLine2, 1)
                     End If
                     'Kolinearität NICHT prüfen, sonst kommt Dialog!
                     oRels.AddColinear(oSelectedLine1, oNewLn)
-                    oRels.AddColinear(oSelectedLine2, oOldLn)
+                    oRels.AddColinear(oSelectedLine2, oNewLn2)
                 End If
             End If
         Else
@@ -326,7 +326,7 @@ Module SE_Draw
         Call ReleaseCOM(oLns)
         Call ReleaseCOM(oRels)
         Call ReleaseCOM(oNewLn)
-        Call ReleaseCOM(oOldLn)
+        Call ReleaseCOM(oNewLn2)
     End Function
 
     ''' <summary>

@@ -229,24 +229,24 @@ Public Class VALRETIATool
         Implements IPBUTool.GetEnvironmentCommands
 
         ' Get all commands affected by an environment (i.e. ToolBar activation over a document environment)
-        Dim x As System.Collections.ObjectModel.Collection(Of Integer) = Nothing
+        Dim Commands As System.Collections.ObjectModel.Collection(Of Integer) = Nothing
         Dim i As Integer
 
         For i = 0 To m_Environments.Length - 1
             If EnvCatid.ToLower = m_Environments(i).EnvCatid Then
-                x = m_Environments(i).CommandIdxs
+                Commands = m_Environments(i).CommandIdxs
                 Exit For
             End If
         Next
 
-        Return x
+        Return Commands
 
     End Function
     ' implements interface IPBUTool
     '-------------------------------------------------------------------------------
     Private Function CheckSEVersion(ByVal Application As SolidEdgeFramework_VALRETIA.Application, ByVal TestVersion As Integer) As Boolean
         Dim v() As String
-        Dim i As Boolean = False
+        Dim VersionMatches As Boolean = False
 
         If TestVersion = 0 Then Return False
 
@@ -254,10 +254,10 @@ Public Class VALRETIATool
             Return False
         Else
             v = Application.Version.Split(New Char() {"."c})
-            i = CInt(v(0)) = TestVersion
+            VersionMatches = CInt(v(0)) = TestVersion
         End If
 
-        Return i
+        Return VersionMatches
 
     End Function
     Private Function SetMyLanguage(ByVal Culture As String) As String
