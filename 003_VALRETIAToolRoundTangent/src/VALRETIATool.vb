@@ -278,14 +278,14 @@ Public Class VALRETIATool
 
         Dim msg As String = ""
 
-        If RC = 0 Then Exit Sub
+        If RC = NLS.NLERR_NO_ERROR Then Exit Sub
 
         Select Case RC
-            Case 1
+            Case NLS.NLERR_NO_STRING
                 msg = "Key: " & Tip & " not found"
-            Case 2
+            Case NLS.NLERR_NO_INSERT_VALUE
                 msg = "Substitute error: " & Tip
-            Case 3
+            Case NLS.NLERR_NO_VALID_NUMBER
                 msg = "Value error: " & Tip
         End Select
 
