@@ -156,7 +156,7 @@ Public Class RndTanTests
         Dim vs As Sheet = view.Sheet
         Dim m1 As Line2d = vs.Lines2d.AddBy2Points(0, 0, 0.1, 0)
         Dim m2 As Line2d = vs.Lines2d.AddBy2Points(0.2, 0.1, 0.2, 0.2)
-        Dim o1 As Line2d = CType(other.Sheet, Sheet).Lines2d.AddBy2Points(0.2, 0.1, 0.2, 0.2)
+        Dim o1 As Line2d = other.Sheet.Lines2d.AddBy2Points(0.2, 0.1, 0.2, 0.2)
         Dim s1 As Line2d = doc.ActiveSheet.Lines2d.AddBy2Points(0.2, 0.1, 0.2, 0.2)
 
         tool.StartCommand(0, doc)
