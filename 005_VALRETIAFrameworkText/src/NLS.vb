@@ -11,9 +11,6 @@ Public Class NLS
 
     ' Error codes 
     Public Const NLERR_NO_ERROR = 0
-    ''' <summary>
-    ''' getInsert sets the literal 2, which is NLERR_NO_INSERT_VALUE.
-    ''' </summary>
     Public Const NLERR_NO_STRING = 1
     Public Const NLERR_NO_INSERT_VALUE = 2
     Public Const NLERR_NO_VALID_NUMBER = 3
@@ -265,14 +262,14 @@ Public Class NLS
 
         Try
             If sData = "" Then
-                RC = 2
+                RC = NLERR_NO_INSERT_VALUE
                 Return "("
             End If
 
             ' sData is the text after "(". For "1)x" with SubData {"a","b"}, this returns "bx".
             Dim sSub() As String = Split(sData, ")")
             If sSub(0) = "" Then
-                RC = 2
+                RC = NLERR_NO_INSERT_VALUE
                 Return "(?)" & sData.Substring(2)
             End If
 
@@ -285,7 +282,7 @@ Public Class NLS
 
             ' Check for numeric index on insert value
             If iNum < 0 Then
-                RC = 2
+                RC = NLERR_NO_INSERT_VALUE
                 ' A non-numeric or negative index is kept in the output between "?" marks, and RC
                 ' is set to NLERR_NO_INSERT_VALUE.
                 Return "(?" & sSub(0) & "?" & sData.Substring(sSub(0).Length)
@@ -297,7 +294,7 @@ Public Class NLS
                 Return Subs(iNum) & sData.Substring(sSub(0).Length + 1)
             Else
                 ' No, the replace value is not available
-                RC = 2
+                RC = NLERR_NO_INSERT_VALUE
                 Return "?(" & sSub(0) & ")<-Data?" & sData.Substring(sSub(0).Length + 1)
             End If
         Catch ex As Exception
