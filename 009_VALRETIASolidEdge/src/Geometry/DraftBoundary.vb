@@ -117,59 +117,59 @@ Public Module DraftBoundary
     Private Function GetDrawingFrameFromLines(ByVal lines As Lines2d, ByVal lineStrings As LineStrings2d, ByVal PageWidth As Double, ByVal PageHeight As Double) As SE_2dArea
         If (lines Is Nothing And lineStrings Is Nothing) Then Return Nothing
         If lines.Count = 0 And lineStrings.Count = 0 Then Return Nothing
-        Dim dvLines As New List(Of SELine2D)
-        Dim dhLines As List(Of SELine2D)
-        Dim vhLines As New List(Of SELine2D)
-        dhLines = New List(Of SELine2D)
-        Dim tLines As New List(Of SELine2D)
-        Dim dLines As New List(Of SELine2D)
+        Dim bottomLines As New List(Of SELine2D)
+        Dim topLines As List(Of SELine2D)
+        Dim leftLines As New List(Of SELine2D)
+        topLines = New List(Of SELine2D)
+        Dim rightLines As New List(Of SELine2D)
+        Dim allLines As New List(Of SELine2D)
         Dim x, y As Double
         For i As Integer = 1 To lines.Count
-            dLines.Add(New SELine2D(lines.Item(i)))
+            allLines.Add(New SELine2D(lines.Item(i)))
         Next
         For i As Integer = 1 To lineStrings.Count
-            dLines.AddRange(LinesFromLinestring(lineStrings.Item(i)))
+            allLines.AddRange(LinesFromLinestring(lineStrings.Item(i)))
         Next
 
         Dim VerticalOnly, HorizontalOnly As Boolean
-        For t As Integer = 0 To dLines.Count - 1
-            LineVerticalOrHorizontal(dLines(t), HorizontalOnly, VerticalOnly)
+        For t As Integer = 0 To allLines.Count - 1
+            LineVerticalOrHorizontal(allLines(t), HorizontalOnly, VerticalOnly)
             If VerticalOnly Then
-                If dLines(t).Length >= PageHeight * LENGTH_BORDER_THRESHOLD Then
-                    dLines(t).GetStartPoint(x, y)
+                If allLines(t).Length >= PageHeight * LENGTH_BORDER_THRESHOLD Then
+                    allLines(t).GetStartPoint(x, y)
                     ' Each line is assigned to a side by its start point relative to the page
                     ' centre.
                     If x < PageWidth / 2 Then
                         'vertical line in left-half-page
-                        vhLines.Add(dLines(t))
+                        leftLines.Add(allLines(t))
                     Else
                         'vertical line in right-half-page
-                        tLines.Add(dLines(t))
+                        rightLines.Add(allLines(t))
                     End If
                 End If
             ElseIf HorizontalOnly Then
-                If dLines(t).Length >= PageWidth * LENGTH_BORDER_THRESHOLD Then
-                    dLines(t).GetStartPoint(x, y)
+                If allLines(t).Length >= PageWidth * LENGTH_BORDER_THRESHOLD Then
+                    allLines(t).GetStartPoint(x, y)
                     If y < PageHeight / 2 Then
                         'horizontal line in bottom-half-page
-                        dvLines.Add(dLines(t))
+                        bottomLines.Add(allLines(t))
                     Else
                         'horizontal line in top-half-page
-                        dhLines.Add(dLines(t))
+                        topLines.Add(allLines(t))
                     End If
                 End If
             End If
         Next
         ' All four sides must have at least one long line, or no frame is reported from these
         ' lines.
-        If dvLines.Count = 0 Or dhLines.Count = 0 Or vhLines.Count = 0 Or tLines.Count = 0 Then Return Nothing
+        If bottomLines.Count = 0 Or topLines.Count = 0 Or leftLines.Count = 0 Or rightLines.Count = 0 Then Return Nothing
         ' After sorting by start coordinate, the innermost line on each side is taken: the highest
         ' bottom line, the lowest top line, the rightmost left line and the leftmost right line.
         ' With a double border, the inner one becomes the frame.
-        dvLines.Sort(AddressOf CompareHorizontalList)
-        dhLines.Sort(AddressOf CompareHorizontalList)
-        vhLines.Sort(AddressOf CompareVerticalList)
-        tLines.Sort(AddressOf CompareVerticalList)
+        bottomLines.Sort(AddressOf CompareHorizontalList)
+        topLines.Sort(AddressOf CompareHorizontalList)
+        leftLines.Sort(AddressOf CompareVerticalList)
+        rightLines.Sort(AddressOf CompareVerticalList)
         Dim FrameArea As SE_2dArea = New SE_2dArea()
         FrameArea.UseAreaInside = True
         Dim outline As Area2D = Nothing
@@ -177,8 +177,8 @@ Public Module DraftBoundary
         ' The result is therefore the rectangle bounded by the four chosen border lines, whatever
         ' their own lengths are.
         FrameArea.AddPoint(PageWidth / 2, PageHeight / 2)
-        If dvLines.Count > 0 Then
-            With dvLines.Last
+        If bottomLines.Count > 0 Then
+            With bottomLines.Last
                 outline = New Area2D()
                 outline.AddPoint(.StartX, .StartY)
                 outline.AddPoint(.EndX, .EndY)
@@ -187,8 +187,8 @@ Public Module DraftBoundary
         Else
             FrameArea.AddPoint(FrameArea.XMin, 0)
         End If
-        If dhLines.Count > 0 Then
-            With dhLines.First
+        If topLines.Count > 0 Then
+            With topLines.First
                 outline = New SE_2dArea()
                 outline.AddPoint(.StartX, .StartY)
                 outline.AddPoint(.EndX, .EndY)
@@ -197,8 +197,8 @@ Public Module DraftBoundary
         Else
             FrameArea.AddPoint(FrameArea.XMin, PageHeight)
         End If
-        If vhLines.Count > 0 Then
-            With vhLines.Last
+        If leftLines.Count > 0 Then
+            With leftLines.Last
                 outline = New SE_2dArea()
                 outline.AddPoint(.StartX, .StartY)
                 outline.AddPoint(.EndX, .EndY)
@@ -207,8 +207,8 @@ Public Module DraftBoundary
         Else
             FrameArea.AddPoint(0, FrameArea.YMin)
         End If
-        If tLines.Count > 0 Then
-            With tLines.First
+        If rightLines.Count > 0 Then
+            With rightLines.First
                 outline = New SE_2dArea()
                 outline.AddPoint(.StartX, .StartY)
                 outline.AddPoint(.EndX, .EndY)
@@ -337,8 +337,8 @@ Public Module DraftBoundary
 #End Region
 
     Private Function GetTitleRectElements(ByVal thisSheet As Sheet, ByVal SearchArea As SE_2dArea) As SE_2dArea
-        Dim CorrectLine As Boolean
-        Dim TopLine As Boolean
+        Dim IsHorizontal As Boolean
+        Dim IsVertical As Boolean
         Dim oBalloon As Balloon
         Dim oBalloons As Balloons
         Dim singleLine As Line2d
@@ -385,10 +385,9 @@ Public Module DraftBoundary
         If allLines.Count > 0 Then
             For thisItem As Integer = 1 To allLines.Count
                 singleLine = allLines.Item(thisItem)
-                ' CorrectLine receives the horizontal flag and TopLine the vertical one, so only
-                ' axis-aligned lines are collected.
-                LineVerticalOrHorizontal(singleLine, CorrectLine, TopLine)
-                If CorrectLine = True Or TopLine = True Then
+                ' Only axis-aligned lines are collected.
+                LineVerticalOrHorizontal(singleLine, IsHorizontal, IsVertical)
+                If IsHorizontal = True Or IsVertical = True Then
                     TitleBlockRect = New SE_2dArea(singleLine)
                     If SearchArea.IsAreaInside(TitleBlockRect) Then
                         oSEArea.AddArea(TitleBlockRect)

@@ -239,7 +239,7 @@ Public NotInheritable Class SECoordinateSystems
   End Sub
   Public Shared Sub JoinCoordSystemsByAxisAndAngle(ByVal oDoc As SolidEdgeAssembly_VALRETIA.AssemblyDocument, ByVal Occurrence1 As SolidEdgeAssembly_VALRETIA.Occurrence, ByVal Coord1 As SolidEdgePart_VALRETIA.CoordinateSystem, ByVal Occurrence2 As SolidEdgeAssembly_VALRETIA.Occurrence, ByVal Coord2 As SolidEdgePart_VALRETIA.CoordinateSystem, ByVal Axis As Integer, ByVal RotAngle As Double)
     Dim i As Integer
-    Dim ValueX As SolidEdgePart_VALRETIA.CoordinateSystemFeatureConstants
+    Dim NormalPlane As SolidEdgePart_VALRETIA.CoordinateSystemFeatureConstants
     Dim PlaneToCheck As Integer
     Dim oFaceSrc As SolidEdgeGeometry_VALRETIA.Face
     Dim oFaceDest As SolidEdgeGeometry_VALRETIA.Face
@@ -260,22 +260,22 @@ Public NotInheritable Class SECoordinateSystems
     ' are handled.
     Select Case Axis
       Case 1
-        ValueX = SolidEdgePart_VALRETIA.CoordinateSystemFeatureConstants.seCoordinateSystemYZFeaturePlane
+        NormalPlane = SolidEdgePart_VALRETIA.CoordinateSystemFeatureConstants.seCoordinateSystemYZFeaturePlane
         PlaneToCheck = 4
       Case 2
-        ValueX = SolidEdgePart_VALRETIA.CoordinateSystemFeatureConstants.seCoordinateSystemZXFeaturePlane
+        NormalPlane = SolidEdgePart_VALRETIA.CoordinateSystemFeatureConstants.seCoordinateSystemZXFeaturePlane
         PlaneToCheck = 5
       Case 3
-        ValueX = SolidEdgePart_VALRETIA.CoordinateSystemFeatureConstants.seCoordinateSystemXYFeaturePlane
+        NormalPlane = SolidEdgePart_VALRETIA.CoordinateSystemFeatureConstants.seCoordinateSystemXYFeaturePlane
         PlaneToCheck = 6
     End Select
 
     Dim oAxisEntitySrc As Object = CType(Coord1.Axis(Axis), SolidEdgeGeometry_VALRETIA.Edge)
-    oFaceSrc = CType(Coord1.Plane(ValueX), SolidEdgeGeometry_VALRETIA.Face)
+    oFaceSrc = CType(Coord1.Plane(NormalPlane), SolidEdgeGeometry_VALRETIA.Face)
     Dim oAxisEntityDest As Object = CType(Coord1.Axis(Axis), SolidEdgeGeometry_VALRETIA.Edge)
-    oFaceDest = CType(Coord2.Plane(ValueX), SolidEdgeGeometry_VALRETIA.Face)
-    oFaceSrc = CType(Coord1.Plane(ValueX), SolidEdgeGeometry_VALRETIA.Face)
-    oFaceDest = CType(Coord2.Plane(ValueX), SolidEdgeGeometry_VALRETIA.Face)
+    oFaceDest = CType(Coord2.Plane(NormalPlane), SolidEdgeGeometry_VALRETIA.Face)
+    oFaceSrc = CType(Coord1.Plane(NormalPlane), SolidEdgeGeometry_VALRETIA.Face)
+    oFaceDest = CType(Coord2.Plane(NormalPlane), SolidEdgeGeometry_VALRETIA.Face)
 
     oFaceSrc.GetParamRange(oParamRanges, oMaxParams)
 
@@ -319,14 +319,14 @@ Public NotInheritable Class SECoordinateSystems
     ' constrained.
     oFaceSrc = CType(Coord1.Plane(PlaneToCheck), SolidEdgeGeometry_VALRETIA.Face)
     oFaceDest = CType(Coord2.Plane(PlaneToCheck), SolidEdgeGeometry_VALRETIA.Face)
-    PlaneSrc = CType(Coord1.Plane(ValueX), SolidEdgeGeometry_VALRETIA.Face)
-    PlaneDest = CType(Coord2.Plane(ValueX), SolidEdgeGeometry_VALRETIA.Face)
+    PlaneSrc = CType(Coord1.Plane(NormalPlane), SolidEdgeGeometry_VALRETIA.Face)
+    PlaneDest = CType(Coord2.Plane(NormalPlane), SolidEdgeGeometry_VALRETIA.Face)
 
     oRef1 = oDoc.CreateReference(Occurrence1, oFaceSrc)
     oRef2 = oDoc.CreateReference(Occurrence2, oFaceDest)
     oRef3 = oDoc.CreateReference(Occurrence1, PlaneSrc)
     oRef4 = oDoc.CreateReference(Occurrence2, PlaneDest)
-    ' The angle is measured between the PlaneToCheck planes. The ValueX planes are passed as the
+    ' The angle is measured between the PlaneToCheck planes. The NormalPlane planes are passed as the
     ' reference planes.
     oAngular = oDoc.Relations3d.AddAngular(oRef1, oRef2, True, False, oRef3, oRef4, 0, False, False, False)
 
