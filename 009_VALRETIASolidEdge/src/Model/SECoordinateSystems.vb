@@ -82,9 +82,9 @@ Public NotInheritable Class SECoordinateSystems
         ' Two adjacent faces are read from the result, so the edge must border two faces. A seam
         ' edge with one face throws and returns False.
         TargetEdge.GetFaces(NumFaces, oFaces)
-        Face1 = CType(CType(oFaces.GetValue(0), SolidEdgeGeometry_VALRETIA.Face), SolidEdgeGeometry_VALRETIA.Face)
-        Face2 = CType(CType(oFaces.GetValue(1), SolidEdgeGeometry_VALRETIA.Face), SolidEdgeGeometry_VALRETIA.Face)
-        tangentialFace = CType(Face1.Geometry, Object)
+        Face1 = CType(oFaces.GetValue(0), SolidEdgeGeometry_VALRETIA.Face)
+        Face2 = CType(oFaces.GetValue(1), SolidEdgeGeometry_VALRETIA.Face)
+        tangentialFace = Face1.Geometry
         type = CType(tangentialFace.GetType().InvokeMember("Type", System.Reflection.BindingFlags.GetProperty, Nothing, tangentialFace, Nothing), SolidEdgeGeometry_VALRETIA.GNTTypePropertyConstants)
         ' If Face1 is a torus it supplies the origin and Face2 the Y direction. Otherwise the
         ' roles swap without checking Face2's type.
