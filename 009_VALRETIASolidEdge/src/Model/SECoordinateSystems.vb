@@ -25,7 +25,7 @@ Public NotInheritable Class SECoordinateSystems
     Return oCoord
   End Function
 
-  'Fix for #1523 Part to Pipe Return the Coordinate Systems "Alignment" and "Centerline"
+  ' Part to Pipe: returns the coordinate systems "Alignment" and "Centerline"
   Public Function GetPartCoordSystemByName(ByVal Doc As SolidEdgePart_VALRETIA.PartDocument, ByVal CoorSystemName As String) As SolidEdgePart_VALRETIA.CoordinateSystem
     Dim oCoorSystems As SolidEdgePart_VALRETIA.CoordinateSystems = Nothing
     Dim oCoorSystem As SolidEdgePart_VALRETIA.CoordinateSystem = Nothing
