@@ -57,9 +57,9 @@ Friend Class ToolCommands
         Next i
         ' The step delegate routes every step of command 0 to
         ' ToolComand_ExportERP.SwitchToStep.
-        CommandInfos(0).RunAndTerminate = True
-        CommandInfos(0).ToolSteps = New CmdStepController
-        ToolComand_ExportERP.InitStepDelegates(CommandInfos(0).ToolSteps)
+        CommandInfos(CommandId.ExpToFiles).RunAndTerminate = True
+        CommandInfos(CommandId.ExpToFiles).ToolSteps = New CmdStepController
+        ToolComand_ExportERP.InitStepDelegates(CommandInfos(CommandId.ExpToFiles).ToolSteps)
         Return CommandInfos
     End Function
 
@@ -107,11 +107,11 @@ Friend Class ToolCommands
         Dim FoundError As Boolean = False
         ErrText = ""
         If RC <> 0 Then
-            If RC = 1 Then
+            If RC = NLS.NLERR_NO_STRING Then
                 ErrText = "Key: " & Tip & " not found"
-            ElseIf RC = 2 Then
+            ElseIf RC = NLS.NLERR_NO_INSERT_VALUE Then
                 ErrText = "Substitute error: " & Tip
-            ElseIf RC = 3 Then
+            ElseIf RC = NLS.NLERR_NO_VALID_NUMBER Then
                 ErrText = "Value error: " & Tip
             End If
             MsgBox(ErrText, vbExclamation + vbOKOnly, "ExpERP")
@@ -223,7 +223,7 @@ Friend Class ToolCommands
 
         If Not TestActivation Then Return 1
         Select Case CmdId
-            Case 0 'export-erp
+            Case CommandId.ExpToFiles
                 If SEAppl.ActiveDocumentType = DocumentTypeConstants.igAssemblyDocument _
                     Or SEAppl.ActiveDocumentType = DocumentTypeConstants.igPartDocument _
                     Or SEAppl.ActiveDocumentType = DocumentTypeConstants.igSheetMetalDocument _
@@ -266,8 +266,8 @@ Friend Class ToolCommands
             ' The position helpers signal "not visible" with 0,0. A real position of 0,0 is
             ' therefore also moved to 10,120.
             If FrmLeft = 0 And FrmTop = 0 Then
-                FrmLeft = 10
-                FrmTop = 120
+                FrmLeft = ToolPrivateProperties.FORM_DEF_X
+                FrmTop = ToolPrivateProperties.FORM_DEF_Y
             End If
             ThisForm.Top = FrmTop
             ThisForm.Left = FrmLeft
@@ -281,8 +281,8 @@ Friend Class ToolCommands
                 If Not Change Then
                     GetFormAppPosition(SEAppl, FrmLeft, FrmTop)
                     If FrmLeft = 0 And FrmTop = 0 Then
-                        FrmLeft = 10
-                        FrmTop = 120
+                        FrmLeft = ToolPrivateProperties.FORM_DEF_X
+                        FrmTop = ToolPrivateProperties.FORM_DEF_Y
                     End If
                 End If
                 ThisForm.Top = FrmTop
@@ -299,8 +299,8 @@ Friend Class ToolCommands
                     Dim NewFrmLeft As Integer = FrmLeft + LeftDelta
                     GetFormAppPosition(SEAppl, NewFrmLeft, NewFrmTop)
                     If NewFrmLeft = 0 And NewFrmTop = 0 Then
-                        NewFrmLeft = 10
-                        NewFrmTop = 120
+                        NewFrmLeft = ToolPrivateProperties.FORM_DEF_X
+                        NewFrmTop = ToolPrivateProperties.FORM_DEF_Y
                     End If
                     ThisForm.Top = NewFrmTop
                     ThisForm.Left = NewFrmLeft

@@ -144,8 +144,8 @@ Public Class VALRETIATool
 
    Public Function GetCommandCount() As Integer Implements Global.VALRETIATool.VALRETIAToolInterfaces1.IPBUTool.GetCommandCount
       If _Commands Is Nothing Then
-         ' The host still sees one command when no ToolCommands exist.
-         GetCommandCount = 1
+         ' The host still sees all commands when no ToolCommands exist.
+         GetCommandCount = MY_TOOL_COMMAND_COUNT
       Else
          GetCommandCount = _Commands.CommandInfos.Count
       End If
