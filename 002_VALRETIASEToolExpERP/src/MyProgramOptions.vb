@@ -219,20 +219,20 @@ Friend Class MyProgramOptions
     End Function
 
     Private Function LocalText(ByVal MsgKey As String, ByVal DefaultText As String) As String
-        Dim CursorPos As Integer
+        Dim rc As Integer
         ' DefaultText is used only when no localization was passed to the constructor.
         If _Localization IsNot Nothing Then
 
-            Return _Localization.GetNLString(MsgKey, CursorPos)
+            Return _Localization.GetNLString(MsgKey, rc)
         Else
             Return DefaultText
         End If
     End Function
     Private Function LocalText(ByVal MsgKey As String, ByVal DefaultText As String, ByVal ExText1 As String) As String
-        Dim CursorPos As Integer
+        Dim rc As Integer
         If _Localization IsNot Nothing Then
 
-            Return _Localization.GetNLString(MsgKey, CursorPos, ExText1)
+            Return _Localization.GetNLString(MsgKey, rc, ExText1)
         Else
             Return String.Format(DefaultText, ExText1)
         End If

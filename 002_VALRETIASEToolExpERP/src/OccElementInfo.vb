@@ -145,13 +145,13 @@ Public Class OccElementInfo
                         ' Reset first, so a document that is neither a part nor sheet metal is
                         ' reported as not hardware.
                         Me.IsHardwarePart = False
-                        Dim swap As SolidEdgePart_VALRETIA.PartDocument = TryCast(Me.NodeDocument, SolidEdgePart_VALRETIA.PartDocument)
+                        Dim PartDoc As SolidEdgePart_VALRETIA.PartDocument = TryCast(Me.NodeDocument, SolidEdgePart_VALRETIA.PartDocument)
 
-                        If swap IsNot Nothing Then
-                            Me.IsHardwarePart = swap.HardwareFile
+                        If PartDoc IsNot Nothing Then
+                            Me.IsHardwarePart = PartDoc.HardwareFile
                         Else
-                            Dim swapsm As SolidEdgePart_VALRETIA.SheetMetalDocument = TryCast(Me.NodeDocument, SolidEdgePart_VALRETIA.SheetMetalDocument)
-                            Me.IsHardwarePart = swapsm.HardwareFile
+                            Dim SheetMetalDoc As SolidEdgePart_VALRETIA.SheetMetalDocument = TryCast(Me.NodeDocument, SolidEdgePart_VALRETIA.SheetMetalDocument)
+                            Me.IsHardwarePart = SheetMetalDoc.HardwareFile
                         End If
                     End If
                 Catch ex As Exception

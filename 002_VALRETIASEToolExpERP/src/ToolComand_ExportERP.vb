@@ -66,7 +66,7 @@ Friend Class ToolComand_ExportERP
         TP.SkipNotToBOMElements = MyOptions.PrefsOutput.SkipElementsWithBOMExclude
         If TP.ErrText = "" Then
             'data object for output
-            Dim AsmObj As New OutputFormatter
+            Dim Formatter As New OutputFormatter
             Dim TH As TransferHandler
             OccElementInfo.GetOccDocuments = True
             Dim ElInfo As OccElementInfo = Nothing
@@ -85,7 +85,7 @@ Friend Class ToolComand_ExportERP
             TP.TopElement = New SETransferElement(ElInfo, TP.TConfig, TP.FormatProvider)
             If CType(TP.TopElement, SETransferElement).ModelType <> SETransferElement.eSEModelType.Undefined Then
                 TH = New TransferHandler
-                If TH.DoTransfer(TP, MyOptions.PrefsOutput, AsmObj) Then
+                If TH.DoTransfer(TP, MyOptions.PrefsOutput, Formatter) Then
                     ' The success message is optional, but a failed transfer is always
                     ' reported.
                     If MyOptions.PrefsOutput.ShowReadyMessage Then
