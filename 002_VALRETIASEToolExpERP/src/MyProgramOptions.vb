@@ -299,7 +299,6 @@ Class ToolPrivateProperties
     End Function
 
     Public Function Save() As String
-        Dim s As String
         'Create a new XmlSerializer instance
         Dim ser As XmlSerializer = _
           New XmlSerializer(GetType(ToolPrivateProperties))
@@ -311,9 +310,7 @@ Class ToolPrivateProperties
         ser.Serialize(writer, Me)
         writer.Close()
         ' StringWriter still returns its text after Close.
-        s = writer.ToString()
-        'Return the serialized object
-        Return s
+        Return writer.ToString()
 
     End Function
 

@@ -383,7 +383,7 @@ Public Class SEModelParser
                         ' list is filled only when no ID error occurred.
                         For Each sNode As SETransferElement In _NodeElements.Values
                             If sOccInfo.OccElement.OccFullFileName = sNode.Fullname Then
-                                UniqueAsmElementList.Add(CType(sNode, ITransferOptions.TransferElement))
+                                UniqueAsmElementList.Add(sNode)
                                 Exit For
                             End If
                         Next
@@ -521,7 +521,7 @@ Public Class SEModelParser
             For Each sA As ITransferOptions.TransferField In _TrOptions.ElementFields
                 ' SourceElement is upper-cased before matching, so the configured source names
                 ' are case-insensitive while the arrays must stay upper case.
-                Select Case CType(sA, ITransferOptions.SourceField).SourceElement.ToUpper
+                Select Case sA.SourceElement.ToUpper
                     ' Node fields are matched by index into _SrcNodeElements: 0 is FILE, 1 and
                     ' 2 are PROP and CPROP, 3 is MAT. NODE, CONSTANT and CONST fall to Case
                     ' Else, join no group and never count toward the Do* flags.
@@ -542,7 +542,7 @@ Public Class SEModelParser
             sText = New Text.StringBuilder
             sText.AppendLine()
             For Each sA As ITransferOptions.TransferField In _TrOptions.StructureFields
-                Select Case CType(sA, ITransferOptions.SourceField).SourceElement.ToUpper
+                Select Case sA.SourceElement.ToUpper
                     ' BL with BL.FILE, BL.PROP and BL.CPROP are line fields; any of them makes
                     ' DoBomValues True.
                     Case _SrcBOMElements(0), _SrcBOMElements(2), _SrcBOMElements(3), _SrcBOMElements(4) 'Bom

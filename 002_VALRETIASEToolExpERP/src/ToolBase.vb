@@ -139,9 +139,7 @@ Module ToolBase
     Friend Function RegistryPath() As String
         ' Follows MY_SE_VERSION, giving "VALRETIA\SE Tools\Version 110\Tools\ExpERP"; unlike
         ' PRIVATE_REG_SUB_PATH it has no "Software\" prefix.
-        Dim Path As String = "VALRETIA\SE Tools\Version " & MY_SE_VERSION & "\Tools\ExpERP"
-
-        Return Path
+        Return "VALRETIA\SE Tools\Version " & MY_SE_VERSION & "\Tools\ExpERP"
 
     End Function
 

@@ -82,12 +82,10 @@ Friend Class ToolCommands
     ''' </summary>
     Private Function GetLangText(index As Integer, name As String, ByRef FoundError As Boolean) As String
         Dim RetVal As String
-        Dim SomethingMissing As Boolean
         Dim FullName As String = String.Format("Cmd{0}.{1}", (index + 1).ToString, name)
         Dim rc As Integer
         RetVal = MyNls.GetNLString(FullName, rc)
-        SomethingMissing = ShowLangFileError(rc, FullName)
-        FoundError = FoundError Or SomethingMissing
+        FoundError = FoundError Or ShowLangFileError(rc, FullName)
         Return RetVal
     End Function
     Private Function GetLangInt(index As Integer, name As String, ByRef FoundError As Boolean) As Integer
