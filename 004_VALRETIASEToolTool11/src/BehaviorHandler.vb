@@ -148,13 +148,13 @@ Friend Class BehaviorHandler
 
             If _ToolCmdBehavior.InitStep(Me) = StateResult.Continue Then
                 ' New command started
-                If _CurrentState > 0 Then
+                If _CurrentState > DefaultCommandStepStates.STEP_Idle Then
                     _IsActive = True ' Mark as reactivated
                     _IsInitialized = True
                 End If
             Else
                 ' Abort command
-                _CurrentState = 0
+                _CurrentState = DefaultCommandStepStates.STEP_Idle
                 _IsInitialized = False
                 _IsActive = False
             End If

@@ -106,11 +106,11 @@ Friend Class ToolCommands
         ShowLangFileError = False
         If RC Then
             Select Case RC
-                Case 1
+                Case VALRETIA.Framework.Text.NLS.NLERR_NO_STRING
                     Tmp = "Key: " & Tip & " not found"
-                Case 2
+                Case VALRETIA.Framework.Text.NLS.NLERR_NO_INSERT_VALUE
                     Tmp = "Substitute error: " & Tip
-                Case 3
+                Case VALRETIA.Framework.Text.NLS.NLERR_NO_VALID_NUMBER
                     Tmp = "Value error: " & Tip
             End Select
             MsgBox(Tmp, MsgBoxStyle.OkOnly Or MsgBoxStyle.Exclamation, "SymCol")

@@ -366,7 +366,7 @@ Public Class VALRETIATool
         If _CommandsUnlocked = True Then
             ' Only command 0 exists. Higher indices are dropped here and never reach
             ' ToolCommands.StartCommand.
-            If CmdIndex >= 1 Then Exit Sub
+            If CmdIndex >= MY_TOOL_COMMAND_COUNT Then Exit Sub
             If SEDocument Is Nothing Then
                 MsgBox("Keine Referenz auf SE Dokument")
             Else
@@ -469,11 +469,11 @@ Public Class VALRETIATool
         Tmp = ""
         If RC Then
             Select Case RC
-                Case 1
+                Case VALRETIA.Framework.Text.NLS.NLERR_NO_STRING
                     Tmp = "Key: " & Tip & " not found"
-                Case 2
+                Case VALRETIA.Framework.Text.NLS.NLERR_NO_INSERT_VALUE
                     Tmp = "Substitute error: " & Tip
-                Case 3
+                Case VALRETIA.Framework.Text.NLS.NLERR_NO_VALID_NUMBER
                     Tmp = "Value error: " & Tip
             End Select
             MsgBox(Tmp, MsgBoxStyle.OkOnly Or MsgBoxStyle.Exclamation, "SymCol")
@@ -600,11 +600,11 @@ Public Class VALRETIAToolInfo
         Tmp = ""
         If RC Then
             Select Case RC
-                Case 1
+                Case VALRETIA.Framework.Text.NLS.NLERR_NO_STRING
                     Tmp = "Key: " & Tip & " not found"
-                Case 2
+                Case VALRETIA.Framework.Text.NLS.NLERR_NO_INSERT_VALUE
                     Tmp = "Substitute error: " & Tip
-                Case 3
+                Case VALRETIA.Framework.Text.NLS.NLERR_NO_VALID_NUMBER
                     Tmp = "Value error: " & Tip
             End Select
             MsgBox(Tmp, MsgBoxStyle.OkOnly Or MsgBoxStyle.Exclamation, "Surface Texture Summary")
