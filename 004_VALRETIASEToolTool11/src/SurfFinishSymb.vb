@@ -450,17 +450,17 @@ Public Class SurfFinishSymb
 
         If TypeOf obj Is SurfFinishSymb Then
             If _ISOVersion = 4 Then
-                Dim ocMult As SurfFinishSymb
-                ocMult = CType(obj, SurfFinishSymb)
+                Dim Other As SurfFinishSymb
+                Other = CType(obj, SurfFinishSymb)
                 ' Less has to return -1
                 ' Greater has to return 1
                 ' Equal has to return 0
 
                 If Me.RoughnessMeasureType.Equals("Ra") Then
-                    If ocMult.RoughnessMeasureType.Equals("Ra") Then
-                        If Me.RoughnessValue > ocMult.RoughnessValue Then
+                    If Other.RoughnessMeasureType.Equals("Ra") Then
+                        If Me.RoughnessValue > Other.RoughnessValue Then
                             Return 1
-                        ElseIf Me.RoughnessValue < ocMult.RoughnessValue Then
+                        ElseIf Me.RoughnessValue < Other.RoughnessValue Then
                             Return -1
                         Else
                             Return 0
@@ -470,12 +470,12 @@ Public Class SurfFinishSymb
                     End If
 
                 ElseIf Me.RoughnessMeasureType.Equals("Rz") Then
-                    If ocMult.RoughnessMeasureType.Equals("Ra") Then
+                    If Other.RoughnessMeasureType.Equals("Ra") Then
                         Return 1
-                    ElseIf ocMult.RoughnessMeasureType.Equals("Rz") Then
-                        If Me.RoughnessValue > ocMult.RoughnessValue Then
+                    ElseIf Other.RoughnessMeasureType.Equals("Rz") Then
+                        If Me.RoughnessValue > Other.RoughnessValue Then
                             Return 1
-                        ElseIf Me.RoughnessValue < ocMult.RoughnessValue Then
+                        ElseIf Me.RoughnessValue < Other.RoughnessValue Then
                             Return -1
                         Else
                             Return 0
@@ -485,11 +485,11 @@ Public Class SurfFinishSymb
                     End If
 
                 Else
-                    If ocMult.RoughnessMeasureType.Equals("Ra") Or ocMult.RoughnessMeasureType.Equals("Rz") Then
+                    If Other.RoughnessMeasureType.Equals("Ra") Or Other.RoughnessMeasureType.Equals("Rz") Then
                         Return 1
                     Else
                         ' Uses a culture-sensitive text comparison, so "N 10" sorts before "N 9".
-                        Return String.Compare(Me.SamplingLength, ocMult.SamplingLength)
+                        Return String.Compare(Me.SamplingLength, Other.SamplingLength)
                     End If
                 End If
             End If

@@ -30,37 +30,37 @@ Friend Class SurfaceDialog
 
     Private Sub Form_Load(sender As Object, e As EventArgs) Handles MyBase.Load
         Dim MyDraftDoc As SolidEdgeDraft_VALRETIA.DraftDocument = Nothing
-        Dim fStr As Integer
+        Dim RC As Integer
 
-        Me.Text = ToolNLS.GetNLString("Cmd3.CmdText", fStr)
-        If fStr > 0 Then
+        Me.Text = ToolNLS.GetNLString("Cmd3.CmdText", RC)
+        If RC > 0 Then
             Me.Text = "Surface Texture Summary"
         End If
-        Me.Text = ToolNLS.GetNLString("SurfaceDialog.DlgHeader", fStr)
-        btnOK.Text = ToolNLS.GetNLString("SurfaceDialog.BtnOK", fStr)
-        BtnAbort.Text = ToolNLS.GetNLString("SurfaceDialog.BtnAbort", fStr)
+        Me.Text = ToolNLS.GetNLString("SurfaceDialog.DlgHeader", RC)
+        btnOK.Text = ToolNLS.GetNLString("SurfaceDialog.BtnOK", RC)
+        BtnAbort.Text = ToolNLS.GetNLString("SurfaceDialog.BtnAbort", RC)
 
         With ToolOptions
             SetFormMode(Me, SEApplication, False, MyCommands.CurrentCommand.CmdDefinition.DialogFloating, _
                 .PrivateConfig.Form1Left, .PrivateConfig.Form1Top)
         End With
         MyDraftDoc = Nothing
-        Dim MyDStgs As SolidEdgeDraft_VALRETIA.Sheet = Nothing
+        Dim MySheet As SolidEdgeDraft_VALRETIA.Sheet = Nothing
         If SEApplication.ActiveDocumentType = SolidEdgeFramework_VALRETIA.DocumentTypeConstants.igDraftDocument Then
             MyDraftDoc = SEApplication.ActiveDocument
-            MyDStgs = MyDraftDoc.ActiveSheet
-            Dim Optns = New LocalWPFOptions(ToolOptions.GlobalConfig, ToolNls, MyDStgs)
+            MySheet = MyDraftDoc.ActiveSheet
+            Dim Optns = New LocalWPFOptions(ToolOptions.GlobalConfig, ToolNls, MySheet)
 
             UcSurface1.DataContext = Optns
         End If
 
-        ReleaseCOM(MyDStgs)
+        ReleaseCOM(MySheet)
     End Sub
 
     Private Sub btnOK_Click(sender As Object, e As EventArgs) Handles btnOK.Click
         Dim MyWPFOptions As LocalWPFOptions
         Dim MyDraftDoc As SolidEdgeDraft_VALRETIA.DraftDocument
-        Dim MyDStgs As SolidEdgeDraft_VALRETIA.Sheet = Nothing
+        Dim MySheet As SolidEdgeDraft_VALRETIA.Sheet = Nothing
 
         Me.DialogResult = System.Windows.Forms.DialogResult.OK
 
@@ -71,9 +71,9 @@ Friend Class SurfaceDialog
         GetStartSymbol()
         Try
             MyDraftDoc = SEApplication.ActiveDocument
-            MyDStgs = MyDraftDoc.ActiveSheet
-            MyWPFOptions.SaveDataToSheet(MyDStgs)
-            ReleaseCOM(MyDStgs)
+            MySheet = MyDraftDoc.ActiveSheet
+            MyWPFOptions.SaveDataToSheet(MySheet)
+            ReleaseCOM(MySheet)
         Catch ex As System.Exception
         End Try
         Me.Hide()

@@ -176,12 +176,12 @@ Friend Module ToolBase
 
     ' return the maximum client area rectangle
     Public Function GetWindowRectangle(ByVal WinHandle As Integer) As System.Drawing.Rectangle
-        Dim Temp As RECT
+        Dim WinRect As RECT
 
         ' get rectangle of the designated window
-        If GetWindowRect(WinHandle, Temp) = 0 Then Return New System.Drawing.Rectangle
+        If GetWindowRect(WinHandle, WinRect) = 0 Then Return New System.Drawing.Rectangle
         ' Converts corners to a size, for example Left 100 and Right 900 give a width of 800.
-        Return New System.Drawing.Rectangle(Temp.Left, Temp.Top, Temp.Right - Temp.Left, Temp.Bottom - Temp.Top)
+        Return New System.Drawing.Rectangle(WinRect.Left, WinRect.Top, WinRect.Right - WinRect.Left, WinRect.Bottom - WinRect.Top)
     End Function
     Private Declare Function GetWindowRect Lib "user32.dll" (ByVal hwnd As System.Int32, ByRef lpRect As RECT) As System.Int32
 
@@ -194,13 +194,13 @@ Friend Module ToolBase
         Dim FormPoint As New System.Drawing.Point(xPos, yPos)
         Dim Screens() As System.Windows.Forms.Screen
         Dim I As Integer
-        Dim ScreenPoint As System.Drawing.Rectangle
+        Dim ScreenBounds As System.Drawing.Rectangle
         Dim PointIsInWorkingArea As Boolean = False
 
         Screens = System.Windows.Forms.Screen.AllScreens
         For I = 0 To Screens.Length - 1
-            ScreenPoint = Screens(I).Bounds
-            If ScreenPoint.Contains(FormPoint) = True Then
+            ScreenBounds = Screens(I).Bounds
+            If ScreenBounds.Contains(FormPoint) = True Then
                 PointIsInWorkingArea = True
             End If
         Next

@@ -555,8 +555,8 @@ Public Class VALRETIAToolInfo
     ''' fails, the return value is whatever the NLS object reports.
     ''' </summary>
     Private Function SetMyLanguage(ByVal Culture As String) As String
-        Dim nls As Integer
-        Dim tmp As String
+        Dim rc As Integer
+        Dim MyCulture As String
 
         'Quelle für de.restext ermitteln
         _NLS.LangFilePath = ""
@@ -565,7 +565,7 @@ Public Class VALRETIAToolInfo
         _NLS.Language = Culture
         ' Captured before the error check, so a successful load returns the NLS language as
         ' set.
-        tmp = _NLS.Language
+        MyCulture = _NLS.Language
         If _NLS.LastError <> "" Then
             MsgBox("Language file error: " & _NLS.LastError, MsgBoxStyle.OkOnly Or MsgBoxStyle.Exclamation, "Surface Texture Summary")
             If Culture <> "en-US" Then
@@ -573,22 +573,22 @@ Public Class VALRETIAToolInfo
                 _NLS.Language = "en-US"
                 If _NLS.LastError <> "" Then
                     MsgBox("Language file error: " & _NLS.LastError, MsgBoxStyle.OkOnly Or MsgBoxStyle.Exclamation, "Surface Texture Summary")
-                    tmp = ""
+                    MyCulture = ""
                 Else
-                    tmp = "en-US"
+                    MyCulture = "en-US"
                 End If
             End If
         End If
 
         'Dinge einlesen
-        _ToolName = _NLS.GetNLString("VALRETIATool.ToolName", nls)
-        ' nls > 0 means the lookup failed, so the built-in English text is kept.
-        If nls > 0 Then _ToolName = "Surface Texture Summary"
-        _ToolDescription = _NLS.GetNLString("VALRETIATool.ToolDesc", nls)
-        If nls > 0 Then _ToolDescription = "Generates a summary of surface texture symbols on the drawing"
+        _ToolName = _NLS.GetNLString("VALRETIATool.ToolName", rc)
+        ' rc > 0 means the lookup failed, so the built-in English text is kept.
+        If rc > 0 Then _ToolName = "Surface Texture Summary"
+        _ToolDescription = _NLS.GetNLString("VALRETIATool.ToolDesc", rc)
+        If rc > 0 Then _ToolDescription = "Generates a summary of surface texture symbols on the drawing"
 
         'Rückgabe
-        Return tmp
+        Return MyCulture
     End Function
 
     ''' <summary>
