@@ -320,7 +320,6 @@ Friend Module ToolBase
     ''' </summary>
     Friend Function GetLanguageSource(ByVal Startpath As String) As String
 
-        Dim myPath As String = ""
         Dim dirStartpath As New DirectoryInfo(Startpath)
         Dim LaunguageSource As String
         If dirStartpath.Name.ToLower = "tools" Then
@@ -329,17 +328,15 @@ Friend Module ToolBase
             LaunguageSource = dirStartpath.FullName
         End If
         LaunguageSource &= "\Languages"
-        myPath = LaunguageSource
         dirStartpath = Nothing
 
-        Return myPath
+        Return LaunguageSource
     End Function
 
 #Region "registry access"
 
     Friend Function RegistryPath() As String
-        Dim RegPath As String = "VALRETIA\SE Tools\Version " & CType(MY_SE_VERSION, String) & "\Tools\" & MY_SHORT_NAME
-        Return RegPath
+        Return "VALRETIA\SE Tools\Version " & CType(MY_SE_VERSION, String) & "\Tools\" & MY_SHORT_NAME
     End Function
 
 #End Region

@@ -101,7 +101,7 @@ Friend Class ToolBehavior_GenSymbList
                         ' model info could be used. get the symbol text
                         Dim symbolText As String = ""
                         If UseModelBasedSymbolText = False Then
-                            If ModulePart.getPartInfos(CType(_SEDraftDoc, SolidEdgeDraft_VALRETIA.DraftDocument), ToolOptions.GlobalConfig, ToolNls, symbolText, _Placeholders, errText) = True Then
+                            If ModulePart.getPartInfos(_SEDraftDoc, ToolOptions.GlobalConfig, ToolNls, symbolText, _Placeholders, errText) = True Then
                                 ' if something is found, try to convert to symbol
                                 _DefaultSymbol.GetSymbolFromString(symbolText)
                                 SwitchToStep = CommandStepStates.STEP_GenSymbList
@@ -178,9 +178,7 @@ Friend Class ToolBehavior_GenSymbList
     Friend Overrides Function MouseClickFunction(ByVal SController As BehaviorHandler, ByVal sButton As Short, ByVal sShift As Short, ByVal dX As Double, ByVal dY As Double, ByVal dZ As Double, ByVal lKeyPointType As Integer, ByVal pGraphicDispatch As Object) As BehaviorHandler.StateResult
 
         ' Clicks are ignored, and Continue keeps the command running.
-        Dim Res As BehaviorHandler.StateResult = BehaviorHandler.StateResult.Continue
-
-        Return Res
+        Return BehaviorHandler.StateResult.Continue
 
     End Function
 
