@@ -178,8 +178,6 @@ Public Class ToolGlobalPreferences
     '* Data Source
     '*********************************
 
-    ' Enum GeneralDataSource moved to the top
-
     Private _DataSourceForGeneralData As GeneralDataSource
     ''' <summary>
     ''' DefaultValue matches the value set in New. Because of it, the grid shows the value as
