@@ -202,11 +202,11 @@ namespace GarteRel
       string ErrMsg = "";
       if (RC != 0)
       {
-        if (RC == 1)
+        if (RC == NLS.NLERR_NO_STRING)
           ErrMsg = "Key: " + Tip + " not found";
-        else if (RC == 2)
+        else if (RC == NLS.NLERR_NO_INSERT_VALUE)
           ErrMsg = "Substitute error: " + Tip;
-        else if (RC == 3)
+        else if (RC == NLS.NLERR_NO_VALID_NUMBER)
           ErrMsg = "Value error: " + Tip;
         MessageBox.Show(ErrMsg, ToolBase.MY_SHORT_NAME, MessageBoxButtons.OK, MessageBoxIcon.Exclamation);
         FoundError = true;

@@ -166,15 +166,15 @@ namespace GarteRel
                         Selected = false;
                         break;
                     case  UserModelOptions.DimSelectOption.SelectWithClass:
-                        if ((LvItem.SubItems[3].Text != string.Empty) && (LvItem.SubItems[4].Text != string.Empty) && (LvItem.SubItems[5].Text != string.Empty) && (Dims[LvItem.Tag.ToString()].Enabled == true))
+                        if ((LvItem.SubItems[LIST_COL_CLASS].Text != string.Empty) && (LvItem.SubItems[LIST_COL_UPPER_TOL].Text != string.Empty) && (LvItem.SubItems[LIST_COL_LOWER_TOL].Text != string.Empty) && (Dims[LvItem.Tag.ToString()].Enabled == true))
                             Selected = true;
                         break;
                     case  UserModelOptions.DimSelectOption.SelectWithTolerance:
-                        if ((LvItem.SubItems[3].Text == string.Empty) && (LvItem.SubItems[4].Text != string.Empty) && (LvItem.SubItems[5].Text != string.Empty) && (Dims[LvItem.Tag.ToString()].Enabled == true))
+                        if ((LvItem.SubItems[LIST_COL_CLASS].Text == string.Empty) && (LvItem.SubItems[LIST_COL_UPPER_TOL].Text != string.Empty) && (LvItem.SubItems[LIST_COL_LOWER_TOL].Text != string.Empty) && (Dims[LvItem.Tag.ToString()].Enabled == true))
                             Selected = true;
                         break;
                     case UserModelOptions.DimSelectOption.SelectWithClassAndTol:
-                        if ((LvItem.SubItems[4].Text != string.Empty) && (LvItem.SubItems[5].Text != string.Empty) && (Dims[LvItem.Tag.ToString()].Enabled == true))
+                        if ((LvItem.SubItems[LIST_COL_UPPER_TOL].Text != string.Empty) && (LvItem.SubItems[LIST_COL_LOWER_TOL].Text != string.Empty) && (Dims[LvItem.Tag.ToString()].Enabled == true))
                             Selected = true;
                         break;
                     case UserModelOptions.DimSelectOption.UserDefined:
@@ -227,37 +227,37 @@ namespace GarteRel
                 switch (CalcuationOption)
                 {
                     case UserModelOptions.TypeOfCalculation.maximum:
-                        if ((LvItem.SubItems[4].Text != string.Empty) & (LvItem.SubItems[5].Text != string.Empty))
+                        if ((LvItem.SubItems[LIST_COL_UPPER_TOL].Text != string.Empty) & (LvItem.SubItems[LIST_COL_LOWER_TOL].Text != string.Empty))
                         {
-                            LvItem.SubItems[6].Text = CamModelDefinition.CalculateOptions[(int)CalcuationOption];
+                            LvItem.SubItems[LIST_COL_CALCULATION].Text = CamModelDefinition.CalculateOptions[(int)CalcuationOption];
                             DimInfo.DimAction.CalculateMethod = CalcuationOption;
                             DimInfo.DimAction.CalculatedValue = DimInfo.UpperLimit;
-                            LvItem.SubItems[7].Text = DimDictionay.ConvertDoubleToLength(UOM, (DimInfo.DimAction.CalculatedValue / 1000), DecimalsValue, ShowValueUnits);
+                            LvItem.SubItems[LIST_COL_RESULT_VALUE].Text = DimDictionay.ConvertDoubleToLength(UOM, (DimInfo.DimAction.CalculatedValue / 1000), DecimalsValue, ShowValueUnits);
                         }
                         break;
                     case UserModelOptions.TypeOfCalculation.mean:
-                        if ((LvItem.SubItems[4].Text != string.Empty) & (LvItem.SubItems[5].Text != string.Empty))
+                        if ((LvItem.SubItems[LIST_COL_UPPER_TOL].Text != string.Empty) & (LvItem.SubItems[LIST_COL_LOWER_TOL].Text != string.Empty))
                         {
-                            LvItem.SubItems[6].Text = CamModelDefinition.CalculateOptions[(int)CalcuationOption];
+                            LvItem.SubItems[LIST_COL_CALCULATION].Text = CamModelDefinition.CalculateOptions[(int)CalcuationOption];
                             DimInfo.DimAction.CalculateMethod = CalcuationOption;
                             DimInfo.DimAction.CalculatedValue = NomValue + (DimInfo.UpperTol + DimInfo.LowerTol) / 2; 
-                            LvItem.SubItems[7].Text = DimDictionay.ConvertDoubleToLength(UOM, (DimInfo.DimAction.CalculatedValue / 1000), DecimalsValue, ShowValueUnits);
+                            LvItem.SubItems[LIST_COL_RESULT_VALUE].Text = DimDictionay.ConvertDoubleToLength(UOM, (DimInfo.DimAction.CalculatedValue / 1000), DecimalsValue, ShowValueUnits);
                         }
                         break;
                     case UserModelOptions.TypeOfCalculation.minimum:
-                        if ((LvItem.SubItems[4].Text != string.Empty) & (LvItem.SubItems[5].Text != string.Empty))
+                        if ((LvItem.SubItems[LIST_COL_UPPER_TOL].Text != string.Empty) & (LvItem.SubItems[LIST_COL_LOWER_TOL].Text != string.Empty))
                         {
-                            LvItem.SubItems[6].Text = CamModelDefinition.CalculateOptions[(int)CalcuationOption];
+                            LvItem.SubItems[LIST_COL_CALCULATION].Text = CamModelDefinition.CalculateOptions[(int)CalcuationOption];
                             DimInfo.DimAction.CalculateMethod = CalcuationOption;
                             DimInfo.DimAction.CalculatedValue = DimInfo.LowerLimit;
-                            LvItem.SubItems[7].Text = DimDictionay.ConvertDoubleToLength(UOM, (DimInfo.DimAction.CalculatedValue / 1000), DecimalsValue, ShowValueUnits);
+                            LvItem.SubItems[LIST_COL_RESULT_VALUE].Text = DimDictionay.ConvertDoubleToLength(UOM, (DimInfo.DimAction.CalculatedValue / 1000), DecimalsValue, ShowValueUnits);
                         }
                         break;
                     case UserModelOptions.TypeOfCalculation.none:
-                        LvItem.SubItems[6].Text = CamModelDefinition.CalculateOptions[(int)CalcuationOption];
+                        LvItem.SubItems[LIST_COL_CALCULATION].Text = CamModelDefinition.CalculateOptions[(int)CalcuationOption];
                         DimInfo.DimAction.CalculateMethod = CalcuationOption;
                         DimInfo.DimAction.CalculatedValue = 0;
-                        LvItem.SubItems[7].Text = "";
+                        LvItem.SubItems[LIST_COL_RESULT_VALUE].Text = "";
                         break;
                 }
             }

@@ -523,15 +523,15 @@ namespace GarteRel
                     int WidthBeforeComboBox = this.listViewNF1.Columns[0].Width + this.listViewNF1.Columns[1].Width
                         + this.listViewNF1.Columns[2].Width + this.listViewNF1.Columns[3].Width
                         + this.listViewNF1.Columns[4].Width + this.listViewNF1.Columns[5].Width;
-                    int WidthOffSetComboBox = WidthBeforeComboBox + this.listViewNF1.Columns[6].Width;
+                    int WidthOffSetComboBox = WidthBeforeComboBox + this.listViewNF1.Columns[clsDimListView.LIST_COL_CALCULATION].Width;
                     // Ignorieren wenn Werte und Tolerenz nicht vorhanden ist.
-                    if (lvSelectedItem.SubItems[4].Text != "" && lvSelectedItem.SubItems[5].Text != "")
+                    if (lvSelectedItem.SubItems[clsDimListView.LIST_COL_UPPER_TOL].Text != "" && lvSelectedItem.SubItems[clsDimListView.LIST_COL_LOWER_TOL].Text != "")
                     {
                         if (e.X >= WidthBeforeComboBox && e.X < WidthOffSetComboBox)
                         {
                             Rectangle rect = lvSelectedItem.Bounds;
                             // Otimiertung 2 für die Item's die außerhalb des sichtbaren Bereiches liegen
-                            if (rect.Left + this.listViewNF1.Columns[6].Width < 0)
+                            if (rect.Left + this.listViewNF1.Columns[clsDimListView.LIST_COL_CALCULATION].Width < 0)
                             {
                                 comboBox1.Visible = false;
                                 return;
@@ -539,20 +539,20 @@ namespace GarteRel
 
                             if (rect.Left < 0)
                             {
-                                if (rect.Left + this.listViewNF1.Columns[6].Width > listViewNF1.Width)
+                                if (rect.Left + this.listViewNF1.Columns[clsDimListView.LIST_COL_CALCULATION].Width > listViewNF1.Width)
                                 {
                                     rect.Width = this.listViewNF1.Width;
                                     rect.X = WidthBeforeComboBox;
                                 }
                                 else
                                 {
-                                    rect.Width = this.listViewNF1.Columns[6].Width + rect.Left;
+                                    rect.Width = this.listViewNF1.Columns[clsDimListView.LIST_COL_CALCULATION].Width + rect.Left;
                                     rect.X = WidthBeforeComboBox;
                                 }
                             }
                             else
                             {
-                                rect.Width = this.listViewNF1.Columns[6].Width;
+                                rect.Width = this.listViewNF1.Columns[clsDimListView.LIST_COL_CALCULATION].Width;
                                 rect.X = WidthBeforeComboBox;
                             }
 
@@ -560,7 +560,7 @@ namespace GarteRel
                             rect.X = rect.X + this.listViewNF1.Left;
                             this.comboBox1.Bounds = rect;
                             this.comboBox1.SelectedIndexChanged -= this.comboBox1_SelectedIndexChanged;
-                            this.comboBox1.Text = lvSelectedItem.SubItems[6].Text;
+                            this.comboBox1.Text = lvSelectedItem.SubItems[clsDimListView.LIST_COL_CALCULATION].Text;
                             this.comboBox1.SelectedIndexChanged += this.comboBox1_SelectedIndexChanged;
                             this.comboBox1.Visible = true;
                             this.comboBox1.BringToFront();
