@@ -469,8 +469,7 @@ namespace GarteRel
       {
         oDoc.SaveCopyAs(TempFileName);
         Documents Docs = SEApp.Documents;
-        PartDocument oNewDoc = (PartDocument)Docs.Open(TempFileName);
-        return oNewDoc;
+        return (PartDocument)Docs.Open(TempFileName);
       }
       catch (Exception exc)
       {

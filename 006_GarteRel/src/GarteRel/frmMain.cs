@@ -130,7 +130,7 @@ namespace GarteRel
                 #region Localiziation of the texts on the ribbon controls
                 // für die Tabscontrol
                 this.qRibbonPageHome.Text = VALRETIATool.MyNLS.GetNLString("Dialog.Tab1", ref ResStatus);
-                this.qRibbonPageSave.Text = VALRETIATool.MyNLS.GetNLString("Dialog.Tab2".ToString(), ref ResStatus);
+                this.qRibbonPageSave.Text = VALRETIATool.MyNLS.GetNLString("Dialog.Tab2", ref ResStatus);
                 this.qRibbonPageOptions.Text = VALRETIATool.MyNLS.GetNLString("Dialog.Tab3", ref ResStatus);
 
                 // für die Panele
