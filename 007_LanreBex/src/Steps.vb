@@ -459,7 +459,7 @@ Friend MustInherit Class CommandSteps
         If NewStep >= 0 And NewStep <= _MaxStep Then
             _CurrentStep = NewStep
         Else
-            _CurrentStep = 0
+            _CurrentStep = CommandStepStates.STEP_Idle
         End If
 
         Return CommandStepsResult.ContinueCommand

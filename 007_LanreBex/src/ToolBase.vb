@@ -615,9 +615,9 @@ Friend Class ToolCommands
         If SEAppl.ActiveDocumentType = SolidEdgeFramework_VALRETIA.DocumentTypeConstants.igDraftDocument Then
 
             Try
-                ' 2 is CommandId.EraseTable, enabled on any draft document; the others need
+                ' EraseTable is enabled on any draft document; the others need
                 ' the working section.
-                If CmdId = 2 Then
+                If CmdId = CommandId.EraseTable Then
 
 
                     Return 1

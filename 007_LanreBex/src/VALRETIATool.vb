@@ -273,8 +273,8 @@ Public Class VALRETIATool
 	' --- Start command
 	Public Sub StartCommand(CmdIndex As Short, ByRef SEDocument As Object) Implements IPBUTool.StartCommand
 		If _CommandsUnlocked Then
-			' Indexes of 3 or more are ignored without a message.
-			If CmdIndex < 3 Then
+			' Indexes past the last command are ignored without a message.
+			If CmdIndex < MY_TOOL_COMMAND_COUNT Then
 				If SEDocument Is Nothing = True Then
 					MsgBox("Keine Referenz auf SE Dokument")
 				Else
@@ -353,11 +353,11 @@ Public Class VALRETIATool
 		Dim sError As String = ""
 		If (rc <> 0) Then
 
-			If (rc = 1) Then
+			If (rc = VALRETIA.Framework.Text.NLS.NLERR_NO_STRING) Then
 				sError = "Key: " & tip & " not found"
-			ElseIf (rc = 2) Then
+			ElseIf (rc = VALRETIA.Framework.Text.NLS.NLERR_NO_INSERT_VALUE) Then
 				sError = "Substitute error: " & tip
-			ElseIf (rc = 3) Then
+			ElseIf (rc = VALRETIA.Framework.Text.NLS.NLERR_NO_VALID_NUMBER) Then
 				sError = "Value error: " & tip
 			End If
 			MsgBox(sError, MsgBoxStyle.Exclamation, "ClsTab")
