@@ -416,7 +416,6 @@ Module AutoDoc
     ''' Orders lines by start point Y, ascending.
     ''' </summary>
     Private Function CompareHorizontalList(ByVal lineA As Line2d, ByVal lineB As Line2d) As Integer
-        Dim returnValue As Integer = 0
         Dim x1 As Double
         Dim x2 As Double
         Dim y1 As Double
@@ -424,15 +423,13 @@ Module AutoDoc
         lineA.GetStartPoint(x1, y1)
         lineB.GetStartPoint(x2, y2)
 
-        returnValue = y1.CompareTo(y2)
-        Return returnValue
+        Return y1.CompareTo(y2)
     End Function
 
     ''' <summary>
     ''' Orders lines by start point X, ascending.
     ''' </summary>
     Private Function CompareVerticalList(ByVal lineA As Line2d, ByVal lineB As Line2d) As Integer
-        Dim returnValue As Integer = 0
         Dim x1 As Double
         Dim x2 As Double
         Dim y1 As Double
@@ -440,8 +437,7 @@ Module AutoDoc
         lineA.GetStartPoint(x1, y1)
         lineB.GetStartPoint(x2, y2)
 
-        returnValue = x1.CompareTo(x2)
-        Return returnValue
+        Return x1.CompareTo(x2)
     End Function
 
 End Module

@@ -17,9 +17,7 @@ Friend Class ConverterNLSToText
             KeyNLSToTxt = parameter
             NLSToTxt = CType(value, VALRETIA.Framework.Text.NLS)
 
-            Dim text As String = NLSToTxt.GetNLString(KeyNLSToTxt, TextDef)
-
-            Return text
+            Return NLSToTxt.GetNLString(KeyNLSToTxt, TextDef)
         End If
 
         ' UnsetValue lets the binding use its fallback value.

@@ -356,9 +356,7 @@ Friend Class TolTableProperties
         Get
             ' Fetches the NLS object on every read instead of caching it, typed as Object for
             ' binding.
-            Dim nls As VALRETIA.Framework.Text.NLS = VALRETIAToolInfo.GetNLS()
-
-            Return nls
+            Return VALRETIAToolInfo.GetNLS()
         End Get
     End Property
 
@@ -772,7 +770,7 @@ Friend Class TolTableProperties
             If TablePreferences.DoMultiLanguage Then
                 ' The primary language and the secondary language list are passed as format
                 ' arguments to the tooltip text.
-                Return nls.GetNLString("FormMainTab3.SecondLanguageMultiToolTip", 0, CStr(TablePreferences.PrimaryLanguage), TablePreferences.SecondaryLanguages)
+                Return nls.GetNLString("FormMainTab3.SecondLanguageMultiToolTip", 0, TablePreferences.PrimaryLanguage, TablePreferences.SecondaryLanguages)
             Else
                 Dim l As String = ""
                 l = LangList(1)
@@ -782,7 +780,7 @@ Friend Class TolTableProperties
                     l &= "," & LangList(i)
                 Next
 
-                Return nls.GetNLString("FormMainTab3.SecondLanguageToolTip", 0, CStr(TablePreferences.PrimaryLanguage), l)
+                Return nls.GetNLString("FormMainTab3.SecondLanguageToolTip", 0, TablePreferences.PrimaryLanguage, l)
             End If
         End Get
     End Property

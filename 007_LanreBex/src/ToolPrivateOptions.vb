@@ -62,13 +62,11 @@ Public Class ToolPrivateOptions
     End Function
 
     Public Function Save() As String
-        Dim result As String
         Dim serializer As New XmlSerializer(GetType(ToolPrivateOptions))
         Dim writer As New StringWriter()
         serializer.Serialize(writer, Me)
         writer.Close()
-        result = writer.ToString()
-        Return result
+        Return writer.ToString()
     End Function
 
     ''' <summary>
