@@ -315,8 +315,8 @@ Module AutoDoc
     ''' </summary>
     Public Function GetDrawingRect(ByVal lines As Lines2d, ByVal width As Double, ByVal height As Double) As MyRectangle
         Dim minObjInPer As Double = 0.8
-        Dim boundUpperList As New List(Of Line2d)
         Dim boundLowerList As New List(Of Line2d)
+        Dim boundUpperList As New List(Of Line2d)
         Dim boundLeftList As New List(Of Line2d)
         Dim boundRigthList As New List(Of Line2d)
         Dim angl As Integer
@@ -347,9 +347,9 @@ Module AutoDoc
                 Case 0, 180, 360
                     If line.Length >= width * minObjInPer Then
                         If pt1_y < height / 2 Then
-                            boundUpperList.Add(line)
-                        Else
                             boundLowerList.Add(line)
+                        Else
+                            boundUpperList.Add(line)
                         End If
                     Else
                         ToolBase.ReleaseCOM(line)
@@ -363,8 +363,8 @@ Module AutoDoc
 
         ' Sorted ascending by start Y or start X. Last of the lower or left lists and First of the
         ' others are the lines nearest the centre.
-        boundUpperList.Sort(AddressOf CompareHorizontalList)
         boundLowerList.Sort(AddressOf CompareHorizontalList)
+        boundUpperList.Sort(AddressOf CompareHorizontalList)
 
         boundLeftList.Sort(AddressOf CompareVerticalList)
         boundRigthList.Sort(AddressOf CompareVerticalList)
@@ -373,17 +373,17 @@ Module AutoDoc
         ' Seeding with the centre makes each AddLine stretch the box from the centre out to the
         ' chosen line.
         boundRect.AddPoint(width / 2, height / 2)
-        If boundUpperList.Count > 0 Then
-            boundRect.AddLine(boundUpperList.Last, True)
+        If boundLowerList.Count > 0 Then
+            boundRect.AddLine(boundLowerList.Last, True)
 
-            For Each hLine As Line2d In boundUpperList
+            For Each hLine As Line2d In boundLowerList
                 ToolBase.ReleaseCOM(hLine)
             Next hLine
         End If
-        If boundLowerList.Count > 0 Then
-            boundRect.AddLine(boundLowerList.First, True)
+        If boundUpperList.Count > 0 Then
+            boundRect.AddLine(boundUpperList.First, True)
 
-            For Each hLine As Line2d In boundLowerList
+            For Each hLine As Line2d In boundUpperList
                 ToolBase.ReleaseCOM(hLine)
             Next hLine
         End If
@@ -404,7 +404,7 @@ Module AutoDoc
         End If
 
 
-        If boundUpperList.Count = 0 Or boundLowerList.Count = 0 Or boundLeftList.Count = 0 Or boundRigthList.Count = 0 Then
+        If boundLowerList.Count = 0 Or boundUpperList.Count = 0 Or boundLeftList.Count = 0 Or boundRigthList.Count = 0 Then
             Return Nothing
         Else
             GetDrawingRect = boundRect

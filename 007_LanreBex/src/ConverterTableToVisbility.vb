@@ -9,36 +9,36 @@ Friend Class ConverterTableToVisbility
 
     Public Function Convert(value As Object, targetType As System.Type, parameter As Object, culture As Globalization.CultureInfo) As Object Implements System.Windows.Data.IValueConverter.Convert
         If TypeOf (value) Is TolTablePreferences.TableForm Then
-            Dim TolForm As Integer
+            Dim GroupNumber As Integer
             Dim TableTypeNumber As TolTablePreferences.TableForm
-            TolForm = System.Convert.ToInt32(parameter)
+            GroupNumber = System.Convert.ToInt32(parameter)
             TableTypeNumber = value
 
             ' Group 0 shows for every form.
-            If TolForm = 0 Then Return Visibility.Visible
+            If GroupNumber = 0 Then Return Visibility.Visible
 
             ' Visible groups: Tolerances 1; Limits 2; TolerancesLimits 1 and 2;
             ' ToleranceUpperLower 1, 3 and 4; UpperLower 3 and 4. Every other pairing, and any
             ' other value type, collapses.
             Select Case TableTypeNumber
                 Case TolTablePreferences.TableForm.Tolerances
-                    If TolForm = 1 Then Return Visibility.Visible
+                    If GroupNumber = 1 Then Return Visibility.Visible
 
                 Case TolTablePreferences.TableForm.Limits
-                    If TolForm = 2 Then Return Visibility.Visible
+                    If GroupNumber = 2 Then Return Visibility.Visible
 
                 Case TolTablePreferences.TableForm.TolerancesLimits
-                    If TolForm = 2 Or TolForm = 1 Then
+                    If GroupNumber = 2 Or GroupNumber = 1 Then
                         Return Visibility.Visible
                     End If
 
                 Case TolTablePreferences.TableForm.ToleranceUpperLower
-                    If TolForm = 3 Or TolForm = 4 Or TolForm = 1 Then
+                    If GroupNumber = 3 Or GroupNumber = 4 Or GroupNumber = 1 Then
                         Return Visibility.Visible
                     End If
 
                 Case TolTablePreferences.TableForm.UpperLower
-                    If TolForm = 3 Or TolForm = 4 Then
+                    If GroupNumber = 3 Or GroupNumber = 4 Then
                         Return Visibility.Visible
                     End If
             End Select

@@ -265,10 +265,10 @@ Friend Class SE_Table
                 ' return exists
                 Return Not TableLayer.IsEmpty
             Else
-                Dim starteGroups As Groups = ThisSheet.Groups
+                Dim SheetGroups As Groups = ThisSheet.Groups
                 Dim oGroup As Group = Nothing
-                For GroupIndex = 1 To starteGroups.Count
-                    oGroup = starteGroups.Item(GroupIndex)
+                For GroupIndex = 1 To SheetGroups.Count
+                    oGroup = SheetGroups.Item(GroupIndex)
                     If oGroup.UserDefinedName.ToLower = GroupName.ToLower Then
                         FindTableOnSheet = True
                         Exit For
@@ -279,7 +279,7 @@ Friend Class SE_Table
                     End If
                 Next
                 ToolBase.ReleaseCOM(oGroup)
-                ToolBase.ReleaseCOM(starteGroups)
+                ToolBase.ReleaseCOM(SheetGroups)
             End If
         Catch ex As Exception
 
@@ -395,7 +395,7 @@ Friend Class SE_Table
                         oGroup.Delete()
                         oGroup = Nothing
                         Exit For
-                    Catch axc As Exception
+                    Catch ex As Exception
                         Exit For
                     End Try
 
@@ -929,7 +929,7 @@ Friend Class SE_Table
         Dim ySecondStart As Double, ySecondEnd As Double
         Dim tbFrame As TextBox = Nothing
         Dim tbPrim As TextBox = Nothing
-        Dim teFrame As TextEdit = Nothing
+        Dim tePrim As TextEdit = Nothing
         Dim tbSecond As TextBox = Nothing
         Dim teSecond As TextEdit = Nothing
 
@@ -962,10 +962,10 @@ Friend Class SE_Table
             If Not String.IsNullOrEmpty(PrimaryLanguageText) Then
                 tbPrim = oTextBoxes.AddByTwoPoints(xStart, yPrimStart, 0, XEnde, ySecondStart, 0)
                 GeneratedTexts.Add(tbPrim)
-                teFrame = tbPrim.Edit
-                teFrame.TextSize = FontSize * PrimaryTextScale
-                teFrame.Font = Font
-                teFrame.HorizontalAlignment = HAlign
+                tePrim = tbPrim.Edit
+                tePrim.TextSize = FontSize * PrimaryTextScale
+                tePrim.Font = Font
+                tePrim.HorizontalAlignment = HAlign
                 tbPrim.Text = PrimaryLanguageText
             End If
             If Not String.IsNullOrEmpty(SecondLangaugeText) Then
@@ -989,7 +989,7 @@ Friend Class SE_Table
                 tbFrame.BorderOffset = Padding
             End If
         Finally
-            ToolBase.ReleaseCOM(teFrame)
+            ToolBase.ReleaseCOM(tePrim)
             ToolBase.ReleaseCOM(teSecond)
         End Try
         Return GeneratedTexts

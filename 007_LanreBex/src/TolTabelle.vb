@@ -134,7 +134,7 @@ Module TolTabelle
 
     Public Function GetDraftInfo(ByVal TCmd As CommandHandler) As String
         Dim SheetSetup As SolidEdgeDraft_VALRETIA.SheetSetup = Nothing
-        Dim NLS_Index As Integer
+        Dim RC As Integer
         Dim Info As String = ""
         Try
             SheetSetup = _CurrentSheet.SheetSetup
@@ -149,10 +149,10 @@ Module TolTabelle
         End Try
 
         With VALRETIATool.ToolNls
-            Info &= .GetNLString("FormMainTab1.Dimensions", NLS_Index)
-            Info &= ControlChars.Lf & .GetNLString("FormMainTab1.SheetHeight", NLS_Index,
+            Info &= .GetNLString("FormMainTab1.Dimensions", RC)
+            Info &= ControlChars.Lf & .GetNLString("FormMainTab1.SheetHeight", RC,
                     FormatLength(SheetSetup.SheetHeight))
-            Info &= ControlChars.Lf & .GetNLString("FormMainTab1.SheetWidth", NLS_Index,
+            Info &= ControlChars.Lf & .GetNLString("FormMainTab1.SheetWidth", RC,
                     FormatLength(SheetSetup.SheetWidth))
         End With
 
@@ -321,7 +321,7 @@ Module TolTabelle
 
     Public Sub PrepareTable(ByVal TabAttributes As TolTableProperties, ByRef TolTabelle As SE_Table)
         Dim lang As NLS
-        Dim NLS_Index As Integer
+        Dim RC As Integer
         With TolTabelle
             .HeaderHeight = TabAttributes.TablePreferences.CellHeight
             .RowHeight = TabAttributes.TablePreferences.CellHeight
@@ -348,13 +348,13 @@ Module TolTabelle
             ' language cannot be loaded, the headers keep their previous texts.
             If String.IsNullOrEmpty(.PrimaryLanguage) Then
                 For i As Integer = 0 To .ColumnCount - 1
-                    .Headers(i).Text = VALRETIATool.ToolNls.GetNLString("Table." & .Headers(i).Key, NLS_Index)
+                    .Headers(i).Text = VALRETIATool.ToolNls.GetNLString("Table." & .Headers(i).Key, RC)
                 Next
             Else
                 lang = GetLanguageNLS(.PrimaryLanguage)
                 If Not lang Is Nothing Then
                     For i As Integer = 0 To .ColumnCount - 1
-                        .Headers(i).Text = lang.GetNLString("Table." & .Headers(i).Key, NLS_Index)
+                        .Headers(i).Text = lang.GetNLString("Table." & .Headers(i).Key, RC)
                     Next
                 End If
             End If

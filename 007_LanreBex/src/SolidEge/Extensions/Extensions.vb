@@ -43,11 +43,11 @@ Namespace SolidEge.Extensions
 
             ' Items are indexed from 1 through Count; an empty collection skips the loop and
             ' returns Nothing.
-            For roep = 1 To ThisLayers.Count
+            For i = 1 To ThisLayers.Count
                 ' Case is ignored, so "dims" finds a layer named "DIMS". The first match wins, and
                 ' a Nothing name never matches.
-                If ThisLayers.Item(roep).Name.Equals(Name, StringComparison.InvariantCultureIgnoreCase) Then
-                    Return ThisLayers.Item(roep)
+                If ThisLayers.Item(i).Name.Equals(Name, StringComparison.InvariantCultureIgnoreCase) Then
+                    Return ThisLayers.Item(i)
                 End If
             Next
             Return Nothing
@@ -64,8 +64,8 @@ Namespace SolidEge.Extensions
             If ThisLayers Is Nothing Then Return False
 
             ' Same case-insensitive scan from 1 as LookupByName.
-            For roep = 1 To ThisLayers.Count
-                If ThisLayers.Item(roep).Name.Equals(Name, StringComparison.InvariantCultureIgnoreCase) Then
+            For i = 1 To ThisLayers.Count
+                If ThisLayers.Item(i).Name.Equals(Name, StringComparison.InvariantCultureIgnoreCase) Then
                     Return True
                 End If
             Next
