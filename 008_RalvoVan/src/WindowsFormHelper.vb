@@ -322,7 +322,7 @@ Friend NotInheritable Class WindowsFormHelper
   ''' GetFormAppPosition
   ''' </summary>
   Private Shared Function GetFormAppPosition(ByRef oApp As Application, FormRect As Rectangle, ByRef xInAppWindow As Integer, ByRef yInAppwindow As Integer) As Boolean
-    'Make sure the Location is inside the current App window. Otherwise put it inside... (#29)
+    'Make sure the Location is inside the current App window. Otherwise put it inside...
     Dim AppWindowRect As Drawing.Rectangle
     Dim PosInWindow As Drawing.Point
     Dim ParentScreenRectangle As Drawing.Rectangle
