@@ -312,16 +312,15 @@ Friend Class frmMainGroups
     ''' makes the form wider, Resets the group heights. Refeshes the Form Layout.
     ''' </summary>
     Private Sub TSMWider_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles TSMWider.Click
-        ' The bound 7 equals MaxButtonsInLine. The menu item is disabled once that limit is
-        ' reached.
-        If ButtonsInLine < 7 Then
+        ' The menu item is disabled once MaxButtonsInLine is reached.
+        If ButtonsInLine < MaxButtonsInLine Then
             ButtonsInLine += 1
             SetNewExpandedHeight()
             ' The value 100 is not kept, because the group is docked to the top. The form width is
             ' recomputed from ButtonsInLine in NaviGroup_Resize.
             Me.NaviGroup1.Width = 100
             TSMSmaller.Enabled = True
-            If ButtonsInLine >= 7 Then
+            If ButtonsInLine >= MaxButtonsInLine Then
                 TSMWider.Enabled = False
             End If
         End If
@@ -331,14 +330,13 @@ Friend Class frmMainGroups
     ''' makes the form smaler, Resets the group heights. Refeshes the Form Layout.
     ''' </summary>
     Private Sub TSMSmaller_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles TSMSmaller.Click
-        ' The bound 3 equals MinButtonsInLine. The menu item is disabled once that limit is
-        ' reached.
-        If ButtonsInLine > 3 Then
+        ' The menu item is disabled once MinButtonsInLine is reached.
+        If ButtonsInLine > MinButtonsInLine Then
             ButtonsInLine -= 1
             SetNewExpandedHeight()
             Me.NaviGroup1.Width = 100
             TSMWider.Enabled = True
-            If ButtonsInLine <= 3 Then
+            If ButtonsInLine <= MinButtonsInLine Then
                 TSMSmaller.Enabled = False
             End If
         End If
@@ -434,7 +432,7 @@ Friend Class frmMainGroups
                 DimCountForm.ShowDialog(Me)
                 ' GetButton with only an ID searches groups 1..7, so this is always the home
                 ' button, never a favorites copy.
-                DimCountButton = GetButton(1202)
+                DimCountButton = GetButton(DimEdFunctions.DimFunctions.MultiplyXn)
                 ToolTip.SetToolTip(DimCountButton, GetSpecialToolTip(DimEdFunctions.DimFunctions.MultiplyXn, VALRETIATool.ToolNls))
                 DimCountForm.Close()
                 DimCountForm.Dispose()
@@ -450,7 +448,7 @@ Friend Class frmMainGroups
                 DimCountForm.YPos = Me.Top + 50
                 DimCountForm.Func = myfunction
                 DimCountForm.ShowDialog(Me)
-                DimCountButton = GetButton(1203)
+                DimCountButton = GetButton(DimEdFunctions.DimFunctions.MultiplyXnFullCircle)
                 ToolTip.SetToolTip(DimCountButton, GetSpecialToolTip(DimEdFunctions.DimFunctions.MultiplyXnFullCircle, VALRETIATool.ToolNls))
                 DimCountForm.Close()
                 DimCountForm.Dispose()
@@ -1211,7 +1209,7 @@ Friend Class frmMainGroups
             End With
         End If
         If GroupPosition >= 0 Then
-            thisGroup = GetNaviGroupFromForm(Me, 0)
+            thisGroup = GetNaviGroupFromForm(Me, NavGroups.NGFavorites)
             Try
                 ' Item(0) is the group's only child, the panel added by AddButtons.
                 thisFlowLayout = DirectCast(thisGroup.Controls.Item(0), FlowLayoutPanel)
@@ -1273,7 +1271,7 @@ Friend Class frmMainGroups
         End If
 
 
-        thisGroup = GetNaviGroupFromForm(Me, 0)
+        thisGroup = GetNaviGroupFromForm(Me, NavGroups.NGFavorites)
         Try
             thisFlowLayout = DirectCast(thisGroup.Controls.Item(0), FlowLayoutPanel)
             Dim thisObj As Object
