@@ -48,18 +48,18 @@ Module ToolBase
     End Sub
 
     Friend Function GetSEMPVersion(ByVal Appl As SolidEdgeFramework_VALRETIA.Application) As Int32
-        Dim vec As String
+        Dim seVersion As String
         Dim s() As String
         Dim SEMPVersion As Int32
-        Dim Issue As Exception
+        Dim parseError As Exception
 
-        vec = Appl.Version
-        s = vec.Split(New Char() {"."c})
+        seVersion = Appl.Version
+        s = seVersion.Split(New Char() {"."c})
         If s.Length >= 3 Then
             Try
                 SEMPVersion = CInt(s(2))
             Catch ex As Exception
-                Issue = ex
+                parseError = ex
                 SEMPVersion = -1
             End Try
         Else
@@ -78,14 +78,14 @@ Module ToolBase
         Dim main As System.IO.DirectoryInfo
 
         main = New System.IO.DirectoryInfo(Startpath)
-        Dim msg As String
+        Dim languagePath As String
         If main.Name.ToLower = "tools" Then
-            msg = main.Parent.FullName ' evtl. bei VS anders --> oberstes Verzeichnis
+            languagePath = main.Parent.FullName ' evtl. bei VS anders --> oberstes Verzeichnis
         Else
-            msg = main.FullName
+            languagePath = main.FullName
         End If
-        msg = msg & "\Languages" ' evtl. bei VS anders
-        s = msg
+        languagePath = languagePath & "\Languages" ' evtl. bei VS anders
+        s = languagePath
 
         main = Nothing
         Return s

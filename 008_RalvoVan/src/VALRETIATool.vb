@@ -392,7 +392,7 @@ Public Class VALRETIATool
         ' version of 0 always gives False. A non-numeric first field makes CInt throw out of
         ' InitializeToolEx.
         Dim v() As String
-        Dim i As Boolean = False
+        Dim VersionMatches As Boolean = False
 
         If TestVersion = 0 Then Return False
 
@@ -400,10 +400,10 @@ Public Class VALRETIATool
             Return False
         Else
             v = Application.Version.Split(New Char() {"."c})
-            i = CInt(v(0)) = TestVersion
+            VersionMatches = CInt(v(0)) = TestVersion
         End If
 
-        Return i
+        Return VersionMatches
 
     End Function
     ''' <summary>

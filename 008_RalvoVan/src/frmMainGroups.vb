@@ -594,7 +594,7 @@ Friend Class frmMainGroups
         Dim group As Integer
         Dim findname As String
         Dim myOptions As ToolPrivateProperties = CType(VALRETIATool.ToolOptions.GetPrivateOptionByType(GetType(ToolPrivateProperties)), ToolPrivateProperties)
-        Dim pos As Integer
+        Dim nlsResult As Integer
         With myOptions
             ValidateFavorites(.Favorites)
             ' GroupCollapsed is grown to at least 8 entries, index 0 for Favorites and 1..7 for
@@ -612,9 +612,9 @@ Friend Class frmMainGroups
                 findname = "NaviGroup" + (group + 1).ToString
                 thisGroup = DirectCast(Me.Controls.Item(Me.Controls.IndexOfKey(findname)), Guifreaks.Navisuite.NaviGroup)
                 thisGroup.Tag = group
-                GroupName = VALRETIATool.ToolNls.GetNLString("GroupNames.Group" + group.ToString, pos)
+                GroupName = VALRETIATool.ToolNls.GetNLString("GroupNames.Group" + group.ToString, nlsResult)
                 ' Only a zero result from the lookup replaces the default header in GroupHeader.
-                If pos = 0 Then
+                If nlsResult = 0 Then
                     GroupHeader(group) = GroupName
                 End If
                 thisGroup.Caption = GroupHeader(group)
@@ -635,8 +635,8 @@ Friend Class frmMainGroups
             findname = "NaviGroup" + (group + 1).ToString
             thisGroup = DirectCast(Me.Controls.Item(Me.Controls.IndexOfKey(findname)), Guifreaks.Navisuite.NaviGroup)
             thisGroup.Tag = group
-            GroupName = VALRETIATool.ToolNls.GetNLString("GroupNames.Group" + group.ToString, pos)
-            If pos = 0 Then
+            GroupName = VALRETIATool.ToolNls.GetNLString("GroupNames.Group" + group.ToString, nlsResult)
+            If nlsResult = 0 Then
                 GroupHeader(group) = GroupName
             End If
             thisGroup.Caption = GroupHeader(group)
@@ -649,12 +649,12 @@ Friend Class frmMainGroups
             End If
         End With
 
-        TSMExpand.Text = VALRETIATool.ToolNls.GetNLString("ContextMenu.GroupsExpand", pos)       'MultiLanguageText
-        TSMCollapse.Text = VALRETIATool.ToolNls.GetNLString("ContextMenu.GroupsCollapse", pos)       'MultiLanguageText
-        TSMWider.Text = VALRETIATool.ToolNls.GetNLString("ContextMenu.FormWidthExpand", pos)       'MultiLanguageText
-        TSMSmaller.Text = VALRETIATool.ToolNls.GetNLString("ContextMenu.FormWidthShrink", pos)       'MultiLanguageText
-        AddToolStripMenuItem.Text = VALRETIATool.ToolNls.GetNLString("ContextMenu.AddToFavorites", pos)       'MultiLanguageText
-        RemoveToolStripMenuItem.Text = VALRETIATool.ToolNls.GetNLString("ContextMenu.RemoveFromFavorites", pos)       'MultiLanguageText
+        TSMExpand.Text = VALRETIATool.ToolNls.GetNLString("ContextMenu.GroupsExpand", nlsResult)       'MultiLanguageText
+        TSMCollapse.Text = VALRETIATool.ToolNls.GetNLString("ContextMenu.GroupsCollapse", nlsResult)       'MultiLanguageText
+        TSMWider.Text = VALRETIATool.ToolNls.GetNLString("ContextMenu.FormWidthExpand", nlsResult)       'MultiLanguageText
+        TSMSmaller.Text = VALRETIATool.ToolNls.GetNLString("ContextMenu.FormWidthShrink", nlsResult)       'MultiLanguageText
+        AddToolStripMenuItem.Text = VALRETIATool.ToolNls.GetNLString("ContextMenu.AddToFavorites", nlsResult)       'MultiLanguageText
+        RemoveToolStripMenuItem.Text = VALRETIATool.ToolNls.GetNLString("ContextMenu.RemoveFromFavorites", nlsResult)       'MultiLanguageText
     End Sub
 
     ''' <summary>
@@ -1174,20 +1174,20 @@ Friend Class frmMainGroups
     ''' <param name="e">EventArgs</param>
     Private Sub AddToolStripMenuItem_Click(ByVal sender As Object, ByVal e As EventArgs) Handles AddToolStripMenuItem.Click
         Dim tsc As ContextMenuStrip = DirectCast(DirectCast(sender, ToolStripMenuItem).Owner, ContextMenuStrip)
-        Dim GroupPosition As Integer = -1
+        Dim FunctionId As Integer = -1
         ' SourceControl is the button the menu was opened on.
         Dim thisButton As Button = DirectCast(tsc.SourceControl, Button)
         Dim thisGroup As Guifreaks.Navisuite.NaviGroup = Nothing
         Dim thisFlowLayout As FlowLayoutPanel = Nothing
 
-        GroupPosition = CInt(thisButton.Tag)
+        FunctionId = CInt(thisButton.Tag)
 
-        If GroupPosition >= 0 Then
+        If FunctionId >= 0 Then
             With CType(VALRETIATool.ToolOptions.GetPrivateOptionByType(GetType(ToolPrivateProperties)), ToolPrivateProperties)
                 ' A function already in Favorites is not added twice. The -1 then skips the form
                 ' update.
-                If .Favorites.Contains(GroupPosition) Then
-                    GroupPosition = -1  'Not possible
+                If .Favorites.Contains(FunctionId) Then
+                    FunctionId = -1  'Not possible
                 Else
                     With .Favorites
                         Dim index As Integer = 0
@@ -1200,15 +1200,15 @@ Friend Class frmMainGroups
                         ' .Count, which means no free slot was found. Example: {3, 9, -1} plus 4
                         ' gives {3, 9, 4}, while {3, 9} plus 4 grows to {3, 9, 4}.
                         If index >= .Count Then
-                            .Add(GroupPosition)
+                            .Add(FunctionId)
                         Else
-                            .Item(index) = GroupPosition
+                            .Item(index) = FunctionId
                         End If
                     End With
                 End If
             End With
         End If
-        If GroupPosition >= 0 Then
+        If FunctionId >= 0 Then
             thisGroup = GetNaviGroupFromForm(Me, NavGroups.NGFavorites)
             Try
                 ' Item(0) is the group's only child, the panel added by AddButtons.
@@ -1231,17 +1231,17 @@ Friend Class frmMainGroups
     Private Sub RemoveToolStripMenuItem_Click(ByVal sender As Object, ByVal e As EventArgs) Handles RemoveToolStripMenuItem.Click
         Dim ThisPopup As ToolStripMenuItem = DirectCast(sender, ToolStripMenuItem)
         Dim tsc As ContextMenuStrip = DirectCast(ThisPopup.Owner, ContextMenuStrip)
-        Dim GroupPosition As Integer = -1
+        Dim FunctionId As Integer = -1
         Dim thisGroup As Guifreaks.Navisuite.NaviGroup = Nothing
         Dim thisFlowLayout As FlowLayoutPanel = Nothing
         Dim myOptions As ToolPrivateProperties = CType(VALRETIATool.ToolOptions.GetPrivateOptionByType(GetType(ToolPrivateProperties)), ToolPrivateProperties)
-        GroupPosition = CInt(DirectCast(tsc.SourceControl, Button).Tag)
+        FunctionId = CInt(DirectCast(tsc.SourceControl, Button).Tag)
 
         Try
             With myOptions
                 ' IndexOf returns -1 when the function is not listed. The resulting exception is
                 ' swallowed and the list stays unchanged.
-                .Favorites.Item(.Favorites.IndexOf(GroupPosition)) = -1
+                .Favorites.Item(.Favorites.IndexOf(FunctionId)) = -1
                 ValidateFavorites(.Favorites)
             End With
         Catch ex As Exception
@@ -1249,8 +1249,8 @@ Friend Class frmMainGroups
         ' If the removed favorite was the active function, the selection moves to its home button.
         ' If that button is not found, it moves to LineArrowLeft in NGLinesAndSymbols, and the
         ' group holding it is expanded.
-        If GroupPosition = VALRETIATool.ToolOptions.GetPrivateOptionByType(GetType(ToolPrivateProperties)).LastFunction Then
-            Dim thisButton As Button = GetButton(GroupPosition)
+        If FunctionId = VALRETIATool.ToolOptions.GetPrivateOptionByType(GetType(ToolPrivateProperties)).LastFunction Then
+            Dim thisButton As Button = GetButton(FunctionId)
             VALRETIATool.ToolOptions.GetPrivateOptionByType(GetType(ToolPrivateProperties)).LastGroup = GetGroupIdFromButton(thisButton)
             If Not thisButton Is Nothing Then
                 ButtonAppearance(thisButton, True)
@@ -1278,7 +1278,7 @@ Friend Class frmMainGroups
             For Each thisObj In thisFlowLayout.Controls
                 ' Only the first favorites button with this function is removed. ValidateFavorites
                 ' keeps the list free of duplicates, so there is at most one.
-                If DirectCast(thisObj, Button).Tag = GroupPosition Then
+                If DirectCast(thisObj, Button).Tag = FunctionId Then
                     thisFlowLayout.Controls.Remove(DirectCast(thisObj, Button))
                     DirectCast(thisObj, Button).Dispose()
                     Exit For
