@@ -171,12 +171,9 @@ Public DoSum As Boolean = True
     Public Function GetDisplayResolution() As Integer
         Dim hdcScreen As Integer
         Dim hwnd As Integer
-        Dim res As Integer
 
         hdcScreen = GetDC(hwnd)
-        res = GetDeviceCaps(hdcScreen, LOGPIXELSX)
-
-        Return res
+        Return GetDeviceCaps(hdcScreen, LOGPIXELSX)
 
     End Function
 
@@ -1446,9 +1443,7 @@ Public DoSum As Boolean = True
     End Function
 
     Private Function Distance2String(ByVal val As Double) As String
-        Dim decimalPlaces As String = "0.00"
-
-        Distance2String = Format(val * 1000, decimalPlaces)
+        Distance2String = Format(val * 1000, "0.00")
         Return Distance2String
     End Function
 

@@ -73,13 +73,9 @@ Friend NotInheritable Class WindowsFormHelper
   ''' dialog in front gives False.
   ''' </summary>
   Shared Function IsActiveWindow(SEAppl As Application) As Boolean
-    Dim IsActive As Boolean
-
     Dim active_window_handle As IntPtr = GetForegroundWindow()
 
-    IsActive = SEAppl.hWnd = active_window_handle
-
-    Return IsActive
+    Return SEAppl.hWnd = active_window_handle
   End Function
 
   ''' <summary>

@@ -764,7 +764,6 @@ Friend Class frmMainGroups
     ''' <returns>return Integer Height without the Dropdown Height</returns>
     Private Function GetHeightFromButtons(ByVal grp As Guifreaks.Navisuite.NaviGroup, ByVal Buttons As Integer) As Integer
         Dim lines As Integer
-        Dim newHeight As Integer
         ' This is ceiling division. For example, 9 buttons at 4 per row give (9 + 3) \ 4 = 3 rows.
         ' Zero buttons give 0 rows, which is raised to 1 so an empty group keeps one row of space.
         lines = (Buttons + ButtonsInLine - 1) \ ButtonsInLine
@@ -772,8 +771,7 @@ Friend Class frmMainGroups
             lines = 1
         End If
         ' Example: 3 rows give HeaderHeight + 3 * 40 + 3 = HeaderHeight + 123.
-        newHeight = grp.HeaderHeight + lines * BUTTON_SIZE + BUTTON_BORDER
-        Return newHeight
+        Return grp.HeaderHeight + lines * BUTTON_SIZE + BUTTON_BORDER
     End Function
 
     ''' <summary>
@@ -843,13 +841,11 @@ Friend Class frmMainGroups
             AddHandler .Click, AddressOf Buttons_ButtonClick
             If .Tag = DimEdFunctions.DimFunctions.MultiplyXn _
                       Or .Tag = DimEdFunctions.DimFunctions.MultiplyXnFullCircle Then
-                Dim MultiplyButtonTip As String = GetSpecialToolTip(BtnFunction, VALRETIATool.ToolNls)
-                ToolTip.SetToolTip(myBtn, MultiplyButtonTip)
+                ToolTip.SetToolTip(myBtn, GetSpecialToolTip(BtnFunction, VALRETIATool.ToolNls))
             Else
                 ' The tooltip key is the function as four digits, so function 42 looks up
                 ' ToolTips.Button0042.
-                Dim MultiplyButtonTip As String = VALRETIATool.ToolNls.GetNLString("ToolTips.Button" + Format(CInt(BtnFunction), "0000"), nlsIdentifier)
-                ToolTip.SetToolTip(myBtn, MultiplyButtonTip)
+                ToolTip.SetToolTip(myBtn, VALRETIATool.ToolNls.GetNLString("ToolTips.Button" + Format(CInt(BtnFunction), "0000"), nlsIdentifier))
             End If
 
             .ContextMenuStrip = ContextMenuAddFavorites
