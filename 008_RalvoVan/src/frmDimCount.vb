@@ -148,8 +148,8 @@ Friend Class frmDimCount
     End Sub
 
     Private Sub cbxSum_CheckedChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles cbxSum.CheckedChanged
-        ' Takes effect at once so the preview follows. Abort only hides the form, so this value
-        ' stays set.
+        ' Takes effect at once so the preview follows. DoSum lives in the DimEdFunctions module, so
+        ' this value stays set after Abort closes the form.
         DimEdFunctions.DoSum = cbxSum.Checked
         Dim count As Integer = 0
         Integer.TryParse(Text1.Text, count)
