@@ -197,7 +197,7 @@ Friend NotInheritable Class Preferences
         Dim errNum As Integer
         Dim initError As String = ""
         Dim item As Integer
-        Dim Option1 As Object
+        Dim PrefOption As Object
         Dim errorInfo As String
 
         '-- set form text
@@ -268,13 +268,13 @@ Friend NotInheritable Class Preferences
                 For item = 0 To .ToolGlobalPrefTypes.Count - 1
                     ' Each preference type needs a public parameterless constructor. The new
                     ' instance is handed both to the options object and to the grid below.
-                    Option1 = Activator.CreateInstance(.ToolGlobalPrefTypes.Item(item))
+                    PrefOption = Activator.CreateInstance(.ToolGlobalPrefTypes.Item(item))
 
                     ' add the option to the prog-options object
                     If _EnableSave Then
-                        _ToolOptions.AddPrivateOption(Option1)
+                        _ToolOptions.AddPrivateOption(PrefOption)
                     Else
-                        _ToolOptions.AddGlobalOption(Option1)
+                        _ToolOptions.AddGlobalOption(PrefOption)
                     End If
 
                     '----- create form elements
@@ -286,7 +286,7 @@ Friend NotInheritable Class Preferences
                     propGrid = CType(TabControl1.TabPages(item).Controls(0), PropertyGrid)
                     propGrid.Dock = DockStyle.Fill
                     propGrid.HelpBackColor = Color.LightBlue
-                    propGrid.SelectedObject = Option1      ' ex: MyPrefClass
+                    propGrid.SelectedObject = PrefOption      ' ex: MyPrefClass
                     propGrid.PropertySort = PropertySort.Categorized
                     ' The handler stays attached for the life of the grid. The grid is owned by
                     ' its tab page, so clearing the local variable below does not remove it.
@@ -308,27 +308,27 @@ Friend NotInheritable Class Preferences
 
             If _IsInitialized Then
                 '-- check that prefs versions are the same
-                Dim FilePrefsVersion As Object
+                Dim PrefsObject As Object
                 Dim toolHasVersion As Integer
                 Dim fileHasVersion As Integer
                 errorInfo = ""
                 For item = 0 To .ToolGlobalPrefTypes.Count - 1
                     If _EnableSave Then
-                        FilePrefsVersion = _ToolOptions.GetPrivateOptionByType(.ToolGlobalPrefTypes.Item(item))
+                        PrefsObject = _ToolOptions.GetPrivateOptionByType(.ToolGlobalPrefTypes.Item(item))
                     Else
-                        FilePrefsVersion = _ToolOptions.GetGlobalOptionByType(.ToolGlobalPrefTypes.Item(item))
+                        PrefsObject = _ToolOptions.GetGlobalOptionByType(.ToolGlobalPrefTypes.Item(item))
                     End If
 
                     Try
                         ' Both version values are read late-bound, so this needs Option Strict
                         ' off. An exception is swallowed so that the loop goes on to the other
                         ' types.
-                        toolHasVersion = FilePrefsVersion.ToolPrefsVersion
+                        toolHasVersion = PrefsObject.ToolPrefsVersion
                     Catch ex As Exception
 
                     End Try
                     Try
-                        fileHasVersion = FilePrefsVersion.FilePrefsVersion
+                        fileHasVersion = PrefsObject.FilePrefsVersion
                     Catch ex As Exception
 
                     End Try

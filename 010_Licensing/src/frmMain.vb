@@ -1105,8 +1105,8 @@ Public Class frmMain
     Dim d As New System.IO.DirectoryInfo(DirName)
     Dim lng As KeyValuePair(Of String, String)
     Dim LangDesignator As String
-    Dim Subdesignator As Integer
-    Dim LangIndex As Integer
+    Dim PrefixLength As Integer
+    Dim DotIndex As Integer
     Dim LNS As Integer
     ' A separate instance probes each file, so MyNLS keeps its current language.
     Dim LNS2 As New VALRETIA.Framework.Text.NLS
@@ -1123,11 +1123,11 @@ Public Class frmMain
       ' Files are named "<assembly>_lan_<code>.txt". For example, with assembly "LicMan" the
       ' prefix "LicMan_lan_" has length 11. In "LicMan_lan_de.txt" the first "." is at 13, giving
       ' Substring(11, 2) = "de".
-      Subdesignator = (My.Application.Info.AssemblyName & "_lan_").Length
-      LangIndex = Language.Name.IndexOf("."c)
+      PrefixLength = (My.Application.Info.AssemblyName & "_lan_").Length
+      DotIndex = Language.Name.IndexOf("."c)
       ' The first "." must lie after the prefix. A file where it does not is skipped.
-      If Subdesignator > 0 And LangIndex > Subdesignator Then
-        LangDesignator = Language.Name.Substring(Subdesignator, LangIndex - Subdesignator)
+      If PrefixLength > 0 And DotIndex > PrefixLength Then
+        LangDesignator = Language.Name.Substring(PrefixLength, DotIndex - PrefixLength)
         ' OK, Select culture and get the General String
         LNS2.Language = LangDesignator
         If LNS2.LastError = "" Then
