@@ -134,8 +134,7 @@ Friend Class SEAddinToolInfo
         Get
             Try
                 Dim s As String() = _AsmVersion.Split(",")
-                Dim s1 As String() = s(1).Split("=")
-                Return s1(1)
+                Return s(1).Split("=")(1)
             Catch ex As Exception
                 Return ""
             End Try

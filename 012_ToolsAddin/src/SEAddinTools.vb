@@ -849,8 +849,7 @@ Class SEAddinTools
         Try
             ThisValue = Registry.GetValue(REG_VALRETIA_UNINST, REG_VALRETIA_VERS, "").ToString()
             If ThisValue <> "" Then
-                Dim ReturnVers As New Version(ThisValue)
-                Return ReturnVers
+                Return New Version(ThisValue)
             Else
                 Return Nothing
             End If

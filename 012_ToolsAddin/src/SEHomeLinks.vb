@@ -101,9 +101,8 @@ Module SEHomeLinks
     ''' </summary>
     Private Function getRegistryPath(CurrentSEVersion As String)
         Dim keyRoot As String = "HKEY_CURRENT_USER"
-        Dim keyVersion = String.Format(REG_KEY_VERSION, CurrentSEVersion)
 
-        Return REG_KEY_SE_BASE + "\" + keyVersion
+        Return REG_KEY_SE_BASE + "\" + String.Format(REG_KEY_VERSION, CurrentSEVersion)
     End Function
 
 

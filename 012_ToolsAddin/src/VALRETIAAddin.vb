@@ -148,8 +148,7 @@ Public Class VALRETIAAddin
         If GenerateEnvironmentCommands(environment.CATID) Then
             logger.Info("SetAddinInfo for " + m_Environments.Item(environment.CATID).Name + " (" + environment.CATID + ")")
 
-            Dim objAsm As Assembly = Assembly.GetExecutingAssembly
-            Dim strAsmFilepath As String = objAsm.Location
+            Dim strAsmFilepath As String = Assembly.GetExecutingAssembly.Location
             Dim AddInInstallPath As String = My.Application.Info.DirectoryPath
             ' Loads this add-in's own file to get the module handle that SetAddInInfo receives.
             ' This runs on every environment connection.
@@ -401,7 +400,7 @@ Public Class VALRETIAAddin
 #Region "Log4net config extended"
     Private Sub LoadEmbeddedConfig(ByVal assemblyNamespace As String, ByVal configFileName As String, ByVal asm As Assembly)
         ' Resource name is namespace + "." + file name, e.g. "ToolsAddin.log4netConfig.xml".
-        Dim str As IO.Stream = asm.GetManifestResourceStream(Convert.ToString(assemblyNamespace + Convert.ToString(".")) + configFileName)
+        Dim str As IO.Stream = asm.GetManifestResourceStream(assemblyNamespace + "." + configFileName)
         log4net.Config.XmlConfigurator.Configure(str)
         str.Close()
     End Sub

@@ -58,9 +58,7 @@ Friend Class cEnvironmentInfos
         logger = log4net.LogManager.GetLogger(System.Reflection.MethodBase.GetCurrentMethod().DeclaringType)
         logger.Info("SetupEnvironments...")
 
-        Dim iPos As Integer = 0
-
-        For EnvironmentIndex As Integer = iPos To mod_Commands.m_Environments.Count - 1
+        For EnvironmentIndex As Integer = 0 To mod_Commands.m_Environments.Count - 1
             Dim currEnvironment As String = mod_Commands.m_Environments.Keys(EnvironmentIndex)
             logger.Debug("Environment: " & mod_Commands.m_Environments.Values(EnvironmentIndex).ToString)
             For i As Integer = 0 To mod_Commands.m_AddinTools.Count - 1
@@ -173,11 +171,9 @@ Friend Class cEnvironmentInfo
     Public Function AddGroupByKey(ByVal GroupKey As Integer, ByVal Groupname As String) As Integer
         ' new: first check if already exists 
         Dim newGroupKey As Integer = GroupKey
-        Dim existsIndex As Integer = 0
         For groupnum As Integer = 0 To Groups.Count - 1
             If (Groups.Values(groupnum).GroupName = Groupname) Then
-                existsIndex = Groups.Keys(groupnum)
-                Return existsIndex
+                Return Groups.Keys(groupnum)
             End If
         Next
         While Groups.ContainsKey(newGroupKey)
@@ -260,8 +256,7 @@ Friend Class cCommandInfo
         End Get
     End Property
     Public Overrides Function ToString() As String
-        Dim strInfo As String = "T:" & _ToolID.ToString & "C" & _CommandID
-        Return strInfo
+        Return "T:" & _ToolID.ToString & "C" & _CommandID
     End Function
     ''' <summary>
     ''' Packs tool and command into one ID: tool 3, command 7 gives 307. CommandByKey reverses this
@@ -600,8 +595,7 @@ Module mod_Commands
             If m_AddinTools.Item(ToolIndex).HelpContexts.Count > 1 Then
                 sFilterKeyWord = "function" & m_AddinTools.Item(ToolIndex).HelpContexts(ToolCommndIndex).ToString
             End If
-            Dim sHelpURL As String = m_AddinTools.GetCommandHelpURL(sFilterFileOnly, sFilterKeyWord)
-            Return sHelpURL
+            Return m_AddinTools.GetCommandHelpURL(sFilterFileOnly, sFilterKeyWord)
         End If
         Return ""
     End Function
