@@ -53,7 +53,7 @@ Friend Class InternetHelper
     ''' </summary>
     Private Shared Function GetVersionFile(ByVal Major As Integer) As String
         If My.Computer.Network.IsAvailable AndAlso Major > 0 Then
-            Dim HelpURL As String = String.Format(VALRETIA_URL_PBUTOOLS, Major)
+            Dim VersionFileURL As String = String.Format(VALRETIA_URL_PBUTOOLS, Major)
             Dim tempfile As String = My.Computer.FileSystem.SpecialDirectories.Temp & "\valretiaVers.txt"
             Try
                 If My.Computer.FileSystem.FileExists(tempfile) Then
@@ -62,7 +62,7 @@ Friend Class InternetHelper
             Catch ex As Exception
             End Try
             Try
-                My.Computer.Network.DownloadFile(HelpURL, tempfile)
+                My.Computer.Network.DownloadFile(VersionFileURL, tempfile)
             Catch ex As Exception
                 Return ""
             End Try

@@ -53,12 +53,12 @@ Public Class VALRETIAAddin
         _addinEx = CType(AddInInstance, SolidEdgeFramework_VALRETIA.ISEAddInEx)
 
         Dim VersionRaw As String = _application.Version
-        Dim pos As Integer
-        ' Only the part before the first dot is used: "110.00.00" gives pos = 110. If that part is
-        ' not numeric, the exception is swallowed and pos stays 0.
+        Dim SEMajorVersion As Integer
+        ' Only the part before the first dot is used: "110.00.00" gives SEMajorVersion = 110. If
+        ' that part is not numeric, the exception is swallowed and SEMajorVersion stays 0.
         Dim VersionParts As String() = VersionRaw.Split(New Char() {"."c})
         Try
-            pos = CInt(VersionParts(0))
+            SEMajorVersion = CInt(VersionParts(0))
         Catch ex As Exception
 
         End Try
@@ -70,9 +70,8 @@ Public Class VALRETIAAddin
         logger.Info("-------------------------------------------------------")
         logger.Info("Solid Edge Version: " + _application.Version)
 
-        ' pos is passed on as the major version. The tab name written to the description below is
-        ' the one in effect after this call.
-        InitCommands(pos, _application, _addinEx)
+        ' The tab name written to the description below is the one in effect after this call.
+        InitCommands(SEMajorVersion, _application, _addinEx)
 
 #Region "initialize the addin"
         '----------------------------------------------------------------------------
@@ -86,8 +85,8 @@ Public Class VALRETIAAddin
             logger.Debug("Start add links to StartupPage")
         End If
 
-        ' The Integer pos becomes the version string of the registry path, e.g. "Version 110".
-        SEHomeLinks.AddVALRETIAUserLink(pos)
+        ' The Integer SEMajorVersion becomes the registry path's version string, e.g. "Version 110".
+        SEHomeLinks.AddVALRETIAUserLink(SEMajorVersion)
 
         If m_AddinTools.TestMode Then
             logger.Debug("End add links to StartupPage")
@@ -473,8 +472,8 @@ Public Class VALRETIAAddin
     ''' <param name="t">Registration Type</param>
     <ComRegisterFunction()> _
     Public Shared Sub RegisterFunction(ByVal t As Type)
-        Dim m_RegisteredLocalization As String
-        Dim m_RegisteredHelp As String
+        Dim ReleaseNotesEN As String
+        Dim ReleaseNotesDE As String
         Dim pbubase As Microsoft.Win32.RegistryKey = Nothing
         Dim key As Microsoft.Win32.RegistryKey = Nothing
         Dim helpKey As Microsoft.Win32.RegistryKey = Nothing
@@ -532,27 +531,25 @@ Public Class VALRETIAAddin
 
             Console.WriteLine("Assembly location " + System.IO.Path.GetDirectoryName(t.Assembly.Location))
 
-            m_RegisteredLocalization = ""
-            m_RegisteredHelp = ""
+            ReleaseNotesEN = ""
+            ReleaseNotesDE = ""
             Dim SetupVersion As Version = GetSetupVersion()
             ' If GetSetupVersion returned Nothing, this line throws and the empty Catch ends
             ' registration here. No Help key is written in that case.
             Console.WriteLine("VALRETIA SE Tools Setup Version : " + SetupVersion.ToString)
-            ' m_RegisteredLocalization holds the English release notes (value 409) and
-            ' m_RegisteredHelp the German ones (407).
-            m_RegisteredLocalization = GetReleaseNotesHelp(System.IO.Path.Combine(System.IO.Path.GetDirectoryName(t.Assembly.Location), "Docs"), SetupVersion, "en")
-            m_RegisteredHelp = GetReleaseNotesHelp(System.IO.Path.Combine(System.IO.Path.GetDirectoryName(t.Assembly.Location), "Docs"), SetupVersion, "de")
-            Console.WriteLine("EN: " + m_RegisteredLocalization)
-            Console.WriteLine("DE: " + m_RegisteredHelp)
+            ReleaseNotesEN = GetReleaseNotesHelp(System.IO.Path.Combine(System.IO.Path.GetDirectoryName(t.Assembly.Location), "Docs"), SetupVersion, "en")
+            ReleaseNotesDE = GetReleaseNotesHelp(System.IO.Path.Combine(System.IO.Path.GetDirectoryName(t.Assembly.Location), "Docs"), SetupVersion, "de")
+            Console.WriteLine("EN: " + ReleaseNotesEN)
+            Console.WriteLine("DE: " + ReleaseNotesDE)
 
 
             ' The Help key is written only when at least one language produced a path. A missing
             ' language is stored as an empty value.
-            If (m_RegisteredLocalization <> "" Or m_RegisteredHelp <> "") Then
+            If (ReleaseNotesEN <> "" Or ReleaseNotesDE <> "") Then
                 helpKey = Nothing
                 helpKey = pbubase.CreateSubKey("Help")
-                helpKey.SetValue("409", m_RegisteredLocalization)
-                helpKey.SetValue("407", m_RegisteredHelp)
+                helpKey.SetValue("409", ReleaseNotesEN)
+                helpKey.SetValue("407", ReleaseNotesDE)
                 helpKey.Close()
             End If
 

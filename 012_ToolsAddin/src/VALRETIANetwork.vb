@@ -26,15 +26,15 @@ Friend Class VALRETIANetwork
         If curDrive.DriveType = IO.DriveType.Network Then
             ' The buffer is padded to 160 characters, and lngSize passes that capacity to
             ' WNetGetConnection.
-            Dim chrDriveName As String = Space(160)
+            Dim RemoteName As String = Space(160)
 
             Dim drive As String = curDrive.Name.Substring(0, 2)
-            Dim lngSize As Integer = chrDriveName.Length
+            Dim lngSize As Integer = RemoteName.Length
 
             ' Zero means success. On failure root keeps its drive form, e.g. "Z:", and the path is
             ' rebuilt on that.
-            If WNetGetConnection(drive, chrDriveName, lngSize) = 0 Then
-                root = chrDriveName.Trim
+            If WNetGetConnection(drive, RemoteName, lngSize) = 0 Then
+                root = RemoteName.Trim
                 root = root.Remove(root.Length - 1, 1)
             End If
             Return Recombine(root, curdir)

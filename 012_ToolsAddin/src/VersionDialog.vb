@@ -15,23 +15,23 @@ Friend Class VersionDialog
 
 
     Private Sub VersionDialog_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
-        Dim qID As Integer
-        LblVALRETIALink.Text = m_NLS.GetNLString("VALRETIAToolsAddin.DownLoadLink", qID)
-        ChkHideThisDialog.Text = m_NLS.GetNLString("VALRETIAToolsAddin.HideVersionDialog", qID)
-        TxtVersionInfo.Text = m_NLS.GetNLString("VALRETIAToolsAddin.NewerVersionDetected", qID, NewVersion)
+        Dim RC As Integer
+        LblVALRETIALink.Text = m_NLS.GetNLString("VALRETIAToolsAddin.DownLoadLink", RC)
+        ChkHideThisDialog.Text = m_NLS.GetNLString("VALRETIAToolsAddin.HideVersionDialog", RC)
+        TxtVersionInfo.Text = m_NLS.GetNLString("VALRETIAToolsAddin.NewerVersionDetected", RC, NewVersion)
     End Sub
 
 
-    Private Sub CheckBox1_CheckedChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ChkHideThisDialog.CheckedChanged
+    Private Sub ChkHideThisDialog_CheckedChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ChkHideThisDialog.CheckedChanged
         ' The setting is written on every toggle, not only when the dialog closes.
         m_AddinTools.HideNewVersionMessage = ChkHideThisDialog.Checked
     End Sub
 
     Private Sub LblVALRETIALink_LinkClicked(ByVal sender As Object, ByVal e As System.Windows.Forms.LinkLabelLinkClickedEventArgs) Handles LblVALRETIALink.LinkClicked
-        Dim qID As Integer
+        Dim RC As Integer
         ' The same localized string is the label text and the address that is opened, so it must
         ' be a usable URL.
-        System.Diagnostics.Process.Start(m_NLS.GetNLString("VALRETIAToolsAddin.DownLoadLink", qID))
+        System.Diagnostics.Process.Start(m_NLS.GetNLString("VALRETIAToolsAddin.DownLoadLink", RC))
     End Sub
 
     ''' <summary>
