@@ -265,7 +265,7 @@ Public Class VALRETIATool
         m_Environments(4).CommandIdxs = New Collection(Of Integer)
         m_Environments(4).CommandIdxs.Add(0)
 
-        If _CommandsUnlocked Then
+        If _CommandsUnlocked AndAlso m_SEApplication IsNot Nothing Then
             SE_Teamcenter.SEVersion = MY_SE_VERSION
             m_TCConnection = SE_Teamcenter.GetTCState(m_SEApplication)
             ' These comparisons rely on the numeric order of the TCMode members. States below
@@ -500,11 +500,15 @@ Public Class VALRETIATool
                 myDoc = m_MyCommand.SEApplication.Documents
                 ' Alerts are off while the queued drafts open and are turned back on afterwards.
                 m_MyCommand.SEApplication.DisplayAlerts = False
-                For Each s As String In gDraftsToOpen
-                    myDoc.Open(s)
-                Next
-                ReleaseCOM(myDoc)
-                m_MyCommand.SEApplication.DisplayAlerts = True
+                Try
+                    For Each s As String In gDraftsToOpen
+                        myDoc.Open(s)
+                    Next
+                Finally
+                    ReleaseCOM(myDoc)
+                    m_MyCommand.SEApplication.DisplayAlerts = True
+                    gMyId = 0
+                End Try
             End If
             ' Reset so the same list is not opened again. The list itself is cleared only at the
             ' next StartCommand.

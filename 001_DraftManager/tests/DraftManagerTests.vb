@@ -206,6 +206,19 @@ Public Class DraftManagerTests
     End Sub
 
     <Fact>
+    Public Sub ADraftThatCannotBeOpenedLeavesAlertsOnAndIsNotTriedAgain()
+        Assert.True(InitTool())
+        Dim Frm As Form = StartCommand()
+        Check(Frm, "2000/A 2000.par 2000.dft")
+        Button(Frm, "TSBOpenDraft").PerformClick()
+        File.Delete(Path.Combine(Cache, "2000.dft"))
+
+        Assert.Throws(Of FileNotFoundException)(Sub() App.FireAfterCommandRun(CMD_ID))
+        Assert.True(App.DisplayAlerts)
+        App.FireAfterCommandRun(CMD_ID)
+    End Sub
+
+    <Fact>
     Public Sub LoadsTheCheckedDraftsIntoTheCache()
         Assert.True(InitTool())
         Dim Frm As Form = StartCommand()
