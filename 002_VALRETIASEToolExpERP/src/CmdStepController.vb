@@ -217,6 +217,10 @@ Friend Class CmdStepController
                     _IsActive = _IsInitialized
                 Else
                     _IsActive = False
+                    _IsInitialized = False
+                End If
+                If Not _IsActive Then
+                    _CurrentState = 0
                 End If
             Else
                 ' Without an init function the controller goes straight from idle to step 1.
