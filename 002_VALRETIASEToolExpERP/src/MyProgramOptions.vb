@@ -174,7 +174,7 @@ Friend Class MyProgramOptions
                         _GlobalPrefFound = ValidateGlobalOptions()
                     End If
                 Catch ex As Exception
-                    _GlobalPrefsError = LocalText("Preferences.DataError", "Error in data: ", ex.Message)
+                    _GlobalPrefsError = LocalText("Preferences.DataError", "Error in data: {0}", ex.Message)
                     logger.Fatal(_GlobalPrefsError)
                 End Try
             Else
@@ -527,7 +527,7 @@ Class SourceFieldConverter
             Return True
         End If
 
-        Return MyBase.CanConvertFrom(context, destinationType)
+        Return MyBase.CanConvertTo(context, destinationType)
     End Function
 
 End Class
