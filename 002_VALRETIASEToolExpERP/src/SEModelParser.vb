@@ -303,7 +303,7 @@ Public Class SEModelParser
                 _AsmParser.UniqueAssembliesTopDown = True
                 _AsmParser.FollowOccurrences = True
                 _AsmParser.VisitEachNode = True
-                If _AsmParser.SkipBomExclusions = True Then
+                If SkipNotToBOMElements = True Then
                     'Log Info message
                     logger.Info("Preference: Skip elements with ""Reports/Parts List"" = No")
                 End If
@@ -391,6 +391,11 @@ Public Class SEModelParser
                 End If
             End If
         Catch ex As Exception
+            IError = True
+            If ErrText = "" Then
+                ErrText = ex.Message
+            End If
+            logger.Error(ex.Message, ex)
         End Try
         Return Not IError
     End Function
@@ -588,6 +593,8 @@ Public Class SEModelParser
                 FieldValues.Add(sFieldValue)
             Next
         Catch ex As Exception
+            logger.Error(ex.Message, ex)
+            Throw
         End Try
 
     End Sub
