@@ -133,7 +133,7 @@ Friend Class ToolComand_ExportERP
                 MsgBox(MyNls.GetNLString("Parse.ErrNoViewInDraft", rc), vbExclamation + vbOKOnly, MyNls.GetNLString("VALRETIATool.ToolName", rc))
             End If
         Catch ex As Exception
-
+            MsgBox(ex.Message, vbExclamation + vbOKOnly, MyNls.GetNLString("VALRETIATool.ToolName", rc))
         End Try
 
         ' Released in reverse order of acquisition, after the Try block, so this also runs
