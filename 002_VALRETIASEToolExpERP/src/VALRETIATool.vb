@@ -152,14 +152,21 @@ Public Class VALRETIATool
    End Function
 
    Public Function GetCommandText(ByVal i As Short) As String Implements Global.VALRETIATool.VALRETIAToolInterfaces1.IPBUTool.GetCommandText
+      If _Commands Is Nothing Then
+         Dim ErrNo As Integer
+         If _Nls Is Nothing Then Return ""
+         Return _Nls.GetNLString("VALRETIATool.ToolName", ErrNo)
+      End If
       GetCommandText = _Commands.CommandInfos(i).CommandText
    End Function
 
    Public Function GetCommandDescription(ByVal i As Short) As String Implements Global.VALRETIATool.VALRETIAToolInterfaces1.IPBUTool.GetCommandDescription
+      If _Commands Is Nothing Then Return ""
       GetCommandDescription = _Commands.CommandInfos(i).CommandToolTip
    End Function
 
    Public Function GetCommandStatusBar(ByVal i As Short) As String Implements Global.VALRETIATool.VALRETIAToolInterfaces1.IPBUTool.GetCommandStatusBar
+      If _Commands Is Nothing Then Return _InitErrorText
       If _InitErrorText = "" Then
          GetCommandStatusBar = _Commands.CommandInfos(i).CommandStatusText
       Else
@@ -168,14 +175,17 @@ Public Class VALRETIATool
    End Function
 
    Public Function GetCommandGroup(ByVal i As Short) As String Implements Global.VALRETIATool.VALRETIAToolInterfaces1.IPBUTool.GetCommandGroup
+      If _Commands Is Nothing Then Return ""
       GetCommandGroup = _Commands.CommandInfos(i).CommandGroup
    End Function
 
    Public Function GetCommandIconFile(ByVal i As Short) As String Implements Global.VALRETIATool.VALRETIAToolInterfaces1.IPBUTool.GetCommandIconFile
+      If _Commands Is Nothing Then Return ""
       GetCommandIconFile = _Commands.CommandInfos(i).CommandIcon
    End Function
 
    Public Function GetCommandStyle(ByVal i As Short) As Integer Implements Global.VALRETIATool.VALRETIAToolInterfaces1.IPBUTool.GetCommandStyle ' image,caption,text
+      If _Commands Is Nothing Then Return 0
       GetCommandStyle = _Commands.CommandInfos(i).CommandStyle
    End Function
 
@@ -221,6 +231,7 @@ Public Class VALRETIATool
    Public Function GetEnvironmentCommands(ByVal EnvCatid As String) As System.Collections.ObjectModel.Collection(Of Integer) Implements Global.VALRETIATool.VALRETIAToolInterfaces1.IPBUTool.GetEnvironmentCommands
       ' Only the argument is lower-cased, so a stored Catid must be lower-case to match.
       ' Nothing is returned when no environment matches.
+      If _Commands Is Nothing Then Return Nothing
       For Each E As EnvCommands In _Commands.Environments
          If EnvCatid.ToLower = E.Catid Then
             Return E.CommandIDs

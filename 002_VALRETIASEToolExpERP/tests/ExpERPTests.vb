@@ -362,6 +362,8 @@ Public Class ExpERPTests
     Public Sub OtherSolidEdgeVersionBlocksTheCommand()
         WritePrefs()
         Assert.False(StartTool(109))
+        Assert.Null(_Tool.GetEnvironmentCommands(PART_ENV))
+        Assert.Equal("", _Tool.GetCommandGroup(0))
         BuildAssembly()
         Assert.Equal(0, _Tool.GetUpdatedUICommand(0))
         RunExport()
