@@ -250,7 +250,7 @@ Module SE_Draw
             ' A non-negative parameter on either line aborts. Both parameters must be negative to
             ' draw.
             If Par_1 >= 0.0 Or Par_2 >= 0.0 Then
-                MsgBox(RndTan.gCmdNLS.GetNLString("Cmd1.MsgIntersectOnLine", 0), MsgBoxStyle.Critical + MsgBoxStyle.Question + MsgBoxStyle.SystemModal, RndTan.gsLocalToolName)
+                MsgBox(RndTan.gCmdNLS.GetNLString("Cmd1.MsgIntersectOnLine", 0), MsgBoxStyle.Critical + MsgBoxStyle.SystemModal, RndTan.gsLocalToolName)
             Else
                 oLns = oSheet.Lines2d
                 ' Exactly -1.0 anchors the new line at the start point. Any other negative value
@@ -319,7 +319,7 @@ Module SE_Draw
                 End If
             End If
         Else
-            MsgBox(RndTan.gCmdNLS.GetNLString("Cmd1.MsgParallel", 0), MsgBoxStyle.Critical + MsgBoxStyle.Question + MsgBoxStyle.SystemModal, RndTan.gsLocalToolName)
+            MsgBox(RndTan.gCmdNLS.GetNLString("Cmd1.MsgParallel", 0), MsgBoxStyle.Critical + MsgBoxStyle.SystemModal, RndTan.gsLocalToolName)
         End If
         ' Runs on every path, including the message paths.
         oDrawingSheet.Activate()
@@ -415,13 +415,13 @@ Module SE_Draw
             If SelectedLineMode = LineMode.LineOnSheet Then
                 'Nicht erlaubt
                 'Nur nötig wenn alleine DVLine.Object als DVLine3d detektiert wird!
-                MsgBox(RndTan.gCmdNLS.GetNLString("Cmd1.MsgNoViewAllowed", 0), MsgBoxStyle.Critical + MsgBoxStyle.Question + MsgBoxStyle.SystemModal, RndTan.gsLocalToolName)
+                MsgBox(RndTan.gCmdNLS.GetNLString("Cmd1.MsgNoViewAllowed", 0), MsgBoxStyle.Critical + MsgBoxStyle.SystemModal, RndTan.gsLocalToolName)
             Else
                 oParentView = oLineRef.ImmediateParent
                 ' Views are compared by Name, not by object identity, because each call returns
                 ' its own COM wrapper.
                 If Not oParentView.Name = oSelectedView.Name Then
-                    MsgBox(RndTan.gCmdNLS.GetNLString("Cmd1.MsgWrongView", 0), MsgBoxStyle.Critical + MsgBoxStyle.Question + MsgBoxStyle.SystemModal, RndTan.gsLocalToolName)
+                    MsgBox(RndTan.gCmdNLS.GetNLString("Cmd1.MsgWrongView", 0), MsgBoxStyle.Critical + MsgBoxStyle.SystemModal, RndTan.gsLocalToolName)
                 Else
                     oSelectedDVLine2 = oLineRef.Object
                     sLineName2 = oSelectedDVLine2.Name
@@ -452,11 +452,11 @@ Module SE_Draw
             If SelectedLineMode = LineMode.LineOnSheet Then
                 'Nicht erlaubt
                 'Nur nötig wenn alleine DVLine.Object als DVLine3d detektiert wird!
-                MsgBox(RndTan.gCmdNLS.GetNLString("Cmd1.MsgNoViewAllowed", 0), MsgBoxStyle.Critical + MsgBoxStyle.Question + MsgBoxStyle.SystemModal, RndTan.gsLocalToolName)
+                MsgBox(RndTan.gCmdNLS.GetNLString("Cmd1.MsgNoViewAllowed", 0), MsgBoxStyle.Critical + MsgBoxStyle.SystemModal, RndTan.gsLocalToolName)
             Else
                 oParentView = oLineRef.ImmediateParent
                 If Not oParentView.Name = oSelectedView.Name Then
-                    MsgBox(RndTan.gCmdNLS.GetNLString("Cmd1.MsgWrongView", 0), MsgBoxStyle.Critical + MsgBoxStyle.Question + MsgBoxStyle.SystemModal, RndTan.gsLocalToolName)
+                    MsgBox(RndTan.gCmdNLS.GetNLString("Cmd1.MsgWrongView", 0), MsgBoxStyle.Critical + MsgBoxStyle.SystemModal, RndTan.gsLocalToolName)
                 Else
                     oSelectedLine2 = oLineRef.Object
                     sLineName2 = oSelectedLine2.Name
@@ -487,7 +487,7 @@ Module SE_Draw
         ElseIf CmdStep = RndTan.CommandStep.STEP_SECOND_LINE Then
             If Not SelectedLineMode = LineMode.LineOnSheet Then
                 'Nicht erlaubt
-                MsgBox(RndTan.gCmdNLS.GetNLString("Cmd1.MsgWrongView", 0), MsgBoxStyle.Critical + MsgBoxStyle.Question + MsgBoxStyle.SystemModal, RndTan.gsLocalToolName)
+                MsgBox(RndTan.gCmdNLS.GetNLString("Cmd1.MsgWrongView", 0), MsgBoxStyle.Critical + MsgBoxStyle.SystemModal, RndTan.gsLocalToolName)
             Else
                 oSelectedLine2 = oLine
                 sLineName2 = oSelectedLine2.Name
