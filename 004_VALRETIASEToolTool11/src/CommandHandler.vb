@@ -410,7 +410,7 @@ Partial Friend Class CommandHandler
     End Sub
 
     ''' <summary>
-    ''' Skipped while deactivated. It only acts for floating forms of commands without DoDialog.
+    ''' Skipped while deactivated. It only acts for floating forms of commands with DoDialog.
     ''' </summary>
     Private Sub CmdIdleHandler(ByVal lCount As Integer, ByRef pbMore As Boolean)
 
@@ -418,12 +418,13 @@ Partial Friend Class CommandHandler
             Return
         End If
 
-        If _CmdDefinition.DoDialog = False And _CmdDefinition.DialogFloating = True Then
+        If _CmdDefinition.DoDialog = True And _CmdDefinition.DialogFloating = True Then
             If SEApplication.WindowState = 1 Then
                 ' the main window is minimized
                 ' make the form invisible
                 Me.FormSwitchDisplay(False)
             Else
+                Me.FormSwitchDisplay(True)
                 Me.FormToTop()
             End If
         End If
