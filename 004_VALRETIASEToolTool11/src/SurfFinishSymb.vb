@@ -313,6 +313,7 @@ Public Class SurfFinishSymb
                 ' Reached only if nothing above threw.
                 _ValidSymbol = True
             Catch ex As Exception
+                _ValidSymbol = False
             End Try
         End With
     End Sub
