@@ -270,7 +270,7 @@ Public Class NLS
             Dim sSub() As String = Split(sData, ")")
             If sSub(0) = "" Then
                 RC = NLERR_NO_INSERT_VALUE
-                Return "(?)" & sData.Substring(2)
+                Return "(?)" & sData.Substring(1)
             End If
 
             Dim iNum As Integer
@@ -298,6 +298,7 @@ Public Class NLS
                 Return "?(" & sSub(0) & ")<-Data?" & sData.Substring(sSub(0).Length + 1)
             End If
         Catch ex As Exception
+            RC = NLERR_NO_INSERT_VALUE
             getInsert = "Fehler in Method getInsert(): " & Err.Description
             Exit Function
         End Try

@@ -7,7 +7,7 @@ Public Class NLSTests
         Directory.CreateDirectory(dir)
         File.WriteAllText(Path.Combine(dir, "App_lan_en-US.txt"),
             "; comment" & vbCrLf & "[Msg]" & vbCrLf & "Hello=Hello \(0), you have \(1) items\nBye" & vbCrLf &
-            "Count=42" & vbCrLf & "Word=abc" & vbCrLf & "[Other]" & vbCrLf & "Tab=a\tb\\c" & vbCrLf)
+            "Count=42" & vbCrLf & "Bad=x\()y" & vbCrLf & "Open=at \(0" & vbCrLf & "Word=abc" & vbCrLf & "[Other]" & vbCrLf & "Tab=a\tb\\c" & vbCrLf)
         Return dir
     End Function
 
@@ -33,6 +33,9 @@ Public Class NLSTests
         Assert.Equal("?msg.none?", n.GetNLString("msg.none", rc))
         Assert.Equal(NLS.NLERR_NO_STRING, rc)
         n.GetNLString("msg.hello", rc, "Ann")
+        Assert.Equal(NLS.NLERR_NO_INSERT_VALUE, rc)
+        Assert.Equal("x(?)y", n.GetNLString("msg.bad", rc))
+        n.GetNLString("msg.open", rc, "A")
         Assert.Equal(NLS.NLERR_NO_INSERT_VALUE, rc)
     End Sub
 
