@@ -216,6 +216,7 @@ Module AutoDoc
         ToolBase.ReleaseCOM(Texts)
         ToolBase.ReleaseCOM(Lines2d)
         ToolBase.ReleaseCOM(BlockOccurrences)
+        ToolBase.ReleaseCOM(Balloons)
     End Sub
 
 
