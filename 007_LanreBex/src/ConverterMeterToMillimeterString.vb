@@ -32,8 +32,8 @@ Friend Class ConverterMeterToMillimeterString
         If TypeOf value Is String Then
             Try
                 Dim ValueString As String = value
-                ValueString.Replace(",", ".")
-                Dim ValueMillimeter As Double = System.Convert.ToDouble(ValueString)
+                ValueString = ValueString.Replace(",", ".")
+                Dim ValueMillimeter As Double = System.Convert.ToDouble(ValueString, CultureInfo.InvariantCulture)
 
                 ' Example: 12.5 mm gives 0.0125 m. Text that cannot be read as a number gives 0.0.
                 ValueMillimeter /= 1000
