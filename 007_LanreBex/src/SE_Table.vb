@@ -736,6 +736,7 @@ Friend Class SE_Table
                     Finally
                         ToolBase.ReleaseCOM(ThisGroupTextBoxes)
                     End Try
+                    ToolBase.ReleaseCOM(ThisSheetGroups)
                     Return result
                 End If
             Finally
@@ -804,6 +805,7 @@ Friend Class SE_Table
         Catch ex As Exception
 
         End Try
+        ToolBase.ReleaseCOM(oTextBoxes)
     End Sub
 
     Private Sub ZeichneDatenZeile(ByVal ThisSheet As Sheet, ByVal ElementsGroup As Group,
@@ -859,6 +861,7 @@ Friend Class SE_Table
         Catch ex As Exception
 
         End Try
+        ToolBase.ReleaseCOM(oTextBoxes)
 
     End Sub
 
