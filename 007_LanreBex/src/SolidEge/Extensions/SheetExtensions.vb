@@ -9,7 +9,7 @@ Imports LanreBex.methods
 #End Region
 
 Namespace SolidEge.Extensions
-Friend Module SheetExtensions
+Partial Friend Module SheetExtensions
 
     ''' <summary>
     ''' Enumerate DrawingView objects on this sheet.
