@@ -301,11 +301,12 @@ Friend Class TolTableProperties
             Dim FontFamilies As System.Drawing.FontFamily()
             ' This lists the font families installed when Init runs. Fonts added later appear only
             ' if the list is emptied and Init runs again.
-            Dim Ifont As New System.Drawing.Text.InstalledFontCollection
-            FontFamilies = Ifont.Families
-            For Each ff As System.Drawing.FontFamily In FontFamilies
-                FontList.Add(ff.Name)
-            Next
+            Using Ifont As New System.Drawing.Text.InstalledFontCollection
+                FontFamilies = Ifont.Families
+                For Each ff As System.Drawing.FontFamily In FontFamilies
+                    FontList.Add(ff.Name)
+                Next
+            End Using
         End If
 
         'Ausrichtung
@@ -325,7 +326,7 @@ Friend Class TolTableProperties
 
         ' The order follows the TableForm values and the toolbar texts ToolBarDD1 to ToolBarDD5
         ' one to one.
-        If TableColumnsList.Count <= 0 Then
+        If TableColumnsList.Count <= 0 AndAlso nls IsNot Nothing Then
             'Tabellen Spalten
             TableColumnsList.Add(New KeyValuePair(Of TolTablePreferences.TableForm, String)(TolTablePreferences.TableForm.Tolerances, nls.GetNLString("FormMain.ToolBarDD1", errnum)))
             TableColumnsList.Add(New KeyValuePair(Of TolTablePreferences.TableForm, String)(TolTablePreferences.TableForm.Limits, nls.GetNLString("FormMain.ToolBarDD2", errnum)))
@@ -773,7 +774,7 @@ Friend Class TolTableProperties
                 Return nls.GetNLString("FormMainTab3.SecondLanguageMultiToolTip", 0, TablePreferences.PrimaryLanguage, TablePreferences.SecondaryLanguages)
             Else
                 Dim l As String = ""
-                l = LangList(1)
+                If LangList.Count > 1 Then l = LangList(1)
                 ' Joins the real languages after the empty entry with commas. For example, {"",
                 ' "fr", "it"} gives "fr,it".
                 For i = 2 To LangList.Count - 1
@@ -866,6 +867,7 @@ Friend Class TolTableProperties
         TextHeadersSecLang.Clear()
         If String.IsNullOrEmpty(lang) Or TablePreferences.DoMultiLanguage Then
             _SecondLangNls = Nothing
+            OnPropertyChanged("TextHeadersSecLang")
             Return True
         End If
 
