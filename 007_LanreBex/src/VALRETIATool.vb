@@ -127,7 +127,9 @@ Public Class VALRETIATool
 			End If
 		End If
 
-		_Translations = ToolTranslations.InitTranslationFile(_ToolOptions.GlobalPath, "ClsTab_HEADERS")  ' Stores only translated texts of SE-Table Header
+		If _ToolOptions IsNot Nothing Then
+			_Translations = ToolTranslations.InitTranslationFile(_ToolOptions.GlobalPath, "ClsTab_HEADERS")  ' Stores only translated texts of SE-Table Header
+		End If
 
 		' RC is reused for every key. Each failure shows its own message and sets FoundError.
 		' Nothing stops the loading early.
@@ -194,7 +196,7 @@ Public Class VALRETIATool
 		Dim i As Integer
 
 		' Needs _ToolOptions, which is only set when InitializeToolEx got a global path.
-		_ToolOptions.SaveMyUserChanges()
+		If _ToolOptions IsNot Nothing Then _ToolOptions.SaveMyUserChanges()
 
 		_CommandTexts = Nothing
 		_CommandToolTips = Nothing
