@@ -56,8 +56,9 @@ Friend Class ConverterCornerSelection
 
     Public Function ConvertBack(ByVal value As Object, ByVal targetType As System.Type, _
                                 ByVal parameter As Object, ByVal culture As System.Globalization.CultureInfo) As Object Implements System.Windows.Data.IValueConverter.ConvertBack
-        ' The checked state in value is not read; the parameter alone is cast to
+        ' Only a checked button writes back; its parameter is cast to
         ' TablePosition.
+        If Not True.Equals(value) Then Return Binding.DoNothing
         Dim index As Integer = System.Convert.ToInt32(DirectCast(parameter, String))
         Return CType(index, Preferences.TablePosition)
 
@@ -87,7 +88,8 @@ Friend Class ConverterFilterToBool
 
     Public Function ConvertBack(ByVal value As Object, ByVal targetType As System.Type, _
                                 ByVal parameter As Object, ByVal culture As System.Globalization.CultureInfo) As Object Implements System.Windows.Data.IValueConverter.ConvertBack
-        ' The parameter alone is cast to DimFilterConstants.
+        ' Only a checked button writes back; its parameter is cast to DimFilterConstants.
+        If Not True.Equals(value) Then Return Binding.DoNothing
         Dim index As Integer = System.Convert.ToInt32(DirectCast(parameter, String))
         Return CType(index, Preferences.DimFilterConstants)
 
