@@ -220,12 +220,14 @@ Public Class LangTranslationsInit
         ' The category must be added before its texts.
         If CatID <= 0 Or LangID <= 0 Then Return False
 
-        ' The keyword is compared exactly, so keys are case-sensitive, unlike category and
-        ' language names.
+        ' The keyword is compared the way the table's key compares it, so letter case counts
+        ' only when the table is case-sensitive.
         Dim query = From trans In Dataset.Tables(DT_TRAN) _
                     Where CType(trans!CategoryID, Integer) = CatID And _
                         CType(trans!LangID, Integer) = LangID And _
-                        CType(trans!Keyword, String) = Key
+                        String.Compare(CType(trans!Keyword, String), Key, _
+                            Not Dataset.Tables(DT_TRAN).CaseSensitive, _
+                            Dataset.Tables(DT_TRAN).Locale) = 0
         ' This check comes before adding because, in a dataset with keys, a second row with
         ' the same (CategoryID, LangID, Keyword) is rejected with a ConstraintException.
         If query.Count > 0 Then ' Translation already defined
