@@ -79,8 +79,8 @@ Friend Class ToolTranslations
 
         ' The base dataset already holds the EN text for INTERN, and without overwrite it
         ' stays unchanged.
-        LangTrans.AddCategoryTranslation("INTERN", "EN", "Intern")
-        LangTrans.AddCategoryTranslation("INTERN", "DE", "Internal")
+        LangTrans.AddCategoryTranslation("INTERN", "EN", "Internal")
+        LangTrans.AddCategoryTranslation("INTERN", "DE", "Intern")
         LangTrans.AddCategoryTranslation("INTERN", "FR", "Interne")
 
         LangTrans.SaveToXMLFile(Filename, True)

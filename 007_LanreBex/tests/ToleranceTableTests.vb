@@ -121,6 +121,7 @@ Public Class ToleranceTableTests
         Assert.Contains("CLSTAB_HEADERS", translations)
         Assert.Contains("Passmaß", translations)
         Assert.Contains("Deviation", translations)
+        Assert.Equal("Intern", New LangTranslations(Path.Combine(_global, "Translations.xml")).GetTranslation("INTERN", "DE", "INTERN"))
     End Sub
 
     <Fact>
