@@ -6,7 +6,7 @@ Imports System.IO
 ''' User tool settings, stored as XML by XmlSerializer. Only public read/write properties are
 ''' written, and any property missing from a stored string keeps the initial value given here.
 ''' </summary>
-Friend Class ToolPrivateProperties
+Public Class ToolPrivateProperties
 
   <CategoryAttribute("Global"), DisplayName("GlobalOptionsFile"), DefaultValue(""), Description("Options file for all users")> _
   Public Property GlobalOptionsFile As String
