@@ -257,6 +257,7 @@ Public Class VALRETIATool
         _Nls = Nothing
         _SEApplication = Nothing
         m_MyCommand = Nothing
+        Return True
 
     End Function
     Public Function GetCommandCount() As Integer _

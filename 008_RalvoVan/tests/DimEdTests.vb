@@ -304,7 +304,7 @@ Public Class DimEdTests
         CType(Find(Of MenuStrip)(f, "MenuStrip1").Items("WindowFloat"), ToolStripMenuItem).PerformClick()
         tilde.PerformClick()
         f.Close()
-        _tool.TerminateTool()
+        Assert.True(_tool.TerminateTool())
 
         f = StartPalette()
         Dim groups = f.Controls.OfType(Of NaviGroup)().OrderBy(Function(g) CInt(g.Tag)).ToList()
