@@ -64,13 +64,13 @@ Partial Public NotInheritable Class SEProperties
     Private Const SE_Proptype_Date As Integer = 64
 
     Private Const TYPE_NAME_Long As String = "Long"
-    Private Const TYPE_NAME_Short As String = "Short"
-    Private Const TYPE_NAME_Integer As String = "Integer"
+    Private Const TYPE_NAME_Short As String = "Int16"
+    Private Const TYPE_NAME_Integer As String = "Int32"
     Private Const TYPE_NAME_Double As String = "Double"
     Private Const TYPE_NAME_Single As String = "Single"
     Private Const TYPE_NAME_Boolean As String = "Boolean"
     Private Const TYPE_NAME_String As String = "String"
-    Private Const TYPE_NAME_Date As String = "Date"
+    Private Const TYPE_NAME_Date As String = "DateTime"
 #End Region
 
 
@@ -569,9 +569,11 @@ Partial Public NotInheritable Class SEProperties
                     ' This path does not set bChanged.
                     If bTypechanged Then
                         SEProperty.Delete()
+                        ReleaseCOM(SEProperty)
+                        SEProperty = Nothing
                         SEProperty = SEPropSet.Add(PropName, PropValue)
                     ElseIf SEProperty.Value.ToString() <> PropValue.ToString Then
-                        SEProperty = SEPropSet.Add(PropName, PropValue)
+                        SEProperty.Value = PropValue
                         bChanged = True
                         SEPropSet.Save()
                         logger.Debug("Property set: " + PropName + "(" + PropValue.ToString + ")")
@@ -703,6 +705,7 @@ Partial Public NotInheritable Class SEProperties
                 Return SEPropertySet
             End If
             ReleaseCOM(SEPropertySet)
+            SEPropertySet = Nothing
         Next
 
         ReleaseCOM(SEPropertySet)
