@@ -109,6 +109,7 @@ Public Class DraftBoundaryTests
         DraftBoundary.GetFrame(sheet, frame)
         Assert.True(DraftBoundary.GetTitleArea(sheet, frame, 0.001, 0.001, title))
         AssertBox(title, 0.25, 0.01, 0.41, 0.06)
+        Assert.Equal(1, title.GroupIndex)
 
         ' Without blocks and groups: text boxes, balloons and lines inside the lower half, grown from the frame's corner.
         sheet = NewSheet()

@@ -45,6 +45,7 @@ Public Module DraftBoundary
                 GetFrame = False
             End If
             ReleaseCOM(lines)
+            ReleaseCOM(lineStrings)
             If Not GetFrame Then
                 oGroups = orgSheet.Groups
                 FrameRect = GetDrawingFrameFromGroups(oGroups, oSheetSetup.SheetWidth, oSheetSetup.SheetHeight)
@@ -111,6 +112,8 @@ Public Module DraftBoundary
                 GetTitle = Not (TitleRect Is Nothing)
             End If
         End If
+        ReleaseCOM(orgSheet)
+        ReleaseCOM(oSheetSetup)
         GetTitleArea = GetTitle
     End Function
 
@@ -251,6 +254,8 @@ Public Module DraftBoundary
                 lines = grp.Lines2d
                 lineStrings = grp.LineStrings2d
                 bgRect = GetDrawingFrameFromLines(lines, lineStrings, width, height)
+                ReleaseCOM(lines)
+                ReleaseCOM(lineStrings)
                 If Not bgRect Is Nothing Then
                     ' This is the 1-based index in the sheet's Groups collection. The title search
                     ' uses it to skip this group.
@@ -258,7 +263,6 @@ Public Module DraftBoundary
                     ' The first group that yields a frame wins, and later groups are not examined.
                     Exit For
                 End If
-                ReleaseCOM(lines)
             End If
             ReleaseCOM(grp)
         Next
@@ -280,13 +284,14 @@ Public Module DraftBoundary
                 lines = block.BlockView.Lines2d
                 lineStrings = block.BlockView.LineStrings2d
                 bgRect = GetDrawingFrameFromLines(lines, lineStrings, width, height)
+                ReleaseCOM(lines)
+                ReleaseCOM(lineStrings)
                 If Not bgRect Is Nothing Then
                     ' This is the 1-based index in the sheet's BlockOccurrences collection. The
                     ' title search uses it to skip this block.
                     bgRect.BlockOccIndex = i
                     Exit For
                 End If
-                ReleaseCOM(lines)
             End If
             ReleaseCOM(block)
         Next
@@ -475,7 +480,7 @@ Public Module DraftBoundary
                 FrameArea.IsHorizontalNear(SingleArea, DY, hNear2)
                 ' Unlike blocks, only groups near the right and bottom edges qualify.
                 If vNear = SE_2dArea.VerticalNear.RightNear And hNear2 = SE_2dArea.HorizontalNear.BottomNear Then
-                    SingleArea.BlockOccIndex = thisOcc
+                    SingleArea.GroupIndex = thisOcc
                     AllNearGroups.Add(SingleArea)
                 End If
             End If
