@@ -107,6 +107,7 @@ Namespace Model
                             For Each sourceAttribute In myAttributeSet
                                 result.Add(sourceAttribute.Name)
                                 ReleaseCOM(sourceAttribute)
+                                sourceAttribute = Nothing
                             Next
                             Exit For
                         End If
@@ -149,9 +150,11 @@ Namespace Model
                                     result = True
                                     AttrType = sourceAttribute.Type
                                     ReleaseCOM(sourceAttribute)
+                                    sourceAttribute = Nothing
                                     Exit For
                                 Else
                                     ReleaseCOM(sourceAttribute)
+                                    sourceAttribute = Nothing
                                 End If
                             Next
                             Exit For
@@ -195,9 +198,11 @@ Namespace Model
                                 If sourceAttribute.Name = AttrName Then
                                     result = sourceAttribute.Value.ToString
                                     ReleaseCOM(sourceAttribute)
+                                    sourceAttribute = Nothing
                                     Exit For
                                 Else
                                     ReleaseCOM(sourceAttribute)
+                                    sourceAttribute = Nothing
                                 End If
                             Next
                             Exit For
@@ -241,9 +246,11 @@ Namespace Model
                                 found = True
                                 sourceAttribute.Value = Value
                                 ReleaseCOM(sourceAttribute)
+                                sourceAttribute = Nothing
                                 Exit For
                             Else
                                 ReleaseCOM(sourceAttribute)
+                                sourceAttribute = Nothing
                             End If
                         Next
                         ' When no attribute matched, a new string-typed attribute is added. Every
@@ -255,6 +262,7 @@ Namespace Model
                             sourceAttribute = myAttributeSet.Add(AttrName, SolidEdgeFramework_VALRETIA.AttributeTypeConstants.igVariantStringAttribute)
                             sourceAttribute.Value = Value
                             ReleaseCOM(sourceAttribute)
+                            sourceAttribute = Nothing
                             ' Exit Sub still runs the Finally block, so the set and the collection
                             ' are released.
                             Exit Sub
@@ -310,16 +318,19 @@ Namespace Model
                                 ' The attribute reference is released before Remove, so the
                                 ' removed attribute is not held by this side.
                                 ReleaseCOM(sourceAttribute)
+                                sourceAttribute = Nothing
                                 myAttributeSet.Remove(AttrName)
                                 ' The set's contents changed during enumeration, so the loop must
                                 ' end right after Remove.
                                 Exit For
                             End If
                             ReleaseCOM(sourceAttribute)
+                            sourceAttribute = Nothing
                         Next
                         Exit For
                     End If
                     ReleaseCOM(myAttributeSet)
+                    myAttributeSet = Nothing
                 Next
 
             Catch ex As Exception
