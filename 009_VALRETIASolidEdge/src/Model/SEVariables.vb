@@ -112,7 +112,7 @@ Public NotInheritable Class SEVariables
     ''' <summary>
     ''' Dimension variables are never deleted, only global ones, and any exception is swallowed.
     ''' </summary>
-    Public Sub DeleteVariable(ByVal SEDocument As Object, ByVal VariableName As String)
+    Public Shared Sub DeleteVariable(ByVal SEDocument As Object, ByVal VariableName As String)
         Dim SEVariable As SolidEdgeFramework_VALRETIA.variable = Nothing
         Dim SEVars As SolidEdgeFramework_VALRETIA.Variables = Nothing
         Try
@@ -160,6 +160,7 @@ Public NotInheritable Class SEVariables
                     ElseIf SubVariable.Type = SolidEdgeConstants_VALRETIA.ObjectType.igGlobalVariableObject Then
                         logger.Debug("Variable delete: " & VariableName)
                         SubVariable.Delete()
+                        ReleaseCOM(SubVariable)
                         SubVariable = Nothing
                     End If
                 End If
@@ -186,6 +187,7 @@ Public NotInheritable Class SEVariables
                     End If
                 End If
                 ReleaseCOM(VarList)
+                VarList = Nothing
                 If Not SEVariable Is Nothing Then
                     ' SubVariable and SEVariable point at the same COM object, and SEVariable is
                     ' returned to the caller, so SubVariable is dropped rather than released.
@@ -239,6 +241,10 @@ Public NotInheritable Class SEVariables
                 ReturnVar = SEVariable
             End If
         Catch ex As Exception
+            ReleaseCOM(VarList)
+            If SubVariable IsNot SEDim AndAlso SubVariable IsNot SEVariable Then ReleaseCOM(SubVariable)
+            ReleaseCOM(SEDim)
+            ReleaseCOM(SEVariable)
             ReturnVar = Nothing
         End Try
         ReleaseCOM(SEVars)
