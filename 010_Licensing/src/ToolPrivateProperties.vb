@@ -22,8 +22,8 @@ Class ToolPrivateProperties
         End Set
     End Property
 
-    Private _MainFormTop As Integer = FORM_DEF_X
-    Private _MainFormLeft As Integer = FORM_DEF_Y
+    Private _MainFormTop As Integer = FORM_DEF_Y
+    Private _MainFormLeft As Integer = FORM_DEF_X
     Private _MainFormWidth As Integer = FORM_DEF_WIDTH
     Private _MainFormHeight As Integer = FORM_DEF_HEIGHT
 
