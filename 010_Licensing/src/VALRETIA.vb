@@ -133,7 +133,7 @@ Public Class InternetHelper
                 Dim tmpVers As Version = Nothing
                 Version.TryParse(VersionNumberLine(1), tmpVers)
                 If Not tmpVers Is Nothing Then
-                    If ThisVersion.CompareTo(tmpVers) <= 0 Then
+                    If ThisVersion.CompareTo(tmpVers) < 0 Then
                         VersionString = tmpVers.ToString
                         NewVersionAvailable = True
                     End If
