@@ -20,6 +20,10 @@ Module SEHomeLinks
 
         regkeyStartupPageLinks = Microsoft.Win32.Registry.CurrentUser.OpenSubKey(keyPath + "\StartupPage\CurrentLinks")
 
+        If regkeyStartupPageLinks Is Nothing Then
+            Exit Sub
+        End If
+
         For Each key As String In regkeyStartupPageLinks.GetValueNames()
 
         Next
