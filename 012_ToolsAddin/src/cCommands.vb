@@ -80,8 +80,7 @@ Friend Class cEnvironmentInfos
 
                                 ' The tool's group entry reads "name:groupKey:commandKey", and
                                 ' missing keys default to 1. A non-numeric key or a command absent
-                                ' from Groups throws, and the empty Catch skips that command
-                                ' without logging.
+                                ' from Groups throws, and the Catch logs and skips that command.
                                 arrInfos = mod_Commands.m_AddinTools.Values(i).Groups(cmdID).Split(":")
                                 If arrInfos.Length > 1 Then
                                     GroupIDInEnvironment = CInt(arrInfos(1))
@@ -100,7 +99,7 @@ Friend Class cEnvironmentInfos
                                 GroupInEnvironment = mod_Commands.m_Environments.Item(currEnvironment).AddGroupByKey(GroupIDInEnvironment, arrInfos(0))
                                 mod_Commands.m_Environments.Item(currEnvironment).Groups(GroupInEnvironment).AddCommandByKey(CommandIDInGroup, ToolIndex, cmdID)
                             Catch ex As Exception
-
+                                logger.WarnFormat("Command {0} of tool {1} skipped in environment {2}: {3}", cmdID, ToolIndex, currEnvironment, ex.Message)
                             End Try
                         Next
                     End If
