@@ -40,7 +40,7 @@ Public Class ToolGlobalPreferences
     <Category("Class")>
     <Description("Version of these preferences = 1, do NOT change")>
     <DisplayName("FilePrefsVersion")>
-    <DefaultValueAttribute(1)>
+    <DefaultValueAttribute(0)>
     Public Property FilePrefsVersion As Integer
         Get
             Return _FilePrefsVersion
