@@ -7,7 +7,7 @@ Imports VALRETIA
 ''' changing the string stops older files from loading.
 ''' </summary>
 <XmlRoot("SymbColectionProperties0")> _
- Friend Class ToolGlobalPreferences0
+ Public Class ToolGlobalPreferences0
     ' ---------------------------------TAB 1
     ' ---------------------------------TAB 1GROUP "Pickup info"
     Public Enum GeneralDataSource
