@@ -243,7 +243,7 @@ End Class
 ''' Klasse met alleen settings die in de private file worden bewaard.
 ''' </summary>
 ''' <remarks></remarks>
-Class ToolPrivateProperties
+Public Class ToolPrivateProperties
     Public Const FORM_DEF_X As Integer = 10
     Public Const FORM_DEF_Y As Integer = 120
 

@@ -1,4 +1,4 @@
-Class ToolPrivatePreferences
+Public Class ToolPrivatePreferences
 
 #Region " Local Variables "
 

@@ -4,7 +4,7 @@ Imports System.IO
 Imports System.Resources
 Imports System.Xml.Serialization
 
-Class ToolPrivateProperties
+Public Class ToolPrivateProperties
 
     Private _LastUsedLicPath As String = ""
     Friend Const FORM_DEF_X As Integer = 10
