@@ -318,7 +318,7 @@ Partial Friend Class CommandHandler
     End Sub
 
     Private Sub Cmd_KeyPress(ByRef KeyAscii As Short)
-        MessageBox.Show("objCmd_KeyPress")
+        Diagnostics.Debug.Print("objCmd_KeyPress")
 
         ' The result is ignored here, unlike the mouse click, so a key press never ends the
         ' command.

@@ -647,11 +647,12 @@ Public DoSum As Boolean = True
 
                     ElseIf dimType = SolidEdgeFrameworkSupport_VALRETIA.DimTypeConstants.igDimTypeRadial Or _
                         dimType = SolidEdgeFrameworkSupport_VALRETIA.DimTypeConstants.igDimTypeRadialDiameter Or _
-                        dimType = SolidEdgeFrameworkSupport_VALRETIA.DimTypeConstants.igDimTypeCircularDiameter Or _
-                        dimType = SolidEdgeFrameworkSupport_VALRETIA.DimTypeConstants.igDimTypeSymmetricDiameter Then
+                        dimType = SolidEdgeFrameworkSupport_VALRETIA.DimTypeConstants.igDimTypeCircularDiameter Then
 
                         .Style.AutoSuppressDiameter = True
 
+                    ElseIf dimType = SolidEdgeFrameworkSupport_VALRETIA.DimTypeConstants.igDimTypeSymmetricDiameter Then
+                        .Style.SuppressSymmetricDiameterSymbol = True
                     End If
 
                 Case DimFunctions.PrefixSquare
@@ -837,7 +838,7 @@ Public DoSum As Boolean = True
 
                 Case DimFunctions.PostXn
 
-                    .SuffixString = Suffix
+                    .SuffixString = "(" & CurrentRepeatCount & "x)"
 
                 Case DimFunctions.MinDim
 

@@ -975,12 +975,13 @@ Class SEAddinTools
                     ' on an earlier online start.
                     If _GlobalPathOnNetwork And Directory.Exists(_GlobalOfflinePath) Then
                         ' Called before ConfigFilePath is switched, because ManageOnlineStatus may
-                        ' blank _GlobalOfflinePath when no readable sync date is stored. The
-                        ' assignment below takes whatever value is left.
+                        ' blank _GlobalOfflinePath when no readable sync date is stored. Then the
+                        ' default folder is used, as for an unreachable folder without a copy.
                         ManageOnlineStatus(False, ConfigFilePath)
-                        ConfigFilePath = _GlobalOfflinePath
-                        _GlobalIsOffline = True
-                        _GlobalPathExists = True
+                        _GlobalIsOffline = (_GlobalOfflinePath <> "")
+                        ConfigFilePath = If(_GlobalIsOffline, _GlobalOfflinePath, DefaultPath)
+                        If Not _GlobalIsOffline Then _GlobalPathFallbackToDefault = True
+                        _GlobalPathExists = _GlobalIsOffline
                     Else
                         ConfigFilePath = DefaultPath
                         _GlobalPathFallbackToDefault = True
@@ -1059,6 +1060,7 @@ Class SEAddinTools
                         Try
                             logger.DebugFormat("Copy {0} to {1}", GlobalFileInfo.Name, OfflineLangDir)
                             GlobalFileInfo.CopyTo(Path.Combine(OfflineLangDir, GlobalFileInfo.Name), True)
+                            RemoveReadOnlyAttribute(Path.Combine(OfflineLangDir, GlobalFileInfo.Name))
                             FileCount += 1
                         Catch ex As Exception
                             logger.ErrorFormat("Global preferences Copy Error: {0}", ex.Message)
@@ -1244,6 +1246,7 @@ Class SEAddinTools
                                     If Tool.ToolSEVersion > _SEAddinTools(ToolIndex).ToolSEVersion Then
                                         _SEAddinTools.Remove(ToolIndex)
                                         _SEAddinTools.Add(ToolIndex, Tool)
+                                        _SEAddinToolNames(Tool.ToolShortName) = Tool
                                     ElseIf Tool.ToolSEVersion = _SEAddinTools(ToolIndex).ToolSEVersion Then
                                         ErrString = ErrString & vbNewLine & String.Format("Tool {0} already loaded with same name and version = {1}, file {2} ", Tool.AsmName, _SEAddinTools(ToolIndex).AsmName, toolAssembly)
                                     End If

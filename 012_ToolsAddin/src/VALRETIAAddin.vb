@@ -534,8 +534,8 @@ Public Class VALRETIAAddin
             ReleaseNotesEN = ""
             ReleaseNotesDE = ""
             Dim SetupVersion As Version = GetSetupVersion()
-            ' If GetSetupVersion returned Nothing, this line throws and the empty Catch ends
-            ' registration here. No Help key is written in that case.
+            ' If GetSetupVersion returned Nothing, this line throws, and the Catch reports the
+            ' error and ends registration here. No Help key is written in that case.
             Console.WriteLine("VALRETIA SE Tools Setup Version : " + SetupVersion.ToString)
             ReleaseNotesEN = GetReleaseNotesHelp(System.IO.Path.Combine(System.IO.Path.GetDirectoryName(t.Assembly.Location), "Docs"), SetupVersion, "en")
             ReleaseNotesDE = GetReleaseNotesHelp(System.IO.Path.Combine(System.IO.Path.GetDirectoryName(t.Assembly.Location), "Docs"), SetupVersion, "de")
@@ -554,7 +554,7 @@ Public Class VALRETIAAddin
             End If
 
         Catch ex As Exception
-
+            Console.WriteLine("Registration error: " + ex.Message)
         Finally
             ' Close markers but 'DO NOT DELETE' the registry ex: SubKeys
             If Not key Is Nothing Then

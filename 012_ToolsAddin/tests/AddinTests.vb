@@ -113,4 +113,37 @@ Public Class AddinTests
         Assert.Equal("terminate", VALRETIATool.Calls.Last())
         Assert.Empty(_addinObject.Sinks)
     End Sub
+
+    <Fact>
+    Public Sub UnreachableGlobalFolderWithoutASyncedCopyFallsBackToTheDefault()
+        Dim tools = mod_Commands.m_AddinTools
+        Dim offline = Path.Combine(System.Environment.GetFolderPath(System.Environment.SpecialFolder.ApplicationData), "VALRETIA\VALRETIA_Tools", "Offline")
+        Dim PrefPath = SEAddinToolInfo.ToolsRegistryPath(False, 110)
+        Dim before As Object = Microsoft.Win32.Registry.GetValue(PrefPath, "GlobalPreferencesPath", "")
+        Directory.CreateDirectory(offline)
+        Microsoft.Win32.Registry.SetValue(SEAddinToolInfo.ToolsRegistryPath(True, 110), "GlobalsLastSyncDate", "")
+        Try
+            Microsoft.Win32.Registry.SetValue(PrefPath, "GlobalPreferencesPath", "\\nohost\share")
+            tools.ToolPath = tools.ToolPath
+            Assert.Equal(tools.DefaultGlobalPreferencesPath, tools.GlobalPreferencesPath)
+            Assert.False(tools.GlobalPathIsOffline OrElse tools.GlobalPathExists)
+        Finally
+            Microsoft.Win32.Registry.SetValue(PrefPath, "GlobalPreferencesPath", before)
+            Directory.Delete(offline, True)
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub RegistrationWithoutTheSetupReportsTheError()
+        Dim out As New StringWriter, std As TextWriter = Console.Out
+        Console.SetOut(out)
+        Try
+            VALRETIAAddin.RegisterFunction(GetType(VALRETIAAddin))
+        Finally
+            Console.SetOut(std)
+            VALRETIAAddin.UnregisterFunction(GetType(VALRETIAAddin))
+        End Try
+        Assert.Contains("Register for environment", out.ToString())
+        Assert.Contains("Registration error: ", out.ToString())
+    End Sub
 End Class

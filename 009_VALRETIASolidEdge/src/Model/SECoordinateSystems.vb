@@ -12,7 +12,7 @@ Public NotInheritable Class SECoordinateSystems
   End Sub
 
 #Region "Get"
-  Public Function GetPartOccCoordSystemByName(ByVal Occ As SolidEdgeAssembly_VALRETIA.Occurrence, ByVal CoorSystemName As String) As SolidEdgePart_VALRETIA.CoordinateSystem
+  Public Shared Function GetPartOccCoordSystemByName(ByVal Occ As SolidEdgeAssembly_VALRETIA.Occurrence, ByVal CoorSystemName As String) As SolidEdgePart_VALRETIA.CoordinateSystem
     ' A subassembly's document is not a part document, so the cast below would fail. Nothing is
     ' returned instead.
     If Occ.Subassembly Then Return Nothing
@@ -26,7 +26,7 @@ Public NotInheritable Class SECoordinateSystems
   End Function
 
   ' Part to Pipe: returns the coordinate systems "Alignment" and "Centerline"
-  Public Function GetPartCoordSystemByName(ByVal Doc As SolidEdgePart_VALRETIA.PartDocument, ByVal CoorSystemName As String) As SolidEdgePart_VALRETIA.CoordinateSystem
+  Public Shared Function GetPartCoordSystemByName(ByVal Doc As SolidEdgePart_VALRETIA.PartDocument, ByVal CoorSystemName As String) As SolidEdgePart_VALRETIA.CoordinateSystem
     Dim oCoorSystems As SolidEdgePart_VALRETIA.CoordinateSystems = Nothing
     Dim oCoorSystem As SolidEdgePart_VALRETIA.CoordinateSystem = Nothing
     Try
@@ -122,7 +122,7 @@ Public NotInheritable Class SECoordinateSystems
   End Function
 
 #Region "Join"
-  Public Sub JoinCoordSystems(ByVal oDoc As SolidEdgeAssembly_VALRETIA.AssemblyDocument, ByVal Occurrence1 As SolidEdgeAssembly_VALRETIA.Occurrence, ByVal Coord1 As SolidEdgePart_VALRETIA.CoordinateSystem, ByVal Occurrence2 As SolidEdgeAssembly_VALRETIA.Occurrence, ByVal Coord2 As SolidEdgePart_VALRETIA.CoordinateSystem)
+  Public Shared Sub JoinCoordSystems(ByVal oDoc As SolidEdgeAssembly_VALRETIA.AssemblyDocument, ByVal Occurrence1 As SolidEdgeAssembly_VALRETIA.Occurrence, ByVal Coord1 As SolidEdgePart_VALRETIA.CoordinateSystem, ByVal Occurrence2 As SolidEdgeAssembly_VALRETIA.Occurrence, ByVal Coord2 As SolidEdgePart_VALRETIA.CoordinateSystem)
     Dim oFaceSrc As SolidEdgeGeometry_VALRETIA.Face
     Dim oFaceDest As SolidEdgeGeometry_VALRETIA.Face
     Dim oRef1 As Object
